@@ -1,0 +1,7 @@
+Namespace WebXml
+Public Class ACL
+    Public IdAddress As Integer
+    Public View As Boolean
+
+End Class
+End Namespace

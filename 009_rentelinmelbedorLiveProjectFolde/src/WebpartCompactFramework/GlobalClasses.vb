@@ -1,0 +1,5 @@
+Namespace WebpartCompactFramework
+Public Class GlobalClasses
+
+End Class
+End Namespace

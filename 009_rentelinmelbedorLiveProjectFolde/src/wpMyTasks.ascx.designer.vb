@@ -1,0 +1,7 @@
+Partial Public Class wpMyTasks
+
+    '''<summary>
+    '''GridView1-Steuerelement.
+    '''</summary>
+    Protected WithEvents GridView1 As Global.System.Web.UI.WebControls.GridView
+End Class

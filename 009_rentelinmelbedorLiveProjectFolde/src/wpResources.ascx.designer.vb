@@ -1,0 +1,23 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class wpResources
+
+    '''<summary>
+    '''pnlContent control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents pnlContent As Global.System.Web.UI.WebControls.Panel
+
+    '''<summary>
+    '''pnlRessources control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents pnlRessources As Global.System.Web.UI.WebControls.Panel
+End Class

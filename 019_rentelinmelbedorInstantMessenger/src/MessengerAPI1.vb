@@ -1,0 +1,150 @@
+Imports System.ComponentModel.Design.ObjectSelectorEditor
+Imports bfgmessenger = MessengerAPI
+Imports System.Data.OleDb
+Imports System.Object
+Imports Microsoft.Win32.Registry
+Imports Microsoft.Win32
+Imports System.Net.Mail
+
+Public Class MessengerAPI1 : Implements Messenger
+
+    Private strConact As String
+    Dim oWinMesActiveContact As bfgmessenger.IMessengerContact
+
+    ''' <summary>
+    ''' WithEvents wires the messenger's status, sign-in and sign-out callbacks to the handlers
+    ''' below; each instance creates its own COM object.
+    ''' </summary>
+    Private WithEvents oWinMes As bfgmessenger.Messenger = New bfgmessenger.MessengerClass
+
+    Public Event SignIn() Implements Messenger.SignIn
+    Public Event SignOut() Implements Messenger.SignOut
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal strConact As String)
+
+
+        ' An empty name skips the lookup, so no contact is held and GetOnlineState returns
+        ' NoContact.
+        If strConact = "" Then Exit Sub
+        Try
+            ' Any failure of the lookup ends the constructor with no contact set.
+            oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), bfgmessenger.IMessengerContact)
+        Catch ex As Exception
+            Exit Sub
+        End Try
+        If Not oWinMesActiveContact Is Nothing Then
+            'Set default state value
+            RaiseEvent StateChange(GetWinMesOnlineState(oWinMesActiveContact.Status))
+        Else
+        End If
+    End Sub
+
+    Private Function GetWinMesOnlineState(ByVal State As bfgmessenger.MISTATUS) As Messenger.ContactOnlineState
+        Select Case State
+            Case bfgmessenger.MISTATUS.MISTATUS_AWAY
+                Return Messenger.ContactOnlineState.Away
+            Case bfgmessenger.MISTATUS.MISTATUS_BE_RIGHT_BACK
+                Return Messenger.ContactOnlineState.BeRightBack
+            Case bfgmessenger.MISTATUS.MISTATUS_BUSY
+                Return Messenger.ContactOnlineState.Busy
+            Case bfgmessenger.MISTATUS.MISTATUS_IDLE
+                Return Messenger.ContactOnlineState.Idle
+            ' This branch is empty, so these states, like MISTATUS_UNKNOWN, fall out of the Select
+            ' and the function returns the default, NoContact.
+            Case bfgmessenger.MISTATUS.MISTATUS_INVISIBLE, bfgmessenger.MISTATUS.MISTATUS_LOCAL_CONNECTING_TO_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_DISCONNECTING_FROM_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_FINDING_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_SYNCHRONIZING_WITH_SERVER
+            Case bfgmessenger.MISTATUS.MISTATUS_OFFLINE
+                Return Messenger.ContactOnlineState.Offline
+            Case bfgmessenger.MISTATUS.MISTATUS_ON_THE_PHONE
+                Return Messenger.ContactOnlineState.OnPhone
+            Case bfgmessenger.MISTATUS.MISTATUS_ONLINE
+                Return Messenger.ContactOnlineState.Online
+            Case bfgmessenger.MISTATUS.MISTATUS_OUT_TO_LUNCH
+                Return Messenger.ContactOnlineState.Lunch
+            Case bfgmessenger.MISTATUS.MISTATUS_UNKNOWN
+        End Select
+
+    End Function
+
+    Public Property Contact() As String Implements Messenger.Contact
+        Get
+            Return strConact
+        End Get
+        Set(ByVal Value As String)
+            strConact = Value
+            If strConact = "" Then Exit Property
+            Try
+                oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), bfgmessenger.IMessengerContact)
+            Catch ex As Exception
+            End Try
+            If Not oWinMesActiveContact Is Nothing Then
+                'Set Default State Value
+                RaiseEvent StateChange(GetWinMesOnlineState(oWinMesActiveContact.Status))
+            Else
+            End If
+        End Set
+    End Property
+
+    Public Function GetOnlineState() As Messenger.ContactOnlineState Implements Messenger.GetOnlineState
+        ' NoContact here means no contact is held, not that the contact is offline.
+        If Not oWinMesActiveContact Is Nothing Then
+            Return GetWinMesOnlineState(oWinMesActiveContact.Status)
+        Else
+            Return Messenger.ContactOnlineState.NoContact
+        End If
+
+    End Function
+    Public Function GetOnlineState(ByVal Contact As String) As Messenger.ContactOnlineState Implements Messenger.GetOnlineState
+
+    End Function
+    Public Sub SendMessage() Implements Messenger.SendMessage
+        If Not oWinMesActiveContact Is Nothing Then
+            oWinMes.InstantMessage(oWinMesActiveContact)
+        Else
+        End If
+
+    End Sub
+    Public Sub SendMessage(ByVal Contact As String) Implements Messenger.SendMessage
+
+    End Sub
+
+    Public Event StateChange(ByVal State As Messenger.ContactOnlineState) Implements Messenger.StateChange
+    Private Sub oWinMes_OnContactStatusChange(ByVal pMContact As Object, ByVal mStatus As bfgmessenger.MISTATUS) Handles oWinMes.OnContactStatusChange
+
+        ' Status changes arrive for every contact in the list; only the active one is reported,
+        ' and none before a contact is set.
+        If oWinMesActiveContact Is Nothing Then
+            Exit Sub
+        End If
+
+        ' Sign-in names are compared case-insensitively. pMContact is typed Object, so SigninName
+        ' is bound late, which needs Option Strict Off.
+        If oWinMesActiveContact.SigninName.ToLower() = pMContact.SigninName.tolower() Then
+            RaiseEvent StateChange(GetWinMesOnlineState(mStatus))
+        End If
+    End Sub
+
+    Public Property IsSignIn() As Boolean Implements Messenger.IsSignIn
+        Get
+            ' Reading MySigninName is the sign-in test: any exception counts as signed out, and
+            ' the value itself is discarded.
+            Try
+                Dim bla As String = oWinMes.MySigninName
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Get
+        Set(ByVal Value As Boolean)
+
+        End Set
+    End Property
+
+    Private Sub oWinMes_OnSignin(ByVal hr As Integer) Handles oWinMes.OnSignin
+        RaiseEvent SignIn()
+    End Sub
+
+    Private Sub oWinMes_OnSignout() Handles oWinMes.OnSignout
+        RaiseEvent SignOut()
+    End Sub
+End Class

@@ -1,0 +1,162 @@
+Imports System.Windows.Controls
+Imports rentelin.melbedor.WebShop.Database
+
+Partial Public Class frmOrderForm_UK
+
+    ''' <summary>
+    ''' Builds both steps and shows only the project step. The font name is applied to every
+    ''' field and label, and the data from Page.GetSourceDB must already hold Settings, Stocks
+    ''' and Countrys.
+    ''' </summary>
+    Public Sub New(ByVal strFontFamily As String)
+        InitializeComponent()
+        Dim tb As New LocalizationText
+        Dim db As SourceDB = Page.GetSourceDB
+        Dim fontfamily As New Windows.Media.FontFamily(strFontFamily)
+        ' Hiding the service boxes does not clear them, so GetShopOrderMessage still reads
+        ' whatever state they have.
+        If Not db.Settings.ShowService Then
+            labService.Visibility = Windows.Visibility.Collapsed
+            cboDeleiery.Visibility = Windows.Visibility.Collapsed
+            cboSetup.Visibility = Windows.Visibility.Collapsed
+        End If
+        ' With one stock the chooser is hidden but still filled and preselected below, so the
+        ' order still carries that stock's IdStock.
+        If db.Stocks.Count <= 1 Then
+            lblStock.Visibility = Windows.Visibility.Collapsed
+            cboStock.Visibility = Windows.Visibility.Collapsed
+        End If
+        For Each s In db.Stocks
+            cboStock.Items.Add(s)
+        Next
+        ' Preselecting the first entry keeps SelectedItem set, which GetShopOrderMessage casts
+        ' without checking.
+        If cboStock.Items.Count > 0 Then
+            cboStock.SelectedIndex = 0
+        End If
+
+        txtZipCode.FontFamily = fontfamily
+        txtAddress_2.FontFamily = fontfamily
+        txtCity.FontFamily = fontfamily
+        txtCompany.FontFamily = fontfamily
+        txtCounty.FontFamily = fontfamily
+        txtCustomerCode.FontFamily = fontfamily
+        txtFirstname.FontFamily = fontfamily
+        txtLastname.FontFamily = fontfamily
+        txtMail.FontFamily = fontfamily
+        txtPhoneNumber.FontFamily = fontfamily
+        txtProjectDescription.FontFamily = fontfamily
+        txtStreet.FontFamily = fontfamily
+
+        lblAdressSecond.FontFamily = fontfamily
+        lblAdressSecond.Text = tb.GetTextValue(LanguageConstant.LblAdressSecond)
+        lblCity.FontFamily = fontfamily
+        lblCity.Text = tb.GetTextValue(LanguageConstant.LblCity)
+        lblCompany.FontFamily = fontfamily
+        lblCompany.Text = tb.GetTextValue(LanguageConstant.LblCompany)
+        lblCountry.FontFamily = fontfamily
+        lblCountry.Text = tb.GetTextValue(LanguageConstant.LblCountry)
+        lblZipCode.FontFamily = fontfamily
+        lblZipCode.Text = tb.GetTextValue(LanguageConstant.LblZipCode)
+        lblCustomercode.FontFamily = fontfamily
+        lblCustomercode.Text = tb.GetTextValue(LanguageConstant.LblCustomercode)
+        lblFirstname.FontFamily = fontfamily
+        lblFirstname.Text = tb.GetTextValue(LanguageConstant.LblFirstname)
+        lblLastname.FontFamily = fontfamily
+        lblLastname.Text = tb.GetTextValue(LanguageConstant.LblLastname)
+        lblMail.FontFamily = fontfamily
+        lblMail.Text = tb.GetTextValue(LanguageConstant.LblMail)
+        lblPeriod.FontFamily = fontfamily
+        lblPeriod.Text = tb.GetTextValue(LanguageConstant.LblPeriod)
+        lblPhone.FontFamily = fontfamily
+        lblPhone.Text = tb.GetTextValue(LanguageConstant.LblPhone)
+        lblStreet.FontFamily = fontfamily
+        lblStreet.Text = tb.GetTextValue(LanguageConstant.LblStreet)
+        lblCountry.Text = tb.GetTextValue(LanguageConstant.LblCountry)
+        cboStartDate.FontFamily = fontfamily
+        cboEndDate.FontFamily = fontfamily
+        lblStock.Text = tb.GetTextValue(LanguageConstant.LblPickUpStock)
+        lblStock.FontFamily = fontfamily
+        cboStock.FontFamily = fontfamily
+        labComment.FontFamily = fontfamily
+        labComment.Text = tb.GetTextValue(LanguageConstant.LblComment)
+        labService.FontFamily = fontfamily
+        labService.Text = tb.GetTextValue(LanguageConstant.LblService)
+        cboDeleiery.FontFamily = fontfamily
+        cboDeleiery.Content = tb.GetTextValue(LanguageConstant.LblServiceDelivery)
+        cboSetup.FontFamily = fontfamily
+        cboSetup.Content = tb.GetTextValue(LanguageConstant.LblServiceSetup)
+        btnNext.Content = tb.GetTextValue(LanguageConstant.BtnNext)
+        btnBack.Content = tb.GetTextValue(LanguageConstant.BtnBack)
+
+        For Each c In db.Countrys
+            cboCounty.Items.Add(c)
+        Next
+        ' Same as for stocks: a preselected country keeps SelectedItem set for
+        ' GetShopOrderMessage.
+        If cboCounty.Items.Count > 0 Then
+            cboCounty.SelectedIndex = 0
+        End If
+
+        RaiseEvent SiteChanged(Me, Nothing)
+    End Sub
+
+    Public Event SiteChanged(ByVal sender As Object, ByVal e As EventArgs)
+    ''' <summary>
+    ''' True while the customer step is shown, false on the project step.
+    ''' </summary>
+    Private blnLastSite As Boolean = False
+
+    Public Function IsLastSite() As Boolean
+        Return blnLastSite
+    End Function
+
+    ''' <summary>
+    ''' Reads both steps whichever one is visible.
+    ''' </summary>
+    Public Function GetShopOrderMessage() As ShopOrderMessage
+        Dim m As New ShopOrderMessage
+        m.City = txtCity.Text
+        m.CustomerCode = txtCustomerCode.Text
+        m.Phone = txtPhoneNumber.Text
+        m.Email = txtMail.Text
+        m.FirstName = txtFirstname.Text
+        m.LastName = txtLastname.Text
+        m.ProjectName = txtProjectDescription.Text
+        m.Service_Delivery = cboDeleiery.IsChecked
+        m.Service_Setup = cboSetup.IsChecked
+        m.Comment = txtComment.Text
+        ' An unpicked date is not copied, so the message keeps its own default for that field.
+        If cboStartDate.SelectedDate.HasValue Then
+            m.StartDate = cboStartDate.SelectedDate
+        End If
+        If cboEndDate.SelectedDate.HasValue Then
+            m.EndDate = cboEndDate.SelectedDate
+        End If
+        m.Zip = txtZipCode.Text
+        ' With no countries or no stocks, SelectedItem is Nothing and reading the id throws.
+        m.IdCountry = CType(cboCounty.SelectedItem, Country).IdCountry
+        m.IdStock = CType(cboStock.SelectedItem, Stock).IdStock
+
+        Return m
+    End Function
+
+    ''' <summary>
+    ''' Moves to the customer step and marks it as the last one; step one is not checked here.
+    ''' </summary>
+    Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnNext.Click
+        ProjectData.Visibility = Windows.Visibility.Collapsed
+        CustomerData.Visibility = Windows.Visibility.Visible
+        blnLastSite = True
+    End Sub
+
+    ''' <summary>
+    ''' Returns to the project step and clears the last-step flag.
+    ''' </summary>
+    Private Sub btnBack_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnBack.Click
+        CustomerData.Visibility = Windows.Visibility.Collapsed
+        ProjectData.Visibility = Windows.Visibility.Visible
+        RaiseEvent SiteChanged(Me, Nothing)
+        blnLastSite = False
+    End Sub
+End Class
