@@ -1,0 +1,17 @@
+''' <summary>
+''' melbedor.exe: the start of the main application for its plug-ins and libraries. Each command creates
+''' the real classes the way the main application does and sets them going.
+''' </summary>
+Module Program
+
+    Function Main(ByVal args() As String) As Integer
+        Dim command As String = If(args.Length > 0, args(0).ToLowerInvariant(), "")
+        Dim rest() As String = args.Skip(1).ToArray()
+        Select Case command
+            Case Else
+                Console.WriteLine("usage: melbedor <command> [arguments]")
+                Return 1
+        End Select
+    End Function
+
+End Module
