@@ -234,7 +234,7 @@ internal class AutoFormatFactory : StyleSetBase
     /// Applies the formatting to the control.
     /// </summary>
     /// <param name="Control">Control.</param>
-	public override void ApplyStyle(System.Web.UI.Control Control)
+	public override void Apply(System.Web.UI.Control Control)
 	{
 		ApplyStyles(Control, false);
 	}
@@ -251,7 +251,7 @@ internal class AutoFormatFactory : StyleSetBase
 		{
 			// Transparent mode merges the control style into the editor's current one without
 			// resetting it, so values the preset leaves unset are kept.
-			editor.ControlStyle.CopyFrom(this.ControlStyle);
+			editor.ControlStyle.CopyFrom(this.Style);
 		}
 		else
 		{
@@ -261,7 +261,7 @@ internal class AutoFormatFactory : StyleSetBase
 			// Each group is reset before CopyFrom because CopyFrom only copies values that are set
 			// in the source; without the reset, values from an earlier preset would stay.
 			editor.ControlStyle.Reset();
-			editor.ControlStyle.CopyFrom(this.ControlStyle);
+			editor.ControlStyle.CopyFrom(this.Style);
 			editor.PathSelectorStyle.Reset();
 			editor.PathSelectorStyle.CopyFrom(this.PathSelectorStyle);
 			editor.SpellCheckerTheme.Reset();

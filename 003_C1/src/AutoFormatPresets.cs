@@ -40,7 +40,7 @@ internal class AutoFormatPresets
 			"#b1b0c6", "#b1b0c6", "#ffbd69",
 			"#fea43e", "#ffbd69", "#ffc57b",
 			"#ffbd69", "#fdfaff",
-			ThemeFactory.CreateOffice2007SilverTheme().DialogTheme,
+			ThemeFactory.CreateOffice2007SilverTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o07silver.gif",
 			"res:af_spelldlg_button_hover_o07silver.gif" );
 
@@ -58,7 +58,7 @@ internal class AutoFormatPresets
 			"#618bc5", "#618bc5", "#ffbd69",
 			"#fea43e", "#ffbd69", "#ffc57b",
 			"#ffbd69", "#f6f6f6",
-			ThemeFactory.CreateOffice2007BlueTheme().DialogTheme,
+			ThemeFactory.CreateOffice2007BlueTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o07blue.gif",
 			"res:af_spelldlg_button_hover_o07blue.gif" );
 
@@ -76,7 +76,7 @@ internal class AutoFormatPresets
 			"#0a0a0a", "#0a0a0a", "#ffbd69",
 			"#fea43e", "#ffbd69", "#ffc57b",
 			"#ffbd69", "#f6f6f6",
-			ThemeFactory.CreateOffice2007BlackTheme().DialogTheme,
+			ThemeFactory.CreateOffice2007BlackTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o07black.gif",
 			"res:af_spelldlg_button_hover_o07black.gif" );
 
@@ -94,7 +94,7 @@ internal class AutoFormatPresets
 			"#e2e2e2", "#e2e2e2", "#bebebe",
 			"#d6d6d6", "#bebebe", "#ececec",
 			"#bebebe", "#fbfbfb",
-			ThemeFactory.CreateWinXPZuneTheme().DialogTheme,
+			ThemeFactory.CreateWinXPZuneTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03zune.gif",
 			"res:af_spelldlg_button_hover_o03zune.gif" );
 
@@ -112,7 +112,7 @@ internal class AutoFormatPresets
 			"#ebe9ed", "#ebe9ed", "#335ea8",
 			"#99afd4", "#335ea8", "#e2e5ee",
 			"#335ea8", "#fcfcfc",
-			ThemeFactory.CreateWinXPRoyaleTheme().DialogTheme,
+			ThemeFactory.CreateWinXPRoyaleTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03royale.gif",
 			"res:af_spelldlg_button_hover_o03royale.gif" );
 
@@ -130,7 +130,7 @@ internal class AutoFormatPresets
 			"#d9d9a7", "#d9d9a7", "#3f5d38",
 			"#feaa66", "#3f5d38", "#ffc374",
 			"#3f5d38", "#f4f4ee",
-			ThemeFactory.CreateWinXPOliveTheme().DialogTheme,
+			ThemeFactory.CreateWinXPOliveTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03olive.gif",
 			"res:af_spelldlg_button_hover_o03olive.gif" );
 
@@ -148,7 +148,7 @@ internal class AutoFormatPresets
 			"#d8d8e6", "#d8d8e6", "#4b4b6f",
 			"#feaa66", "#4b4b6f", "#ffc374",
 			"#7c7c94", "#fdfaff",
-			ThemeFactory.CreateWinXPSilverTheme().DialogTheme,
+			ThemeFactory.CreateWinXPSilverTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03silver.gif",
 			"res:af_spelldlg_button_hover_o03silver.gif" );
 
@@ -166,7 +166,7 @@ internal class AutoFormatPresets
 			"#c4d9f9", "#c4d9f9", "#000080",
 			"#feaa66", "#000080", "#ffc374",
 			"#000080", "#f6f6f6",
-			ThemeFactory.CreateOffice2007BlueTheme().DialogTheme,
+			ThemeFactory.CreateOffice2007BlueTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03blue.gif",
 			"res:af_spelldlg_button_hover_o03blue.gif" );
 
@@ -184,7 +184,7 @@ internal class AutoFormatPresets
 			"#d4d0c8", "#d4d0c8", "#0a246a",
 			"#8592b5", "#0a246a", "#d4d5d8",
 			"#0a246a", "#f9f8f7",
-			ThemeFactory.CreateWindowsClassicTheme().DialogTheme,
+			ThemeFactory.CreateWindowsClassicTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_o03classic.gif",
 			"res:af_spelldlg_button_hover_o03classic.gif" );
 
@@ -202,7 +202,7 @@ internal class AutoFormatPresets
 			"#ccc7ba", "#ccc7ba", "#316ac5",
 			"#98b5e2", "#316ac5", "#e1e6e8",
 			"#316ac5", "#fcfcf9",
-			ThemeFactory.CreateWinXPBlueTheme().DialogTheme,
+			ThemeFactory.CreateWinXPBlueTheme().GetDialogTheme(),
 			"res:af_spelldlg_button_vs05.gif",
 			"res:af_spelldlg_button_hover_vs05.gif" );
 

@@ -374,13 +374,13 @@ internal class C1WebDialog: ScriptControl, IC1UrlResolutionService
         descriptor.AddProperty("allowResize", this.GetAllowResize());
         // Uses Page directly, so this needs a page at run time.
         descriptor.AddProperty("blankImageUrl", Page.ClientScript.GetWebResourceUrl(this.GetType(), resourcePrefix + "DialogWindowSchemes.blank.gif"));
-        descriptor.AddProperty("captionButtons", ((IValueSource)this.GetTheme().CaptionButtons).Value());
-        descriptor.AddProperty("captionStyle", ((IValueSource)this.GetTheme().CaptionStyle).Value());
+        descriptor.AddProperty("captionButtons", ((IClientObjectProvider)this.GetTheme().CaptionButtons).Value());
+        descriptor.AddProperty("captionStyle", ((IClientObjectProvider)this.GetTheme().CaptionStyle).Value());
         descriptor.AddProperty("contentUrl", this.GetContentUrl());
-        descriptor.AddProperty("contentStyle", ((IValueSource)this.GetTheme().ContentStyle).Value());
+        descriptor.AddProperty("contentStyle", ((IClientObjectProvider)this.GetTheme().ContentStyle).Value());
         descriptor.AddProperty("controlBox", this.GetControlBox());
         descriptor.AddProperty("cssClass", this.CssClass);
-        descriptor.AddProperty("dialogBorder", ((IValueSource)this.GetTheme().DialogBorder).Value());
+        descriptor.AddProperty("dialogBorder", ((IClientObjectProvider)this.GetTheme().DialogBorder).Value());
         descriptor.AddProperty("inactiveCssClass", this.GetInactiveCssClass());
         descriptor.AddProperty("minimizeZoneElementId", this.GetMinimizeZoneElementId());
         descriptor.AddProperty("showOnLoad", this.GetShowOnLoad());

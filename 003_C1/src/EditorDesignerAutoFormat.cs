@@ -38,7 +38,7 @@ internal class EditorDesignerAutoFormat : DesignerAutoFormat
 
 		if (transparent)
 		{
-			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.ControlStyle);
+			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.Style);
 		}
 		else
 		{
@@ -46,7 +46,7 @@ internal class EditorDesignerAutoFormat : DesignerAutoFormat
 			Unit w = editor.Width;
 			Unit h = editor.Height;
 			editor.ControlStyle.Reset();
-			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.ControlStyle);
+			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.Style);
 			editor.PathSelectorStyle.Reset();
 			editor.PathSelectorStyle.CopyFrom(wHostC1EditorAutoFormat.PathSelectorStyle);
 			editor.SpellCheckerTheme.Reset();

@@ -11,7 +11,7 @@ internal class ElementCollection : System.Collections.CollectionBase
 		_parent = parent; 
 	}
 
-	public void AddItem( UIElement item)
+	public void Add( UIElement item)
 	{
 		item.SetParentElement(_parent);
 		List.Add( item);

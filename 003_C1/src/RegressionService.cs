@@ -655,6 +655,37 @@ class DictionaryFile : IDisposable
 		}
 	}
 
+	/// <summary>
+	/// Renames an entry: its data is read out, the entry removed and the data added again under
+	/// the new name.
+	/// </summary>
+	internal void Modify(string name, string newName)
+	{
+		ZipEntry entry = Entries[name];
+		if(entry == null)
+			throw new IndexOutOfRangeException(string.Format("Cannot find entry '{0}'.", name));
+
+		MemoryStream data = new MemoryStream();
+		using(Stream source = OpenEntryStream(entry))
+			CopyStream(data, source, (uint)entry.GetUncompressedSize());
+		RemoveEntry(entry);
+		data.Position = 0;
+		AddStream(data, newName);
+	}
+
+	/// <summary>
+	/// Opens an entry for reading, or with create a stream that adds a new entry when closed.
+	/// </summary>
+	internal Stream OpenEntry(string name, bool create)
+	{
+		if(create)
+			return CreateEntryStream(name, true);
+		ZipEntry entry = Entries[name];
+		if(entry == null)
+			throw new IndexOutOfRangeException(string.Format("Cannot find entry '{0}'.", name));
+		return OpenEntryStream(entry);
+	}
+
 	internal Stream CreateEntryStream(string name, bool inMemory)
 	{
 		return CreateStream(null, name, inMemory);

@@ -55,17 +55,17 @@ internal class SmartTagControlDesigner :CompositeControlDesigner
 			if(this.autoFormats == null)
 			{
 				this.autoFormats = new DesignerAutoFormatCollection();
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat2()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat3()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat4()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat5()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat6()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat7()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat8()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat9()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat10()));
-				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.GetFormat11()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.EmptyTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2007SilverTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2007BlueTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2007BlackTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003ZuneTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003RoyaleTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003OliveTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003SilverTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003BlueTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.Office2003ClassicTheme()));
+				this.autoFormats.Add(AutoFormatFactory.CreateAutoFormat(AutoFormatPresets.VisualStudio2005Theme()));
 			}
 
 			return this.autoFormats;

@@ -37,7 +37,7 @@ internal class ZipCryptoStream : Stream
 		_BaseStream = stream;
 		_headerInfo = headerInfo;
 		_zip = headerInfo.owner;
-		_password = _zip._password;
+		_password = _zip.PasswordText;
 		_crc = new Crc32Checksum();
 	}
 	#endregion

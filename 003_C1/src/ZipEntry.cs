@@ -156,7 +156,7 @@ internal class ZipEntry
 	/// </summary>
 	public bool Validate()
 	{
-		return owner.Crypted(this);
+		return owner.TestEntry(this);
 	}
 
 	/// <summary>
@@ -164,21 +164,21 @@ internal class ZipEntry
 	/// </summary>
 	public Stream OpenStream()
 	{
-		return owner.GetInputStream(this);
+		return owner.OpenEntryStream(this);
 	}
 	/// <summary>
 	/// Extract current entry to specified file
 	/// </summary>
 	public void ExtractTo(string fileName)
 	{
-		owner.Extract(this, fileName);
+		owner.ExtractEntry(this, fileName);
 	}
 	/// <summary>
 	/// Remove current entry from the zip file
 	/// </summary>
 	public void Remove()
 	{
-		owner.Remove(this);
+		owner.RemoveEntry(this);
 	}
 
 	/// <summary>
@@ -187,7 +187,7 @@ internal class ZipEntry
 	internal bool ReadLocalHeader(Stream stream)
 	{
 		//Set stream position to local header
-		stream.Position = (long)(owner._entriesStart + LocalHeaderOffset);
+		stream.Position = (long)(owner.StartOffset + LocalHeaderOffset);
 	
 		BinaryReader reader = new BinaryReader(stream);
 
@@ -196,7 +196,7 @@ internal class ZipEntry
 		// Returns false instead of throwing when the signature is truncated or does not match, so
 		// callers can reject the entry.
 		if(dataDescryptor.Length != LocalHeaderSignature.Length ||
-			!DictionaryFile.FindBytes(dataDescryptor, LocalHeaderSignature, 0))
+			!DictionaryFile.MatchSignature(dataDescryptor, LocalHeaderSignature, 0))
 			return false;
 
 		// extract version 2
@@ -237,12 +237,12 @@ internal class ZipEntry
 	/// </summary>
 	internal bool ReadCentralHeader(Stream stream)
 	{
-		Encoding encoding = EntryEncoding.GetEncoding();
+		Encoding encoding = EntryEncoding.DefaultEncoding;
 		BinaryReader reader = new BinaryReader(stream);
 		// CentralHeader signature 4
 		byte[] signature = reader.ReadBytes(CentralHeaderSignature.Length);
 		// False marks the end of the central directory or a mismatch, not an error.
-		if (signature.Length != CentralHeaderSignature.Length || !DictionaryFile.FindBytes(signature, CentralHeaderSignature, 0))
+		if (signature.Length != CentralHeaderSignature.Length || !DictionaryFile.MatchSignature(signature, CentralHeaderSignature, 0))
 			return false;
 		this.VersionMadeBy = reader.ReadInt16();
 		this.VersionNeeded = reader.ReadInt16();
@@ -271,7 +271,7 @@ internal class ZipEntry
 		// A short read means the archive ended inside the entry, so the name cannot be trusted.
 		if (name.Length != this.FileNameLength)
 		{
-			string errorMessage = Localizer.GetString("Zip file is corrupted (wrong entry name size).");
+			string errorMessage = C1.Util.Localization.C1Localizer.GetString("Zip file is corrupted (wrong entry name size).");
 			throw new ZipException(errorMessage, this.GetFileName());
 		}
 		// read filename
@@ -287,7 +287,7 @@ internal class ZipEntry
 			name = reader.ReadBytes((int)this.CommentLength);
 			if(name.Length != this.CommentLength)
 			{
-				string errorMessage = Localizer.GetString("Zip file is corrupted (wrong entry comment size).");
+				string errorMessage = C1.Util.Localization.C1Localizer.GetString("Zip file is corrupted (wrong entry comment size).");
 				throw new ZipException(errorMessage, this.GetFileName());
 			}
 			this.Comment = encoding.GetString(name, 0, name.Length);
@@ -300,7 +300,7 @@ internal class ZipEntry
 	/// </summary>
 	internal int WriteCentralHeader(Stream stream)
 	{
-		Encoding encoding = EntryEncoding.GetEncoding();
+		Encoding encoding = EntryEncoding.DefaultEncoding;
 		byte[] name = encoding.GetBytes(this.FileName);
 		// The name and comment are encoded first so that the stored lengths match the bytes
 		// actually written.
@@ -359,7 +359,7 @@ internal class ZipEntry
 	/// </summary>
 	internal int WriteLocalHeader(Stream stream)
 	{
-		Encoding encoding = EntryEncoding.GetEncoding();
+		Encoding encoding = EntryEncoding.DefaultEncoding;
 		byte[] name = encoding.GetBytes(this.FileName);
 		// filename length 2
 		this.FileNameLength = (short)name.Length;
@@ -486,7 +486,7 @@ internal class ZipEntry
 	private void SetGeneralPurposeAndCompressMethod()
 	{
 		this.Flags = 0;
-		switch (owner.Compress)
+		switch (owner.Method)
 		{
 			case ProcessState.Completed:
 				// Bits 1 and 2 encode the deflate option chosen from the owner's Compress state:

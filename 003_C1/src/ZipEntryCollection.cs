@@ -26,27 +26,27 @@ internal partial class ZipEntryCollection : ICollection
 	#region Interface Implement
 	bool ICollection.IsSynchronized
 	{
-		get { return _zip._entries.IsSynchronized; }
+		get { return _zip.EntryList.IsSynchronized; }
 	}
 
 	object ICollection.SyncRoot
 	{
-		get { return _zip._entries.SyncRoot; }
+		get { return _zip.EntryList.SyncRoot; }
 	}
 
 	void ICollection.CopyTo(Array array, int index)
 	{
-		_zip._entries.CopyTo(array, index);
+		_zip.EntryList.CopyTo(array, index);
 	}
 
 	IEnumerator IEnumerable.GetEnumerator()
 	{
-		return _zip._entries.GetEnumerator();
+		return _zip.EntryList.GetEnumerator();
 	}
 
 	int ICollection.Count
 	{
-		get { return _zip._entries.Count; }
+		get { return _zip.EntryList.Count; }
 	}
 	#endregion
 	#region Properties
@@ -57,7 +57,7 @@ internal partial class ZipEntryCollection : ICollection
 	{
 		get
 		{
-			return (ZipEntry)_zip._entries[index];
+			return (ZipEntry)_zip.EntryList[index];
 		}
 	}
 
@@ -138,7 +138,7 @@ internal partial class ZipEntryCollection : ICollection
 	/// <param name="entry">The <see cref="ZipEntry"/></param>
 	public int IndexOf(ZipEntry entry)
 	{
-		return _zip._entries.IndexOf(entry);
+		return _zip.EntryList.IndexOf(entry);
 	}
 	/// <summary>
 	/// Adds a file to the zip file.
@@ -174,7 +174,7 @@ internal partial class ZipEntryCollection : ICollection
 		// The comparison ignores case, which matches paths on Windows file systems.
 		if (string.Compare(fileName, _zip.FileName, true, CultureInfo.InvariantCulture) == 0)
 		{
-			message = Localizer.GetString("Can't add a zip file to itself.");
+			message = C1.Util.Localization.C1Localizer.GetString("Can't add a zip file to itself.");
 			throw new ArgumentException(message);
 		}
 		bool isFile = File.Exists(fileName);
@@ -182,18 +182,18 @@ internal partial class ZipEntryCollection : ICollection
 		bool isDirectory = !isFile && Directory.Exists(fileName);
 		if (!isFile && !isDirectory)
 		{
-			string notFound = Localizer.GetString("File not found: '{0}'.");
+			string notFound = C1.Util.Localization.C1Localizer.GetString("File not found: '{0}'.");
 			notFound = string.Format(notFound, fileName);
 			throw new FileNotFoundException(notFound);
 		}
-		_zip.Add(fileName, entryName);
+		_zip.AddFile(fileName, entryName);
 	}
 	/// <summary>
 	/// Adds the content of a stream under the given entry name.
 	/// </summary>
 	public void AddStream(Stream stream, string entryName)
 	{
-		_zip.Add(stream, entryName);
+		_zip.AddStream(stream, entryName);
 	}
 	/// <summary>
 	/// Adds all files of a directory and its subdirectories.
@@ -262,7 +262,7 @@ internal partial class ZipEntryCollection : ICollection
 			// are rejected before anything is written.
 			if (!fullTarget.StartsWith(basePath, StringComparison.OrdinalIgnoreCase))
 			{
-				string message = Localizer.GetString("Entry path is outside the destination folder.");
+				string message = C1.Util.Localization.C1Localizer.GetString("Entry path is outside the destination folder.");
 				throw new ZipException(message, entryName);
 			}
 			if (!Directory.Exists(directory))
@@ -277,7 +277,7 @@ internal partial class ZipEntryCollection : ICollection
 	/// </summary>
 	public void RemoveAt(int index)
 	{
-		_zip.Remove(index);
+		_zip.RemoveEntryAt(index);
 	}
 	/// <summary>
 	/// Removes the entry with the given name.
@@ -292,7 +292,7 @@ internal partial class ZipEntryCollection : ICollection
 	/// </summary>
 	public void RemoveIndexes(int[] indexes)
 	{
-		_zip.Remove(indexes);
+		_zip.RemoveEntries(indexes);
 	}
 	/// <summary>
 	/// Removes the entries with the given names.
@@ -314,16 +314,16 @@ internal partial class ZipEntryCollection : ICollection
 	{
 		if (string.Compare(fileName, _zip.FileName, true, CultureInfo.InvariantCulture) == 0)
 		{
-			string message = Localizer.GetString("Can't extract entry over parent zip file.");
+			string message = C1.Util.Localization.C1Localizer.GetString("Can't extract entry over parent zip file.");
 			throw new ArgumentException(message, fileName);
 		}
 		// Also catches -1 from failed name lookups in the overloads that look up names.
 		if (index < 0 || index >= Count)
 		{
-			string message = Localizer.GetString("Invalid index or entry name.");
+			string message = C1.Util.Localization.C1Localizer.GetString("Invalid index or entry name.");
 			throw new IndexOutOfRangeException(message);
 		}
-		_zip.Extract(index, fileName);
+		_zip.ExtractEntryAt(index, fileName);
 	}
 	/// <summary>
 	/// Extracts the entry with the given name to a file.
@@ -343,7 +343,7 @@ internal partial class ZipEntryCollection : ICollection
 		{
 			fileName = string.Concat(fileName, Path.DirectorySeparatorChar);
 		}
-		fileName += Path.GetFileName(_zip.GetEntries()[index].GetFileName());
+		fileName += Path.GetFileName(_zip.Entries[index].GetFileName());
 		ExtractEntry(index, fileName);
 	}
 	/// <summary>

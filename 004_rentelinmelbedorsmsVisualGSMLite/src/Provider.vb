@@ -92,7 +92,7 @@ Implements rentelin.melbedor.sms.SMSProvider
         End Get
     End Property
 
-    Public Property ExecPath() As String
+    Public Property ExecPath() As String Implements rentelin.melbedor.sms.SMSProvider.ExecPath
         Get
             Return Me.pExecPath
         End Get
@@ -100,7 +100,7 @@ Implements rentelin.melbedor.sms.SMSProvider
             pExecPath = Value
         End Set
     End Property
-    Public Sub InitProps() Implements rentelin.melbedor.sms.SMSProvider.InitProps
+    Public Sub InitProps()
         ' The gateway needs no login, so these placeholders only fill the values the interface
         ' exposes.
         pLogin = "<not required>"

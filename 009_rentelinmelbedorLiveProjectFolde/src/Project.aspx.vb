@@ -44,7 +44,7 @@ Partial Public Class Project
         ' reloads the project page.
         If Not String.IsNullOrEmpty(Request.QueryString("file")) Then
             WebpartCompactFramework.GlobalFunctions.GetDownloadFile(Request.QueryString("file"))
-            Response.Redirect(WebpartCompactFramework.GlobalFunctions.GetAppPath() & "/Project.aspx?project=" & WebpartCompactFramework.GlobalFunctions.GetProjectSession() & "/")
+            Response.Redirect(WebpartCompactFramework.GlobalFunctions.GetAppPath() & "/Project.aspx?project=" & WebpartCompactFramework.GlobalFunctions.GetProjectSession())
         End If
 
 

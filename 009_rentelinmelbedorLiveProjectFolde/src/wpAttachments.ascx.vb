@@ -96,8 +96,7 @@ Partial Public Class wpAttachments
                 dRow("Filename") = HttpUtility.HtmlEncode(attachment.Filename) & " " & GetNewGfxByNewEntry(attachment.UpdateDate)
                 dRow("Created") = attachment.CreationDate
                 dRow("Updated") = attachment.UpdateDate
-                ' The existence check uses the same URL-encoded name that goes into the link.
-                If CheckProjectFileExist(HttpUtility.UrlEncode(attachment.Filename)) Then
+                If CheckProjectFileExist(attachment.Filename) Then
                     dRow("Link") = "/Project.aspx?project=" & projectObject.Number & "&file=" & HttpUtility.UrlEncode(attachment.Filename)
                 Else
                     ' An empty link marks a document without a file; GridView1_RowCreated gives

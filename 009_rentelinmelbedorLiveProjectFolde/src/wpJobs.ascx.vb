@@ -207,7 +207,7 @@ Partial Class wpJobs
         Catch
         End Try
 
-        Dim sb As New Text.StringBuilder()
+        Dim sb As New System.Text.StringBuilder()
         Dim sw As New StringWriter(sb)
         Dim htmlTW As New HtmlTextWriter(sw)
         oTable.RenderControl(htmlTW)

@@ -15,7 +15,7 @@ Partial Class wpProjectInfos
 
     Private _WpTitle As String = "Projekt"
     Private strProjectNumber As String = GetProjectSession()
-    Private oProject As Project = Nothing
+    Private oProject As WebXml.Projects.Project = Nothing
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
@@ -28,7 +28,7 @@ Partial Class wpProjectInfos
 
     End Sub
 
-    Private Function CheckCurrentUserACLAcces(ByVal Project As Project) As Boolean
+    Private Function CheckCurrentUserACLAcces(ByVal Project As WebXml.Projects.Project) As Boolean
         Dim Access As Boolean = False
         Dim ACL As WebXml.ACL
 

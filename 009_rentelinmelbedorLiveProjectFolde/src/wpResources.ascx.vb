@@ -19,7 +19,7 @@ Partial Public Class wpResources
     ''' </summary>
     Dim DAYWIDTH As Integer = 120
     Dim strProjectNumber As String = GlobalFunctions.GetProjectSession
-    Dim oProject As Project = Nothing
+    Dim oProject As WebXml.Projects.Project = Nothing
     Dim oSettings As Settings.Settings
 
     ''' <summary>
@@ -36,7 +36,7 @@ Partial Public Class wpResources
     ''' Only the first ACL entry that matches the current user's address counts. A user with no
     ''' entry, or a Nothing project, gets False.
     ''' </summary>
-    Private Function CheckCurrentUserACLAcces(ByVal Project As Project) As Boolean
+    Private Function CheckCurrentUserACLAcces(ByVal Project As WebXml.Projects.Project) As Boolean
         Dim bHasAccess As Boolean = False
         If Project Is Nothing Then
             Return False
@@ -201,13 +201,13 @@ Partial Public Class wpResources
         If State = 1 Then
             ' For an opaque colour, Hex gives eight digits, and dropping the first two strips the
             ' alpha byte: FF336699 becomes 336699.
-            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) " & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.1.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
+            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) #" & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.1.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
         End If
         If State = 2 Then
-            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) " & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.2.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
+            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) #" & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.2.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
         End If
         If State = 3 Then
-            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) " & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.3.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
+            oRow.Style.Add("background", "url(" & GetAppPath() & "/Images/jobFadeBg.png) #" & Hex(Color.FromArgb(GetWebPropertyValueByName("JobState.3.Color", oSettings)).ToArgb).Substring(2) & " repeat-x 0 -10")
         End If
         oCell.Text = Caption
         oRow.Cells.Add(oCell)
@@ -269,7 +269,7 @@ Partial Public Class wpResources
     ''' The written frame document links its own stylesheet by relative path.
     ''' </summary>
     Private Function SetHTMLBody(ByVal Content As String) As String
-        Dim TextBuilder As New Text.StringBuilder
+        Dim TextBuilder As New System.Text.StringBuilder
         TextBuilder.Append("<html>")
         TextBuilder.Append("<head><link href=""App_Themes/Default/ps_live_project_folder_frame.css"" type=""text/css"" rel=""stylesheet"" /></head>")
         TextBuilder.Append("<body class=""root"">" & Content & "</body>")

@@ -48,13 +48,14 @@ Partial Class wpTasks
 
         Dim dr As DataRow
 
-        Dim oProject As Project = GetProjectFileObject(GetProjectSession)
+        Dim oProject As WebXml.Projects.Project = GetProjectFileObject(GetProjectSession)
         Dim oJob As WebXml.Projects.Jobs.Job
-        Dim oTask As WebXml.Logins.Task
+        Dim oTask As WebXml.Projects.Jobs.Task
         Dim oACL As WebXml.ACL
         Dim blnView As Boolean = False
 
         For Each oJob In oProject.Jobs
+            blnView = False
             For Each oACL In oJob.ACLsTasks
                 If oACL.IdAddress = GetCurrentUserIdAddress() Then
                     blnView = oACL.View
@@ -62,7 +63,7 @@ Partial Class wpTasks
                 End If
             Next
             If blnView = True Then
-                For Each oTask In GetLoginXmlObject.MyTasks
+                For Each oTask In oJob.Tasks
                     dr = dt.NewRow
                     dr.Item("Caption") = HttpUtility.HtmlEncode(oTask.Caption) & " " & GetNewGfxByNewEntry(oTask.LastUpdateDate)
                     dr.Item("Due") = oTask.ToDoDate

@@ -23,9 +23,9 @@ Public Class Settings
     End Function
 
     Function GetProviderName(ByVal strDll As String) As String
-        ' "rentelin.melbedor.sms." is 21 characters and the last four drop the extension, so
+        ' "rentelin.melbedor.sms." is 22 characters and the last four drop the extension, so
         ' "rentelin.melbedor.sms.Foo.dll" gives "Foo".
-        Dim strProvider As String = strDll.Substring(21)
+        Dim strProvider As String = strDll.Substring(22)
         Return strProvider.Substring(0, strProvider.Length - 4)
     End Function
 

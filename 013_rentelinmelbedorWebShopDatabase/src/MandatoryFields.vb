@@ -14,6 +14,18 @@ Public Class MandatoryFields
         CustomerPhone = 9
         CustomerEMail = 10
         AGBAccept = 11
+
+        ' Names the shop client (part 032) uses.
+        CustomerCode = CustomerNumber
+        Name1 = CustomerCompany
+        FirstName = CustomerFirstname
+        LastName = CustomerSurname
+        Street = CustomerStreet
+        Zip = CustomerPostcode
+        City = CustomerCity
+        Country = CustomerCountry
+        Phone = CustomerPhone
+        Mail = CustomerEMail
     End Enum
 
     ''' <summary>

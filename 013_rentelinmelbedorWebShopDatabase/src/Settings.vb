@@ -225,6 +225,168 @@
 
     ItemMatrixBackgroundHoverImageBorderColor
 
+    ' Names the shop client (part 032) uses: the settings above under its own names, then its
+    ' own settings and the groups it reports to the hosting page.
+    BackgroundColor_DescriptionImage_Gradient1 = ItemDescriptionImageBackgroundColor1
+    BackgroundColor_DescriptionImage_Gradient2 = ItemDescriptionImageBackgroundColor2
+    BackgroundColor_DescriptionImage_Gradient3 = ItemDescriptionImageBackgroundColor3
+    BackgroundColor_DescriptionTitle_Gradient1 = ItemDescriptionTitelBackgroundColor1
+    BackgroundColor_DescriptionTitle_Gradient2 = ItemDescriptionTitelBackgroundColor2
+    BackgroundColor_DescriptionTitle_Gradient3 = ItemDescriptionTitelBackgroundColor3
+    BackgroundColor_Description_Gradient1 = ItemDescriptionDescriptionBackgroundColor1
+    BackgroundColor_Description_Gradient2 = ItemDescriptionDescriptionBackgroundColor2
+    BackgroundColor_Description_Gradient3 = ItemDescriptionDescriptionBackgroundColor3
+    BorderColor_Description = ItemDescriptionDescriptionBordercolor
+    BorderColor_DescriptionImage = ItemDescriptionImageBordercolor
+    BorderColor_DescriptionTitle = ItemDescriptionTitelBordercolor
+    CategoryNavigationActiveBackgroundColor1 = NavigationCategorySelectedBackgroundColor1
+    CategoryNavigationActiveBackgroundColor2 = NavigationCategorySelectedBackgroundColor2
+    CategoryNavigationActiveBackgroundColor3 = NavigationCategorySelectedBackgroundColor3
+    CategoryNavigationActiveBorderColor = NavigationCategorySelectedBorderColor
+    CategoryNavigationActiveFontColor = NavigationCategorySelectedForeColor
+    CategoryNavigationBackgroundColor1 = NavigationCategoryBackgroundColor1
+    CategoryNavigationBackgroundColor1h = NavigationCategoryHoverBackgroundColor1
+    CategoryNavigationBackgroundColor2 = NavigationCategoryBackgroundColor2
+    CategoryNavigationBackgroundColor2h = NavigationCategoryHoverBackgroundColor2
+    CategoryNavigationBackgroundColor3 = NavigationCategoryBackgroundColor3
+    CategoryNavigationBackgroundColor3h = NavigationCategoryHoverBackgroundColor3
+    CategoryNavigationBorderColor = NavigationCategoryBorderColor
+    CategoryNavigationBorderColorHover = NavigationCategoryHoverBorderColor
+    CategoryNavigationFontColor = NavigationCategoryForeColor
+    CategoryNavigationFontColorh = NavigationCategoryHoverForeColor
+    CategoryNavigationFontStyle = NavigationCategoryFontstyle
+    CategoryNavigationMarginLeft = NavigationCategoryMargin
+    CategoryNavigationTextSize = NavigationCategoryFontsize
+    DescriptionFontColor = ItemDescriptionDescriptionForecolor
+    FontFamily = GlobalFontType
+    ItemNavigationActiveBackgroundColor1 = NavigationItemSelectedBackgroundColor1
+    ItemNavigationActiveBackgroundColor2 = NavigationItemSelectedBackgroundColor2
+    ItemNavigationActiveBackgroundColor3 = NavigationItemSelectedBackgroundColor3
+    ItemNavigationActiveBorderColor = NavigationItemSelectedBorderColor
+    ItemNavigationActiveFontColor = NavigationItemSelectedForeColor
+    ItemNavigationBackgroundColor1 = NavigationItemBackgroundColor1
+    ItemNavigationBackgroundColor1h = NavigationItemHoverBackgroundColor1
+    ItemNavigationBackgroundColor2 = NavigationItemBackgroundColor2
+    ItemNavigationBackgroundColor2h = NavigationItemHoverBackgroundColor2
+    ItemNavigationBackgroundColor3 = NavigationItemBackgroundColor3
+    ItemNavigationBackgroundColor3h = NavigationItemHoverBackgroundColor3
+    ItemNavigationBorderColor = NavigationItemBorderColor
+    ItemNavigationBorderColorHover = NavigationItemHoverBorderColor
+    ItemNavigationFontColor = NavigationItemForeColor
+    ItemNavigationFontColorh = NavigationItemHoverForeColor
+    ItemNavigationFontSize = NavigationItemFontsize
+    ItemNavigationFontStyle = NavigationItemFontstyle
+    ItemNavigationMarginLeft = NavigationItemMargin
+    ItemTitleFontColor = ItemDescriptionTitelForecolor
+    LayoutRootBGColor1 = BackgroundGeneralBackgroundColor1
+    LayoutRootBGColor2 = BackgroundGeneralBackgroundColor2
+    MatrixItemTemplateBackgroundColor1 = ItemMatrixBackgroundColor1
+    MatrixItemTemplateBackgroundColor1h = ItemMatrixBackgroundHoverColor1
+    MatrixItemTemplateBackgroundColor2 = ItemMatrixBackgroundColor2
+    MatrixItemTemplateBackgroundColor2h = ItemMatrixBackgroundHoverColor2
+    MatrixItemTemplateCornerRadius = ItemMatrixGeneralRoundCorners
+    MatrixItemTemplateFontColor = ItemMatrixBackgroundForeColor
+    MatrixItemTemplateFontColorh = ItemMatrixBackgroundHoverForeColor
+    MatrixItemTemplateFontSize = ItemMatrixGeneralFontsize
+    MatrixItemTemplateFontStyle = ItemMatrixGeneralFontstyle
+    SearchFontColor = SearchLabelForeColor
+    SearchFontFormat = SearchLabelFontstyle
+    SearchFontSize = SearchLabelFontsize
+    SearchInputFieldBackgroundColor = SearchSearchBoxBackgroundColor
+    SearchInputFieldFontColor = SearchSearchBoxForeColor
+    SubCategoryNavigationActiveBackgroundColor1 = NavigationSubCategorySelectedBackgroundColor1
+    SubCategoryNavigationActiveBackgroundColor2 = NavigationSubCategorySelectedBackgroundColor2
+    SubCategoryNavigationActiveBackgroundColor3 = NavigationSubCategorySelectedBackgroundColor3
+    SubCategoryNavigationActiveBorderColor = NavigationSubCategorySelectedBorderColor
+    SubCategoryNavigationActiveFontColor = NavigationSubCategorySelectedForeColor
+    SubCategoryNavigationBackgroundColor1 = NavigationSubCategoryBackgroundColor1
+    SubCategoryNavigationBackgroundColor1h = NavigationSubCategoryHoverBackgroundColor1
+    SubCategoryNavigationBackgroundColor2 = NavigationSubCategoryBackgroundColor2
+    SubCategoryNavigationBackgroundColor2h = NavigationSubCategoryHoverBackgroundColor2
+    SubCategoryNavigationBackgroundColor3 = NavigationSubCategoryBackgroundColor3
+    SubCategoryNavigationBackgroundColor3h = NavigationSubCategoryHoverBackgroundColor3
+    SubCategoryNavigationBorderColor = NavigationSubCategoryBorderColor
+    SubCategoryNavigationBorderColorHover = NavigationSubCategoryHoverBorderColor
+    SubCategoryNavigationFontColor = NavigationSubCategoryForeColor
+    SubCategoryNavigationFontColorh = NavigationSubCategoryHoverForeColor
+    SubCategoryNavigationFontStyle = NavigationSubCategoryFontstyle
+    SubCategoryNavigationMarginLeft = NavigationSubCategoryMargin
+    SubCategoryNavigationTextSize = NavigationSubCategoryFontsize
+    TopNavigationBGColor1 = TopNavigationBackgroundColor1
+    TopNavigationBGColor2 = TopNavigationBackgroundColor2
+    TopNavigationBGColor3 = TopNavigationBackgroundColor3
+
+    AnimationBGColor = 200
+    ArticleopenType1 = 201
+    ArticleopenType2 = 202
+    ArticleopenType3 = 203
+    CartAdded = 204
+    CartBackgroundBorderColor = 205
+    CartBackgroundBorderColor1 = 206
+    CartBackgroundBorderColor1h = 207
+    CartBackgroundBorderColor2 = 208
+    CartBackgroundBorderColor2h = 209
+    CartBackgroundBorderColorH = 210
+    CartBackgroundBorderColorHover = 211
+    CartBackgroundColor1 = 212
+    CartBackgroundColor1h = 213
+    CartBackgroundColor2 = 214
+    CartBackgroundColor2h = 215
+    CartBackgroundFontColor = 216
+    CartBackgroundFontColorH = 217
+    CartBackgroundRadiusX = 218
+    CartBackgroundStyle = 219
+    CartIcon = 220
+    CartRectangleBackgroundColor1 = 221
+    CartRectangleBackgroundColor2 = 222
+    CartRectangleBackgroundColor3 = 223
+    CartRectangleStyle = 224
+    Cartopen = 225
+    Category = 226
+    DataShee = 227
+    InformationHeader = 228
+    ItemDescription = 229
+    ItemDescriptionTitlePictureAndlongDescriptiveRadiusX = 230
+    ItemImageBig = 231
+    ItemNavigationBorderColorh = 232
+    ItemNavigationCategoryBorderWidth = 233
+    ItemNavigationCategoryRadiusX = 234
+    ItemNavigationSubCategoryRadiusX = 235
+    ItemTitel = 236
+    MatrixItemTemplateBorderColor = 237
+    MatrixItemTemplateBorderColorHover = 238
+    MatrixItemTemplateBorderColorh = 239
+    MatrixItemTemplateBorderWidth = 240
+    NaviagtionActiveBorderColor1 = 241
+    NaviagtionActiveRadiusX = 242
+    NavigationSlideBackgroundColor1 = 243
+    NavigationSlideBackgroundColor2 = 244
+    NavigationSlideBackgroundColor3 = 245
+    Navigation_Item = 246
+    Navigation_Searchbox = 247
+    Navigation_Shop = 248
+    Navigation_Show = 249
+    SalesForm = 250
+    SearchRobot = 251
+    ShopCategory = 252
+    Sub_Category = 253
+    TopNavigationAct1 = 254
+    TopNavigationAct2 = 255
+    TopNavigationAct3 = 256
+    TopNavigationMOAct1 = 257
+    TopNavigationMOAct2 = 258
+    TopNavigationMOAct3 = 259
+    TopNavigationSchriftfarbe = 260
+    TopNavigationSchriftfarbeH = 261
+    TopNavigationSchriftfarbeStandard = 262
+    carBackgoudlColorH = 263
+    carBackgoudlHeaderColor1 = 264
+    carBackgoudlTitleColor1 = 265
+    carBackgoudlTitleColor2 = 266
+    mailBGColor1 = 267
+    mailBGColor2 = 268
+    mailHBackgoudlColor = 269
+
 End Enum
 
 
@@ -235,6 +397,9 @@ Public Enum AddressFormat
     CentralEurope = 0
     UK = 1
     NorthAmerica = 2
+    ' Names the shop client (part 032) uses.
+    EU = CentralEurope
+    NA = NorthAmerica
 End Enum
 
 Public Enum ServerType
@@ -242,7 +407,11 @@ Public Enum ServerType
     ASPNET2 = 0
     PHP = 1
     PHP4 = 2
-    
+
+    ' Names the shop client (part 032) uses; both PHP kinds send the same form post.
+    ASPnet = ASPNET2
+    PHPOpenSource = PHP
+    PHPLicensed = PHP4
 End Enum
 
 ''' <summary>
@@ -294,4 +463,71 @@ Public Enum LanguageConstant
     Stock
     Service_FullService
     AGBAccept
+
+    ' Names the shop client (part 032) uses for the same texts.
+    ShoppingCart = ShoppingCard
+    Cart = ShoppingCard
+    Order = OrderOverview
+    AddToCart = AddItemtocart
+    BackToShop = Backtotheshop
+    TotalPrice = Total
+    VatIncluded = VATString
+    Datasheet = DownloadManual
+    ItemSingular = Item
+    ItemPlural = Items
+    Nav_NoPicture = NoPictureSmall
+    NoImageAvailable = NoPicture
+    OrderError = OrderFaildContactHoster
+    OrderIncomplete = OrderFaildCheckEntries
+    ThanksForOrderCaption = OrderSendStatusCaption
+    ThanksForOrder = OrderSendStatusText
+    BtnNext = ButtonNext
+    CTRL_NextStep = ButtonNext
+    Order_Next = ButtonNext
+    BtnBack = ButtonBack
+    CTRL_BackStep = ButtonBack
+    Order_Back = ButtonBack
+    ProjectDescription = ProjectName
+    Order_ProjectName = ProjectName
+    LblPeriod = Period
+    Order_Period = Period
+    Comment = OrderComment
+    LblComment = OrderComment
+    Order_Comment = OrderComment
+    LblService = Service
+    Order_Service = Service
+    LblServiceDelivery = Service_Delivery
+    Order_Service_Delivery = Service_Delivery
+    WORD_Delivery = Service_Delivery
+    LblServiceSetup = Service_Setup
+    Order_Service_Setup = Service_Setup
+    WORD_Setup = Service_Setup
+    Order_Service_FullService = Service_FullService
+    LblPickUpStock = Stock
+    Order_Stock = Stock
+    LblCompany = Company
+    Order_Customer_CompanyName = Company
+    LblFirstname = Firstname
+    Order_Customer_FirstName = Firstname
+    LblLastname = Lastname
+    Order_Customer_LastName = Lastname
+    LblStreet = Street
+    Order_Customer_Street = Street
+    LblAdressSecond = Address2
+    LblZipCode = ZipCode
+    Zip = ZipCode
+    Order_Customer_Zip = ZipCode
+    LblCity = City
+    Order_Customer_City = City
+    LblCountry = Country
+    Order_Customer_Country = Country
+    LblPhone = Phone
+    Order_Customer_Phone = Phone
+    LblMail = Email
+    Mail = Email
+    Order_Customer_Mail = Email
+    LblCustomercode = CustomerCode
+    Order_CustomerNumber = CustomerCode
+    SupportCustomerCode = CustomerCode
+    Order_AGBAccept = AGBAccept
 End Enum

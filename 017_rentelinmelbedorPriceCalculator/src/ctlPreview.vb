@@ -47,6 +47,7 @@ Public Class ctlPreview
   Private Sub EnableStates()
     ' Xor joins these flags like Or only as long as each flag is its own bit.
     poStepController.EnabledState = rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eEndIsAllowed Xor _
+                                    rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eNextIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.ePreviousIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eCancelIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eHelpIsAllowed

@@ -63,6 +63,7 @@ Public Class ctlPrice
   Private Sub EnableStates()
     ' Same flag set as the preview step; Xor acts as Or only while the flags are distinct bits.
     poStepController.EnabledState = rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eEndIsAllowed Xor _
+                                    rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eNextIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.ePreviousIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eCancelIsAllowed Xor _
                                     rentelin.Framework.Windows.Forms.Wizard.StepController.EnableState.eHelpIsAllowed

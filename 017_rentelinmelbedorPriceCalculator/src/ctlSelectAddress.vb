@@ -32,8 +32,10 @@ Public Class ctlSelectAddress
                 oPriceCalc.strWhereClause = " WHERE StockTypeCategory.IdStockTypeCategoryParent = " & Me.CtlcboStockTypeCategory2.intSelectedId
             End If
 
-        ElseIf Me.RadioGroupBox1.CheckedIndex() = 2 Then 'Subs for stock types that match a filter
-            oPriceCalc.strWhereClause = Me.CtlCustomSearch1.strActWhereClause
+        ElseIf Me.RadioGroupBox1.CheckedIndex() = 2 AndAlso Me.CtlCustomSearch1.strActWhereClause <> "" Then 'Subs for stock types that match a filter
+            oPriceCalc.strWhereClause = " WHERE " & Me.CtlCustomSearch1.strActWhereClause
+        Else
+            oPriceCalc.strWhereClause = ""
         End If
 
         Dim oPreview As New ctlPreview
@@ -80,6 +82,7 @@ Public Class ctlSelectAddress
         End Try
     End Sub
     Private Sub CtlCustomSearch1_NeedObject(ByVal strObjectType As String, ByVal strViewCaption As String, ByRef strReturnValue As String, ByRef intReturnId As Integer) Handles CtlCustomSearch1.NeedObject
+        If Not TypeOf Settings.Session.PrgSet.oMdiMain Is IejApp Then Exit Sub
         Select Case strObjectType
             Case "melbedor.objectmodel.stocktype"
                 Dim oSt As ObjectModel.StockType = Nothing

@@ -26,6 +26,7 @@ Public Class MessengerAPI1 : Implements Messenger
 
         ' An empty name skips the lookup, so no contact is held and GetOnlineState returns
         ' NoContact.
+        Me.strConact = strConact
         If strConact = "" Then Exit Sub
         Try
             ' Any failure of the lookup ends the constructor with no contact set.
@@ -33,11 +34,7 @@ Public Class MessengerAPI1 : Implements Messenger
         Catch ex As Exception
             Exit Sub
         End Try
-        If Not oWinMesActiveContact Is Nothing Then
-            'Set default state value
-            RaiseEvent StateChange(GetWinMesOnlineState(oWinMesActiveContact.Status))
-        Else
-        End If
+        ' No StateChange here: nobody can have subscribed yet, GetOnlineState gives the starting state.
     End Sub
 
     Private Function GetWinMesOnlineState(ByVal State As bfgmessenger.MISTATUS) As Messenger.ContactOnlineState
@@ -95,7 +92,11 @@ Public Class MessengerAPI1 : Implements Messenger
 
     End Function
     Public Function GetOnlineState(ByVal Contact As String) As Messenger.ContactOnlineState Implements Messenger.GetOnlineState
-
+        Try
+            Return GetWinMesOnlineState(CType(oWinMes.GetContact(Contact, ""), bfgmessenger.IMessengerContact).Status)
+        Catch ex As Exception
+            Return Messenger.ContactOnlineState.NoContact
+        End Try
     End Function
     Public Sub SendMessage() Implements Messenger.SendMessage
         If Not oWinMesActiveContact Is Nothing Then
@@ -105,7 +106,10 @@ Public Class MessengerAPI1 : Implements Messenger
 
     End Sub
     Public Sub SendMessage(ByVal Contact As String) Implements Messenger.SendMessage
-
+        Try
+            oWinMes.InstantMessage(oWinMes.GetContact(Contact, ""))
+        Catch ex As Exception
+        End Try
     End Sub
 
     Public Event StateChange(ByVal State As Messenger.ContactOnlineState) Implements Messenger.StateChange

@@ -49,6 +49,8 @@ Public Class VismaRecord
         idInvoice = datareader ("idInvoice")
         VatFactorValue = vatFactor
 
+        InvoiceType = datareader ("IdInvoiceType")
+
         ' preise in tabelle immer negativ! außer storno!!!
         If Me.InvoiceType = InvoiceType.Cancel Then
             Price = CDec (datareader ("Price")) * - 1

@@ -281,8 +281,8 @@ Public Class Exporter
 
 	''' <summary>
 	''' Assigning Nothing to the structure resets both options to 0. If the stored config is empty,
-	''' the company number stays 0 and is written as 000. Only the first Config node is read, so the
-	''' entry order in GetConfigXML matters. A non-numeric value makes CInt throw.
+	''' the company number and tax key stay 0 and are written as 000. The Config nodes are read by
+	''' position, so the entry order in GetConfigXML matters. A non-numeric value makes CInt throw.
 	''' </summary>
 	Private Sub GetXmlValues()
 		VarialSettings.oXMLOpt = Nothing
@@ -295,6 +295,11 @@ Public Class Exporter
 		If oXmlNode.ChildNodes(0) Is Nothing = False Then
 			If oXmlNode.ChildNodes(0).SelectSingleNode("Value").InnerText.Length > 0 Then
 				VarialSettings.oXMLOpt.intFirmennummer = CInt(oXmlNode.ChildNodes(0).SelectSingleNode("Value").InnerText)
+			End If
+		End If
+		If oXmlNode.ChildNodes(1) Is Nothing = False Then
+			If oXmlNode.ChildNodes(1).SelectSingleNode("Value").InnerText.Length > 0 Then
+				VarialSettings.oXMLOpt.intSteuerschlussel = CInt(oXmlNode.ChildNodes(1).SelectSingleNode("Value").InnerText)
 			End If
 		End If
 	End Sub

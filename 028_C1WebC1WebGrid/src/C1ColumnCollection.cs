@@ -176,9 +176,9 @@ namespace C1.Web.C1WebGrid
 
 		#endregion
 
-		IGridComponent IGridComponent.Parent()
+		IGridComponent IGridComponent.Parent
 		{
-			return Owner;
+			get { return Owner; }
 		}
 
 		internal C1ColumnCollection CloneCollection()

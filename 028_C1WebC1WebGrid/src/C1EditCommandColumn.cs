@@ -168,7 +168,7 @@ namespace C1.Web.C1WebGrid
       string beforeScript = "c1g_beforeCbEdit";
       if (GridOwner.CallbackEditing)
       {
-        if (ButtonType == ColumnButtonTypeEnum.LinkButton)
+        if (ButtonType == ButtonColumnType.LinkButton)
         {
           GridHyperLink btn = new GridHyperLink(GridOwner);
           result = btn;
@@ -187,7 +187,7 @@ namespace C1.Web.C1WebGrid
       }
       else
       {
-        if (ButtonType == ColumnButtonTypeEnum.LinkButton)
+        if (ButtonType == ButtonColumnType.LinkButton)
         {
           LinkButton btn;
 

@@ -127,8 +127,8 @@ namespace C1.Web.C1WebGrid
 			{
 				C1BaseColumn col = grid.columnList[i];
 
-				// Stops at the first column that is not visible; later columns get no col element.
-				if (col.ColumnState != C1.Web.C1WebGrid.ColumnState.Visible)
+				// Stops at the first generated column; later columns get no col element.
+				if (col.ColumnState != GridOptionSet.First)
 				{
 					break;
 				}

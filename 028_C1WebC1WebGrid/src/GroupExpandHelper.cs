@@ -45,7 +45,7 @@ namespace C1.Web.C1WebGrid
                 // and not updated on later calls.
                 if (groupInfo.Owner != null && groupInfo.Owner.Owner != null)
                 {
-                    List<C1BaseColumn> cols = groupInfo.Owner.GridOwner.Columns;
+                    List<C1BaseColumn> cols = groupInfo.Owner.GridOwner.columnList;
                     for (int i = 0; i < cols.Count; i++)
                     {
                         C1Column aggCol = cols[i] as C1Column;

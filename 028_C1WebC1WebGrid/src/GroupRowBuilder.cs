@@ -642,7 +642,7 @@ namespace C1.Web.C1WebGrid
 
                 if (grid.Enabled)
                 {
-                    bool callbackExpanding = ((C1.Web.C1CallbackHelper.ICallbackValue)grid).Enabled() && grid.CallbackExpanding;
+                    bool callbackExpanding = ((C1.Web.C1CallbackHelper.ICallbackValue)grid).Enabled && grid.CallbackExpanding;
                     if (callbackExpanding && (! expanded))
                     {
                         string s = @"""Grp|{0}|{1}|{2}|{3}""";
@@ -836,7 +836,7 @@ namespace C1.Web.C1WebGrid
         {
             string result = string.Empty;
 
-            if (valuesObj.HasNumericValues())
+            if (valuesObj.HasNumericValues)
             {
                 double sum = valuesObj.GetValue(AggregateEnum.Sum);
                 double colSum;

@@ -18,7 +18,7 @@ namespace C1.Web.C1WebGrid
         {
             _c1Owner = owner;
             _mItemCollection = items;
-            _cols = _c1Owner.Columns;
+            _cols = _c1Owner.columnList;
         }
 
         //optimizes the rowSpans of the C1WebGrid

@@ -150,13 +150,4 @@ Partial Public Class Page
         Me.cmdBackToShop = CType(Me.FindName("cmdBackToShop"), System.Windows.Controls.Button)
     End Sub
 
-    ''' <summary>
-    ''' Normal is 0, which is the value a field of this type holds before anything is assigned to
-    ''' it.
-    ''' </summary>
-    Public Enum ItemDescriptionDesignSelect
-        Normal = 0
-        BigImage = 1
-    End Enum
-
 End Class

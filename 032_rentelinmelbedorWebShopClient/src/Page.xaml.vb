@@ -12,15 +12,6 @@ Imports rentelin.melbedor.WebShop.Database
 Partial Public Class Page
     Inherits UserControl
 
-    Friend WithEvents ShopText As System.Windows.Controls.TextBlock
-
-    Private oTopNavigation As NavigationTemplate
-
-    ''' <summary>
-    ''' Shared by all Page instances and must be loaded before InitShopColors runs.
-    ''' </summary>
-    Private Shared oDisplayFormats As DisplayFormats
-
 #Region " Define colors "
 
     Private Sub InitShopColors()

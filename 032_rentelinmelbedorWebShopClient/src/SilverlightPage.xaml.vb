@@ -309,6 +309,14 @@ Partial Public Class Page
         AddHandler oNavigationHideDispatcher.Tick, AddressOf oNavigationHideDispatcher_Tick
     End Sub
 
+    Private Sub oNavigationDispatcher_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        NavigationAnimationShow()
+    End Sub
+
+    Private Sub oNavigationHideDispatcher_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        NavigationAnimationHide()
+    End Sub
+
     'Show Navigation
     Private Sub NavigationAnimationShow()
         'Show
@@ -374,6 +382,10 @@ Partial Public Class Page
         oNavigationBuildDispatcher.Interval = TimeSpan.FromSeconds(intSearchboxTimeSpanSec)
         AddHandler oNavigationBuildDispatcher.Tick, AddressOf oNavigationBuildDispatcher_Tick
         oNavigationBuildDispatcher.Stop()
+    End Sub
+
+    Private Sub oNavigationBuildDispatcher_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        BuildNavigation()
     End Sub
 
     ''' <summary>

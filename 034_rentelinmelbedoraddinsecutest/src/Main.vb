@@ -4,7 +4,7 @@ Imports System.IO.Ports
 Module Main
     Public Sub MegaSleepEvent(Optional ByRef dblTime As Double = 0.6)
     End Sub
-    Public Sub ReplaceChar(ByVal strString As String)
+    Public Sub ReplaceChar(ByRef strString As String)
         strString = Replace(strString, Chr(234), " Ohm")
     End Sub
 

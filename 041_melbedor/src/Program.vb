@@ -8,6 +8,11 @@ Module Program
         Dim command As String = If(args.Length > 0, args(0).ToLowerInvariant(), "")
         Dim rest() As String = args.Skip(1).ToArray()
         Select Case command
+            Case "sms" : Return SmsCommand.Run(rest)
+            Case "messenger" : Return MessengerCommand.Run(rest)
+            Case "script" : Return ScriptCommand.Run(rest)
+            Case "export" : Return ExportCommand.Run(rest)
+            Case "tasks" : Return TasksCommand.Run(rest)
             Case Else
                 Console.WriteLine("usage: melbedor <command> [arguments]")
                 Return 1

@@ -25,6 +25,18 @@ namespace ComShim
             return itf == null ? IntPtr.Zero : Marshal.GetComInterfaceForObject(instance, itf);
         }
 
+        [DllImport("ole32.dll")]
+        static extern IntPtr ComShimWrap(IntPtr inner);
+
+        /// <summary>
+        /// What a stand-in returns for an interface-typed result: its object as the caller would get it
+        /// from a COM server (a COM object behind a proxy), not as the managed object itself.
+        /// </summary>
+        public static object Wrap(object instance, Type itf)
+        {
+            return Marshal.GetObjectForIUnknown(ComShimWrap(Marshal.GetComInterfaceForObject(instance, itf)));
+        }
+
         static Type FindClass(Guid clsid)
         {
             Type found = FindIn(AppDomain.CurrentDomain.GetAssemblies(), clsid);

@@ -343,7 +343,7 @@ Module GlobalFunctions
 
     Public Function GetNewGfxByNewEntry(ByVal FileDate As Date) As String
         If Not IsChangedAfterLastLogin(FileDate) Then Return ""
-        Dim strHtml As String = "<img src=""" & GetAppPath() & "/images/new.jpg"" />"
+        Dim strHtml As String = "<img src=""" & GetAppPath() & "/Images/new.jpg"" />"
         Return strHtml
     End Function
 #End Region

@@ -24,13 +24,13 @@ Public Class psHttpModule
         Dim Part As String()
 
         ' get the virtual folder this web site is using.
-        appName = app.Request.ApplicationPath.ToLower.Trim("/"c)
+        appName = app.Request.ApplicationPath.Trim("/"c)
 
         ' build the path like this Url.aspx?options
-        requestPath = app.Context.Request.Path.ToLower.Trim("/"c)
+        requestPath = app.Context.Request.Path.Trim("/"c)
 
         'Remove App Part
-        If requestPath.StartsWith(appName) Then
+        If requestPath.ToLower.StartsWith(appName.ToLower) Then
             requestPath = requestPath.Substring(appName.Length)
             requestPath = requestPath.Trim("/"c)
         End If
@@ -50,26 +50,26 @@ Public Class psHttpModule
             app.Response.Redirect(appName & "/" & IIf(requestPath.Length > 0, requestPath & "/", ""))
         End If
 
-        If requestPath.Contains("app_themes/") Then
-            app.Context.RewritePath(appName & "/" & requestPath.Substring(requestPath.IndexOf("app_themes/")))
+        If requestPath.ToLower.Contains("app_themes/") Then
+            app.Context.RewritePath(appName & "/" & requestPath.Substring(requestPath.ToLower.IndexOf("app_themes/")))
             Exit Sub
         End If
 
 
-        If (requestPath.Contains("project/")) Then
-            If requestPath.Contains("project.aspx") Then
+        If (requestPath.ToLower.Contains("project/")) Then
+            If requestPath.ToLower.Contains("project.aspx") Then
                 app.Response.Redirect(appName & "/" & "Project.aspx")
                 Exit Sub
             End If
-            If requestPath.Contains("myoverview.aspx") Then
+            If requestPath.ToLower.Contains("myoverview.aspx") Then
                 app.Response.Redirect(appName & "/" & "MyOverview.aspx")
                 Exit Sub
             End If
-            If requestPath.Contains("default.aspx") Then
+            If requestPath.ToLower.Contains("default.aspx") Then
                 app.Response.Redirect(appName & "/" & "Default.aspx")
                 Exit Sub
             End If
-            projectNumber = requestPath.Substring(requestPath.IndexOf("project/") + 8)
+            projectNumber = requestPath.Substring(requestPath.ToLower.IndexOf("project/") + 8)
             file = ""
             If projectNumber.Contains("/") Then
                 Part = projectNumber.Split("/"c)

@@ -55,7 +55,7 @@ namespace C1.Web.C1WebGrid.Design
 		private UpdateBindingCollection retrievedBindings;
 
 		// container that the command template is instantiated in
-		private System.Web.UI.Control cmdCell = new TableCell(); // templates for TableRow and DataGridItem must be in a TableCell
+		private System.Web.UI.Control cmdCell = new System.Web.UI.WebControls.TableCell(); // templates for TableRow and DataGridItem must be in a TableCell
 
 		// reentrancy counter for event handlers
 		private int eventLockCount;

@@ -54,7 +54,7 @@ namespace C1.Web.C1WebGrid.Design
 
             // Changes are reported only when the bindings dialog confirms and the builder dialog
             // is not closed by this call.
-            if (BindingsEditorForm.ShowUpdateBindings(typeof(GridUpdateBindingCollection), column.UpdateBindings, names, column.EditItemTemplate) && !designer.CloseBuilderDialog())
+            if (BindingsEditorForm.EditBindings(typeof(GridUpdateBindingCollection), column.UpdateBindings, names, column.EditItemTemplate) && !designer.CloseBuilderDialog())
             {
                 context.OnComponentChanged();
             }

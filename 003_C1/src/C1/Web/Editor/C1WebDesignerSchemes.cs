@@ -16,14 +16,14 @@ namespace C1.Web.Editor
 		private DialogTheme theme;
 
 		internal ThemeAutoFormat(DialogTheme theme)
-			: base(theme.GetName())
+			: base(theme.Name)
 		{
 			this.theme = theme;
 		}
 
 		public override void Apply(Control control)
 		{
-			theme.ApplyTheme(control);
+			theme.Apply(control);
 		}
 	}
 
@@ -61,14 +61,14 @@ namespace C1.Web.Editor
 			this.ApplyCaptionImages();
 		}
 
-		public override Control InitializeControl(Control control)
+		public override Control CreateControl(Control control)
 		{
 			// A failure in base initialisation is ignored, and the original control is used.
 			// FillParent is still set on it.
 			C1WebDialog dialog = (C1WebDialog)control;
 			try
 			{
-				dialog = (C1WebDialog)base.InitializeControl(control);
+				dialog = (C1WebDialog)base.CreateControl(control);
 			}
 			catch
 			{
@@ -77,14 +77,14 @@ namespace C1.Web.Editor
 			return dialog;
 		}
 
-		public override void ApplyTheme(Control control)
+		public override void Apply(Control control)
 		{
 			C1WebDialog dialog = (C1WebDialog)control;
 			// Styles are reset first so that no value from a previously applied theme survives the
 			// copy.
 			dialog.ResetStyles();
 			dialog.GetTheme().CopyFrom(this.GetDialogTheme());
-			dialog.ApplyStyle(this.GetStyle());
+			dialog.ApplyStyle(this.Style);
 		}
 
 		/// <summary>

@@ -786,11 +786,11 @@ namespace C1.Web.Editor
 		#endregion
 
 		#region IClientObjectProvider Members
-		object IClientObjectProvider.Value
+		object IClientObjectProvider.Value()
         {
-            // Each read builds a new wrapper. The URLs are resolved when its properties are read,
+            // Each call builds a new wrapper. The URLs are resolved when its properties are read,
             // not here.
-            get { return new _DialogBorder(this, _owner); }
+            return new _DialogBorder(this, _owner);
         }
 		#endregion
 

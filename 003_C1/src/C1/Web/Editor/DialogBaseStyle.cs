@@ -83,7 +83,7 @@ namespace C1.Web.Editor
 
 		#region IClientObjectProvider Members
 
-		object IClientObjectProvider.ClientObj()
+		object IClientObjectProvider.Value()
 		{
 			return this.ClientObj;
 		}
@@ -472,7 +472,7 @@ namespace C1.Web.Editor
 
 		#region IClientObjectProvider Members
 
-		object IClientObjectProvider.ClientObj()
+		object IClientObjectProvider.Value()
 		{
 			return this.ClientObj;
 		}

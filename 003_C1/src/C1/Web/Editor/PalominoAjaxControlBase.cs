@@ -140,6 +140,16 @@ namespace C1.Web.Editor
         internal bool isDesignTime = (HttpContext.Current == null) ? true : false;
 
         /// <summary>
+        /// Makes the run-time licence check for the control's type with this request: an
+        /// unlicensed copy runs in evaluation, and an unlicensed request from localhost is blocked.
+        /// </summary>
+        protected override void OnInit(EventArgs e)
+        {
+            base.OnInit(e);
+            LicenseValidator.GetLicense(GetType(), this);
+        }
+
+        /// <summary>
         /// Raise the PreRender event.
         /// </summary>
         /// <param name="e"></param>

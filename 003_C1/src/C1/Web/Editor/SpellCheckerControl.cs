@@ -15,14 +15,14 @@ using System.Reflection;
 
 namespace C1.Web.Editor
 {
-	#region SpellCheckerControl internal class
+	#region SpellCheckerControl class
 
 
 	///<summary>
 	///Control that checks text and suggests spelling suggestions.
 	///</summary>
 	[ToolboxData("<{0}:C1WebSpellChecker runat=\"server\" Width=\"515px\" Height=\"280px\"></{0}:C1WebSpellChecker>")]
-	internal class SpellCheckerControl : PalominoAjaxControlBase, IC1UrlResolutionService
+	public class SpellCheckerControl : PalominoAjaxControlBase, IC1UrlResolutionService
 	{
 		#region 'Constants'
 

@@ -84,14 +84,14 @@ namespace C1.Web.Editor
 					{
 						state = DictionaryState.FileNotFound;
 					}
-					else if (!DictionaryFile.ReadHeader(fileName))
+					else if (!DictionaryFile.IsZipFile(fileName))
 					{
 						state = DictionaryState.InvalidFileFormat;
 					}
 					else
 					{
 						DictionaryFile reader = new DictionaryFile(fileName, false);
-						reader.UpdatePassword(password);
+						reader.Password = password;
 						state = FillFromStream(dict, reader);
 					}
 				}
@@ -104,7 +104,7 @@ namespace C1.Web.Editor
 
 		private DictionaryState FillFromStream(SpellDictionary dict, DictionaryFile reader)
 		{
-			foreach (ZipEntry item in reader.GetEntries())
+			foreach (ZipEntry item in reader.Entries)
 			{
 				if (!item.Validate())
 				{

@@ -362,8 +362,8 @@ internal interface IChecksumCalculator {
 internal interface IStringTransformer {
     string Transform(string value);
 }
-internal interface IValueSource {
-    object Value { get; }
+internal interface IClientObjectProvider {
+    object Value();
 }
 internal interface ICommandHandler {
     void Execute(PropertyBuilderDialog dialog);
@@ -371,8 +371,6 @@ internal interface ICommandHandler {
 }
 
 namespace C1.Web.Editor {
-    public delegate void AutoReplaceEventHandler(object sender, AutoReplaceEventArgs e);
-    public delegate void BadWordEventHandler(object sender, BadWordEventArgs e);
     public enum C1WebDialogPosition {
         Default = 0,
         CenterPage = 1,

@@ -102,7 +102,7 @@ namespace C1.Web.Editor.Design
 		/// <summary>
 		/// Lets the grid edit ToolBarsSet as a set of flags instead of a single value.
 		/// </summary>
-		[Editor(typeof(FlagsEnumEditor), typeof(UITypeEditor))]
+		[Editor(typeof(CheckedListBoxEditor), typeof(UITypeEditor))]
 		public ToolBarsSet ToolBarsSet
 		{
 			get

@@ -1,0 +1,1 @@
+<%@ Application Language="C#" Inherits="rentelin.melbedor.LiveProjectFolder.Web.Portal.Global_asax" %>

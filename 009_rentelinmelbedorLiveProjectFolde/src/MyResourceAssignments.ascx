@@ -1,0 +1,2 @@
+<%@ Control Language="C#" AutoEventWireup="false" Inherits="rentelin.melbedor.LiveProjectFolder.Web.Portal.MyResourceAssignments" %>
+<asp:GridView ID="GridView1" runat="server" AutoGenerateColumns="False" AllowPaging="True" Width="100%" />

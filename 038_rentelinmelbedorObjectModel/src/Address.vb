@@ -1,0 +1,5 @@
+''' <summary>
+''' An address of the main application's object model.
+''' </summary>
+Public Class Address
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' A job of the main application's object model.
+''' </summary>
+Public Class Job
+End Class

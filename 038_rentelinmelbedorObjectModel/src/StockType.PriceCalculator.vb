@@ -1,0 +1,4 @@
+Partial Public Class StockType
+    Public IdStockType As Integer
+    Public Caption As String
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' A stock type (article) of the main application's object model.
+''' </summary>
+Public Class StockType
+End Class
