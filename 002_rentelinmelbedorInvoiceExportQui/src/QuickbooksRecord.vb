@@ -152,29 +152,32 @@ Public Class QuickbooksRecord
             End If
         End If
 
-        Projectnumber = datareader("Projectnumber").ToString
+        ' Only the invoice rows carry the project and sales job columns (used in the memo).
+        If type = RecordType.invoice Then
+            Projectnumber = datareader("Projectnumber").ToString
 
-        If datareader("ProjectStart") Is DBNull.Value Then
-            ProjectStart = ""
-        Else
-            ' Short date pattern "d" of the current culture. These strings end up verbatim in
-            ' the invoice memo.
-            ProjectStart = CDate(datareader("ProjectStart")).ToString("d")
+            If datareader("ProjectStart") Is DBNull.Value Then
+                ProjectStart = ""
+            Else
+                ' Short date pattern "d" of the current culture. These strings end up verbatim in
+                ' the invoice memo.
+                ProjectStart = CDate(datareader("ProjectStart")).ToString("d")
+            End If
+
+            If datareader("ProjectEnd") Is DBNull.Value Then
+                ProjectEnd = ""
+            Else
+                ProjectEnd = CDate(datareader("ProjectEnd")).ToString("d")
+            End If
+
+            If datareader("SalesJobDate") Is DBNull.Value Then
+                SalesJobDate = ""
+            Else
+                SalesJobDate = CDate(datareader("SalesJobDate")).ToString("d")
+            End If
+
+            SalesJobNumber = datareader("SalesJobNumber").ToString
         End If
-
-        If datareader("ProjectEnd") Is DBNull.Value Then
-            ProjectEnd = ""
-        Else
-            ProjectEnd = CDate(datareader("ProjectEnd")).ToString("d")
-        End If
-
-        If datareader("SalesJobDate") Is DBNull.Value Then
-            SalesJobDate = ""
-        Else
-            SalesJobDate = CDate(datareader("SalesJobDate")).ToString("d")
-        End If
-
-        SalesJobNumber = datareader("SalesJobNumber").ToString
 
         ' Address, line-count and quantity fields are filled only for invoices and stay
         ' Nothing or 0 for other types.

@@ -460,7 +460,7 @@ Public Class Exporter
     ''' <summary>
     ''' Dropping the reference makes the next Validate log in again.
     ''' </summary>
-    Private Sub Application_OnShutdown()
+    Private Sub Application_OnShutdown() Handles Application.OnShutdown
         Application = Nothing
     End Sub
 

@@ -4,7 +4,7 @@ namespace VellaVan
     [System.Runtime.InteropServices.Guid("F447DE8D-FAC7-4C55-AD99-D6EF72CA5C71")]
     [System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComSourceInterfaces("VellaVan._IApplicationEvents\0\0")]
-    public class ApplicationClass : IApplication, Application, _IApplicationEvents_Event
+    public partial class ApplicationClass : IApplication, Application, _IApplicationEvents_Event
     {
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispId(16)]

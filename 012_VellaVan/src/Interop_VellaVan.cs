@@ -403,7 +403,9 @@ namespace VellaVan
     {
         peachwIEFileTypeCSV = 0,
         peachwIEFileTypeNumTypes = 2,
-        peachwIEFileTypeXML = 1
+        peachwIEFileTypeXML = 1,
+        peachwImpExpFileTypeDelimited = peachwIEFileTypeCSV,
+        peachwImpExpFileTypeXML = peachwIEFileTypeXML
     }
 
     public enum PeachwIEFilterOperation
@@ -455,7 +457,13 @@ namespace VellaVan
         peachwIEObjVendorDefaults = 30,
         peachwIEObjVendorInsuranceList = 36,
         peachwIEObjVendorList = 0,
-        peachwIEObjWorkTicket = 34
+        peachwIEObjWorkTicket = 34,
+        peachwIEObj_Customer = peachwIEObjCustomerList,
+        peachwIEObj_SalesInvoice = peachwIEObjSalesJournal,
+        peachwIEObj_PaymentReceipt = peachwIEObjCashReceiptsJournal,
+        peachwIEObj_ChartOfAccounts = peachwIEObjChartOfAccounts,
+        peachwIEObj_Employee = peachwIEObjEmployeeList,
+        peachwIEObj_SalesTax = peachwIEObjSalesTaxCodes
     }
 
     public enum PeachwIEObjAccountingPeriodsField

@@ -89,7 +89,7 @@ namespace Tapi2Lib
 
 				//assign value to the bSelect
 				// no memory issues - quit !!
-				if (lResult == CTapi.LineErrReturn.LINEERR_OK || 
+				if (lResult != CTapi.LineErrReturn.LINEERR_OK || 
 					(resizedStructSize <= scratch  && lResult != CTapi.LineErrReturn.LINEERR_STRUCTURETOOSMALL))
 				{
 					bSelectNext								= false;

@@ -2,8 +2,8 @@ Imports System.IO
 Imports rentelin.Framework.Data
 
 ''' <summary>
-''' Writes one tab-separated TextRecord line per invoice and VAT account, then one per payment,
-''' to a text file named by the time of the export.
+''' Writes one tab-separated TextRecord line per invoice and VAT account (and, with VAT on invoice
+''' items, item tax factor), then one per payment, to a text file named by the time of the export.
 ''' </summary>
 Public Class Exporter
     Inherits ExporterBase
@@ -41,7 +41,7 @@ Public Class Exporter
         If Not Directory.Exists(Path) Then Throw New Exception("Output path does not exist.")
 
         Dim stringBuilder As New System.Text.StringBuilder
-        AppendRecords(stringBuilder, DataService.ExecuteReader("TextExportInvoices", CommaSeparatedString(IdInvoices), UseCustomNumber), RecordType.Invoice)
+        AppendRecords(stringBuilder, DataService.ExecuteReader("TextExportInvoices", CommaSeparatedString(IdInvoices), UseCustomNumber, Settings.Session.PrgSet.blnVatOnInvoiceItem), RecordType.Invoice)
         AppendRecords(stringBuilder, DataService.ExecuteReader("TextExportPayments", CommaSeparatedString(IdInvoicePayments), UseCustomNumber), RecordType.InvoicePayment)
 
         _Result = New FileInfo(Path & "\" & Now.Year & "_" & Now.Month & "_" & Now.Day & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second & ".txt")

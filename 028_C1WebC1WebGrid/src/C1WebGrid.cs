@@ -175,6 +175,7 @@ namespace C1.Web.C1WebGrid
 		protected override Style CreateControlStyle()
 		{
 			TableStyle style = new TableStyle(ViewState);
+			style.GridLines = GridLines.Both;
 			style.CellSpacing = 0;
 			return style;
 		}
@@ -243,7 +244,7 @@ namespace C1.Web.C1WebGrid
 		[DefaultValue(GridLines.Both)]
 		public GridLines GridLines
 		{
-			get { return ControlStyleCreated || ViewState["GridLines"] != null ? ((TableStyle)ControlStyle).GridLines : GridLines.Both; }
+			get { return ((TableStyle)ControlStyle).GridLines; }
 			set { ((TableStyle)ControlStyle).GridLines = value; }
 		}
 
@@ -743,10 +744,7 @@ namespace C1.Web.C1WebGrid
 			table.EnableViewState = false;
 			Controls.Add(table);
 			table.CopyBaseAttributes(this);
-			if (ControlStyleCreated)
-				table.ApplyStyle(ControlStyle);
-			else
-				table.GridLines = GridLines.Both;
+			table.ApplyStyle(ControlStyle);
 
 			if (AllowGrouping)
 				AddGroupArea();
@@ -844,20 +842,20 @@ namespace C1.Web.C1WebGrid
 				header.MergeStyle(HeaderStyle);
 				for (int c = 0; c < columnList.Count; c++)
 				{
-					C1BaseColumn column = (c < cells.GetLength(1) && level < cells.GetLength(0)) ? cells[level, c].Column : (level == 0 ? columnList[c] : null);
+					// Generated columns (after the declared ones) span all levels.
+					bool generated = c >= cells.GetLength(1) || level >= cells.GetLength(0);
+					C1BaseColumn column = generated ? (level == 0 ? columnList[c] : null) : cells[level, c].Column;
 					if (column == null)
 						continue;
 					HeaderCell cell = new HeaderCell(column);
 					column.InitializeCell(cell, c, C1ListItemType.Header);
 					cell.MergeStyle(column.HeaderStyle);
 					cell.MergeStyle(column.ResolveBandStyle(C1BaseColumn.StyleKindHeader));
-					if (c < cells.GetLength(1))
-					{
-						if (cells[level, c].ColSpan > 1)
-							cell.RowSpan = cells[level, c].ColSpan;
-						if (cells[level, c].RowSpan > 1)
-							cell.ColumnSpan = cells[level, c].RowSpan;
-					}
+					int rows = generated ? levels : cells[level, c].ColSpan;
+					if (rows > 1)
+						cell.RowSpan = rows;
+					if (!generated && cells[level, c].RowSpan > 1)
+						cell.ColumnSpan = cells[level, c].RowSpan;
 					cell.Visible = column.ParentalVisibility;
 					header.Cells.Add(cell);
 				}
@@ -1525,8 +1523,7 @@ namespace C1.Web.C1WebGrid
 			{
 				foreach (C1BaseColumn column in (C1ColumnCollection)value)
 				{
-					LayoutAttribute layout = (LayoutAttribute)TypeDescriptor.GetAttributes(column)[typeof(LayoutAttribute)];
-					if (layout != null && layout.LayoutType == LayoutTypeFlags.None)
+					if (!InLayout(column))
 						continue;
 					XmlElement item = parent.OwnerDocument.CreateElement("Column");
 					item.SetAttribute("Type", column.GetType().FullName);
@@ -1549,6 +1546,12 @@ namespace C1.Web.C1WebGrid
 			return element;
 		}
 
+		private static bool InLayout(C1BaseColumn column)
+		{
+			LayoutAttribute layout = (LayoutAttribute)TypeDescriptor.GetAttributes(column)[typeof(LayoutAttribute)];
+			return layout == null || layout.LayoutType != LayoutTypeFlags.None;
+		}
+
 		private static void WriteObject(XmlElement element, object value)
 		{
 			foreach (PropertyDescriptor property in TypeDescriptor.GetProperties(value))
@@ -1560,7 +1563,12 @@ namespace C1.Web.C1WebGrid
 			object value = property.GetValue(owner);
 			if (value is C1ColumnCollection)
 			{
+				// Columns kept out of layouts (template columns) stay where they are.
 				C1ColumnCollection columns = (C1ColumnCollection)value;
+				SortedList<int, C1BaseColumn> kept = new SortedList<int, C1BaseColumn>();
+				for (int i = 0; i < columns.Count; i++)
+					if (!InLayout(columns[i]))
+						kept.Add(i, columns[i]);
 				columns.Clear();
 				foreach (XmlElement item in element.ChildNodes)
 				{
@@ -1568,6 +1576,8 @@ namespace C1.Web.C1WebGrid
 					columns.Add(column);
 					ReadObject(item, column);
 				}
+				foreach (KeyValuePair<int, C1BaseColumn> column in kept)
+					columns.Insert(Math.Min(column.Key, columns.Count), column.Value);
 			}
 			else if (property.SerializationVisibility == DesignerSerializationVisibility.Content)
 			{

@@ -5,9 +5,9 @@ Imports Microsoft.Windows.Tapi3.Interop
 Public Class MyTapi
 
 #Region "local declarations"
-    Private oTapi As TAPI
+    Private oTapi As Microsoft.Windows.Tapi3.Interop.TAPI
 
-    Private WithEvents gobjTapiWithEvents As TAPI
+    Private WithEvents gobjTapiWithEvents As Microsoft.Windows.Tapi3.Interop.TAPI
     Private oAddress As ITAddress
 
 #End Region
@@ -24,7 +24,7 @@ Public Class MyTapi
 
 #Region "public functions"
     Public Sub New(ByVal strProvider As String)
-        oTapi = New TAPI
+        oTapi = New Microsoft.Windows.Tapi3.Interop.TAPI
         oTapi.Initialize()
         oAddress = GetAddress(strProvider)
         ' With no matching line nothing is registered, and CallNumber then throws.

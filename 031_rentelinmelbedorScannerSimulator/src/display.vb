@@ -109,7 +109,7 @@ Public Class display
     Public Sub PlayScanSound(ByVal strFilename As String)
         Dim snd As New Sound
         Dim strPath As String
-        strPath = "C:\srcWork\Products\Melbedor 2.0\srcejScannerSim\ejScanner\Sounds"
+        strPath = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Configuration.ConfigurationManager.AppSettings("SoundPath") & "")
         snd.PlaySoundFile(strPath & "\" & strFilename)
     End Sub
     Private Sub tmrTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrTime.Tick

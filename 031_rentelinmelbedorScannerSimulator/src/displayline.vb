@@ -44,7 +44,7 @@ Public Class displayline
                 SetPos(strCommand)
                 If strCommand.Length >= 5 Then
                     If lngPos > 9 Then
-                        PrintText(strCommand.Substring(4), False)
+                        PrintText(Mid(strCommand, 7), False)
                     Else
                         PrintText(strCommand.Substring(5), False)
                     End If

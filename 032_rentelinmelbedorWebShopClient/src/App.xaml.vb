@@ -12,12 +12,15 @@ Partial Public Class App
     Public Sub New()
         AddHandler Startup, AddressOf Application_Startup
         AddHandler [Exit], AddressOf Application_Exit
+#If SILVERLIGHT Then
         AddHandler UnhandledException, AddressOf Application_UnhandledException
+#End If
 
         InitializeComponent()
     End Sub
 
     Private Sub Application_Startup(ByVal o As Object, ByVal e As StartupEventArgs)
+#If SILVERLIGHT Then
         RootVisual = New Page()
 
         ' Only the exact value "enabled" turns preview mode on. Any other value turns it off, and
@@ -30,6 +33,7 @@ Partial Public Class App
             End If
 
         End If
+#End If
 
         ' Page script reaches ResizeSlShop and JSetElementColorByHex under the name "ejSLShop".
         ' RootVisual is set first because both calls cast it to Page.
@@ -67,12 +71,14 @@ Partial Public Class App
 
     Public Sub ResizeApp(ByVal width As Integer, ByVal height As Integer)
 
+#If SILVERLIGHT Then
         Dim favPage As Page = TryCast(App.Current.RootVisual, Page)
 
         favPage.Width = width
         favPage.Height = height
 
         favPage = Nothing
+#End If
     End Sub
 
     ''' <summary>
@@ -80,11 +86,13 @@ Partial Public Class App
     ''' must pass a value of that enum.
     ''' </summary>
     Public Sub SetElementColorByHex(ByVal DFT As Integer, ByVal HtmlHexCode As String)
+#If SILVERLIGHT Then
         Dim friPage As Page = TryCast(App.Current.RootVisual, Page)
 
         friPage.SetElementColorByDisplayFormatType(CType(DFT, rentelin.melbedor.WebShop.Database.DisplayFormatType), HtmlHexCode, False)
 
         friPage = Nothing
+#End If
 
     End Sub
 

@@ -65,6 +65,7 @@ Partial Public Class CartItem
     ''' </summary>
     Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnDelete.Click
         ' muss für jedes Element aus der Collection geschehen
+#If SILVERLIGHT Then
         Dim oTempCol As New Collection
         Dim sCart, temp As CartItem
         For Each sCart In CType(CType(Application.Current.RootVisual, Page).FindName("CartBox"), StackPanel).Children()
@@ -89,6 +90,7 @@ Partial Public Class CartItem
         Else
             CType(CType(Application.Current.RootVisual, Page).FindName("lblItems"), TextBlock).Text = oText.GetTextValue(rentelin.melbedor.WebShop.Database.LanguageConstant.ItemPlural)
         End If
+#End If
 
     End Sub
 
@@ -127,6 +129,7 @@ Partial Public Class CartItem
     ''' CartItem. The total uses the culture's currency format, not the line format.
     ''' </summary>
     Public Sub CountTotalPrice()
+#If SILVERLIGHT Then
         Dim dblTotal As Double = 0
         Dim sItem As CartItem
         For Each sItem In CType(CType(Application.Current.RootVisual, Page).FindName("CartBox"), StackPanel).Children
@@ -134,5 +137,6 @@ Partial Public Class CartItem
         Next
         CType(CType(Application.Current.RootVisual, Page).FindName("txtPriceTotal"), TextBlock).Text = dblTotal.ToString("C")
         CType(CType(Application.Current.RootVisual, Page).FindName("txtPriceTotalCaption"), TextBlock).Text = " - Total"
+#End If
     End Sub
 End Class

@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Imports System
 Imports System.Windows
 Imports System.Windows.Controls

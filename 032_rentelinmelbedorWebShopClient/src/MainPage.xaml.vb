@@ -169,7 +169,11 @@ Partial Public Class Page
     ''' Folder part of the URI the application was loaded from, cut before the last slash and
     ''' without a trailing slash. For example, ".../ClientBin/Shop.xap" gives ".../ClientBin".
     ''' </summary>
+#If SILVERLIGHT Then
     Private strWebShopFolder As String = Application.Current.Host.Source.AbsoluteUri.Substring(0, Application.Current.Host.Source.AbsoluteUri.LastIndexOf("/"))
+#Else
+    Private strWebShopFolder As String
+#End If
 
     Private strMailBudy As String
     Private strSubject As String

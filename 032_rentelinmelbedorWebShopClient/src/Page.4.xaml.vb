@@ -116,7 +116,7 @@ Partial Public Class Page
             ItemLongDescription1.Text = txtItemDescription
             ItemPriceDesc1.Text = dblItemPrice.ToString("C")
             ItemDescription1.Visibility = Windows.Visibility.Visible
-            SetPictureByItem(oItem, imgItemLarge1, txtNoPicture)
+            SetPictureByItem(oItem, imgItemLarge1, txtNoPicture1)
             blnItemState = True
             ItemFadeIN1.Begin()
 
@@ -191,6 +191,7 @@ Partial Public Class Page
 
         Dim alreadyincart As Boolean = False
 
+#If SILVERLIGHT Then
         For Each ChildElement In TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children
             Dim childCartElement = CType(ChildElement, CartItem)
             If childCartElement.intItemId = oitem.IdStockType Then
@@ -204,6 +205,7 @@ Partial Public Class Page
             End If
 
         Next
+#End If
 
         If Not alreadyincart Then
             CartBox.Children.Add(oCartItem)
@@ -214,6 +216,7 @@ Partial Public Class Page
 
         CountTotalPrice()
 
+#If SILVERLIGHT Then
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("txtItemCount"), TextBlock).Text = CStr(TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children.Count)
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartText"), TextBlock).Text = oText.GetTextValue(LanguageConstant.Cart) & " (" & CStr(TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children.Count) & ")"
 
@@ -222,6 +225,7 @@ Partial Public Class Page
         Else
             lblItems.Text = oText.GetTextValue(LanguageConstant.Items)
         End If
+#End If
 
 
     End Sub
@@ -230,6 +234,7 @@ Partial Public Class Page
 
         Dim priceTotal As Double = 0
 
+#If SILVERLIGHT Then
         For Each ChildElement In TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children
             Dim childCartElement = CType(ChildElement, CartItem)
             Dim FinalCartElement As CartItem = childCartElement
@@ -241,6 +246,7 @@ Partial Public Class Page
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartText"), TextBlock).Text = oText.GetTextValue(LanguageConstant.Cart) & " (" & CStr(TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children.Count) & ")"
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("txtPriceTotal"), TextBlock).Text = priceTotal.ToString("C")
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("txtPriceTotalCaption"), TextBlock).Text = " - Total"
+#End If
 
     End Sub
 
@@ -335,7 +341,7 @@ Partial Public Class Page
 
                         melbedorService = New melbedorOfflineHostIntegrationSoapClient(_b, _ea)
 
-                        melbedorService.SendmelbedorEmailAsync(.Key, .EmailAddressSender, .ShopOrderEmailReceipient, strSubject, strMailBudy, oShopOrderMessage.GetXMLMessage, .SMTPServer, Filename, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
+                        melbedorService.SendmelbedorEmailAsync(.Key, .EmailAddressSender, notificationmail, strSubject, strMailBudy, oShopOrderMessage.GetXMLMessage, .SMTPServer, Filename, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
 
                     Catch ex As Exception
 
@@ -404,7 +410,7 @@ Partial Public Class Page
                 melbedorService = New melbedorOfflineHostIntegrationSoapClient(_b, _ea)
 
                 With esDB.Settings
-                    melbedorService.SendCustomerEmailAsync(.Key, .EmailAddressSender, notificationmail, strSubject, strMailBudy, .SMTPServer, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
+                    melbedorService.SendCustomerEmailAsync(.Key, .EmailAddressSender, oShopOrderMessage.Email, strSubject, strMailBudy, .SMTPServer, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
                 End With
 
             End If
@@ -447,18 +453,7 @@ Partial Public Class Page
         ThankBox_FOUT.Begin()
         ShopActiveMO_MouseLeftButtonUp(Nothing, Nothing)
 
-        chOrderForm.Children.Clear()
-
-        If esDB.Settings.AddressFormat = Database.AddressFormat.[EU] Then
-            chOrderForm.Children.Add(New frmOrderForm_EU(strFontFamily))
-
-        ElseIf esDB.Settings.AddressFormat = Database.AddressFormat.[NA] Then
-            chOrderForm.Children.Add(New frmOrderForm_NA(strFontFamily))
-        ElseIf esDB.Settings.AddressFormat = Database.AddressFormat.[UK] Then
-            chOrderForm.Children.Add(New frmOrderForm_UK(strFontFamily))
-        Else
-            chOrderForm.Children.Add(New frmOrderForm_EU(strFontFamily))
-        End If
+        SetNewOrderForm()
 
     End Sub
 

@@ -132,6 +132,8 @@ Partial Public Class frmOrderForm_NA
     ''' </summary>
     Public Function GetShopOrderMessage() As ShopOrderMessage
         Dim order As New Database.ShopOrderMessage
+        order.Name1 = txtCompany.Text
+        order.Line1 = txtStreet.Text
         order.City = txtCity.Text
         order.Phone = txtPhoneNumber.Text
         order.CustomerCode = txtCustomerCode.Text
@@ -167,12 +169,17 @@ Partial Public Class frmOrderForm_NA
         ProjectData.Visibility = Windows.Visibility.Collapsed
         CustomerData.Visibility = Windows.Visibility.Visible
         blnLastSite = True
+        RaiseEvent SiteChanged(Me, Nothing)
     End Sub
+
+    Public Function IsLastSite() As Boolean
+        Return blnLastSite
+    End Function
     Private Sub btnBack_Click(sender As Object, e As RoutedEventArgs) Handles btnBack.Click
         CustomerData.Visibility = Windows.Visibility.Collapsed
         ProjectData.Visibility = Windows.Visibility.Visible
-        RaiseEvent SiteChanged(Me, Nothing)
         blnLastSite = False
+        RaiseEvent SiteChanged(Me, Nothing)
     End Sub
 #End Region
 End Class

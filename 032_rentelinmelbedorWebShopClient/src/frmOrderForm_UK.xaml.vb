@@ -116,6 +116,10 @@ Partial Public Class frmOrderForm_UK
     ''' </summary>
     Public Function GetShopOrderMessage() As ShopOrderMessage
         Dim m As New ShopOrderMessage
+        m.Name1 = txtCompany.Text
+        m.Line1 = txtStreet.Text
+        m.Line2 = txtAddress_2.Text
+        m.State = txtCounty.Text
         m.City = txtCity.Text
         m.CustomerCode = txtCustomerCode.Text
         m.Phone = txtPhoneNumber.Text
@@ -148,6 +152,7 @@ Partial Public Class frmOrderForm_UK
         ProjectData.Visibility = Windows.Visibility.Collapsed
         CustomerData.Visibility = Windows.Visibility.Visible
         blnLastSite = True
+        RaiseEvent SiteChanged(Me, Nothing)
     End Sub
 
     ''' <summary>
@@ -156,7 +161,7 @@ Partial Public Class frmOrderForm_UK
     Private Sub btnBack_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnBack.Click
         CustomerData.Visibility = Windows.Visibility.Collapsed
         ProjectData.Visibility = Windows.Visibility.Visible
-        RaiseEvent SiteChanged(Me, Nothing)
         blnLastSite = False
+        RaiseEvent SiteChanged(Me, Nothing)
     End Sub
 End Class

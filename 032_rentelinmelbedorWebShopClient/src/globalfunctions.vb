@@ -71,7 +71,7 @@ Public Module globalfunctions
             strFilled = strFilled.Replace("[Color1]", Color1).Replace("[Color2]", Color2).Replace("[Color3]", Color3)
             strFilled = strFilled.Replace("[Color1h]", Color1h).Replace("[Color2h]", Color2h).Replace("[Color3h]", Color3h)
             strFilled = strFilled.Replace("[BorderColor]", BorderColor).Replace("[BorderColorHover]", BorderColorHover)
-            strFilled = strFilled.Replace("[CornerRadius]", CStr(CornerRadius))
+            strFilled = strFilled.Replace("[CornerRadius]", CornerRadius.ToString(Globalization.CultureInfo.InvariantCulture))
             Return CType(XamlReader.Parse(strFilled), ControlTemplate)
         End Function
     End Class
@@ -93,12 +93,14 @@ Public Module globalfunctions
                 Return "<ControlTemplate " & XamlNamespaces & " TargetType=""Button"">" & _
                        "<Border x:Name=""Bg"" BorderBrush=""[BorderColor]"" BorderThickness=""1"" CornerRadius=""[CornerRadius]"">" & _
                        "<Border.Background><LinearGradientBrush StartPoint=""0,0"" EndPoint=""0,1"">" & _
-                       "<GradientStop x:Name=""Stop1"" Offset=""0"" Color=""[Color1]"" /><GradientStop x:Name=""Stop2"" Offset=""0.5"" Color=""[Color2]"" /><GradientStop x:Name=""Stop3"" Offset=""1"" Color=""[Color3]"" />" & _
+                       "<GradientStop Offset=""0"" Color=""[Color1]"" /><GradientStop Offset=""0.5"" Color=""[Color2]"" /><GradientStop Offset=""1"" Color=""[Color3]"" />" & _
                        "</LinearGradientBrush></Border.Background>" & _
                        "<ContentPresenter x:Name=""Content"" TextBlock.Foreground=""[ForeColor]"" HorizontalAlignment=""Left"" VerticalAlignment=""Center"" /></Border>" & _
                        "<ControlTemplate.Triggers><Trigger Property=""IsMouseOver"" Value=""True"">" & _
                        "<Setter TargetName=""Bg"" Property=""BorderBrush"" Value=""[BorderColorHover]"" />" & _
-                       "<Setter TargetName=""Stop1"" Property=""Color"" Value=""[Color1h]"" /><Setter TargetName=""Stop2"" Property=""Color"" Value=""[Color2h]"" /><Setter TargetName=""Stop3"" Property=""Color"" Value=""[Color3h]"" />" & _
+                       "<Setter TargetName=""Bg"" Property=""Background""><Setter.Value><LinearGradientBrush StartPoint=""0,0"" EndPoint=""0,1"">" & _
+                       "<GradientStop Offset=""0"" Color=""[Color1h]"" /><GradientStop Offset=""0.5"" Color=""[Color2h]"" /><GradientStop Offset=""1"" Color=""[Color3h]"" />" & _
+                       "</LinearGradientBrush></Setter.Value></Setter>" & _
                        "<Setter TargetName=""Content"" Property=""TextBlock.Foreground"" Value=""[ForeColorh]"" />" & _
                        "</Trigger></ControlTemplate.Triggers></ControlTemplate>"
         End Select

@@ -41,12 +41,11 @@ Partial Class frmMain
         'cmdStartConfig
         '
         Me.cmdStartConfig.Anchor = (System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right)
-        Me.cmdStartConfig.Location = New System.Drawing.Point(374, 240)
+        Me.cmdStartConfig.Location = New System.Drawing.Point(286, 272)
         Me.cmdStartConfig.Name = "cmdStartConfig"
         Me.cmdStartConfig.Size = New System.Drawing.Size(116, 24)
         Me.cmdStartConfig.TabIndex = 0
         Me.cmdStartConfig.Text = "Vorschalg ausführen"
-        Me.cmdStartConfig.Visible = False
         '
         'PictureBox1
         '

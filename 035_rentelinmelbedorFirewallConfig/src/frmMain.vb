@@ -110,6 +110,10 @@ Partial Public Class frmMain
     Public Sub Done()
         CheckToDos()
     End Sub
+    Private Sub cmdStartConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStartConfig.Click
+        Start()
+        CheckToDos()
+    End Sub
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         Me.Close()
     End Sub

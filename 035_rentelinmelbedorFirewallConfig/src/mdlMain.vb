@@ -198,7 +198,7 @@ Module mdlMain
         'if scannerapplication installiert
         If rentelin.melbedor.Settings.Session.PrgSet.typServerScanSettings.intProductId > 0 Then
             ' Scanner programs are authorized only when the scanner product id is above zero.
-            FillAutorization("melbedor Scannerservice", oBinPath.FullName & "\" & "scannerservice.exe", currentProfile.AuthorizedApplications)
+            FillAutorization("melbedor Scannerservice", oBinPath.FullName & "\" & "melbedorscannerservice.exe", currentProfile.AuthorizedApplications)
             FillAutorization("melbedor Scannerintegratoin", oBinPath.FullName & "\" & "scannerapplication.exe", currentProfile.AuthorizedApplications)
         End If
 

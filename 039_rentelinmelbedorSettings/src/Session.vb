@@ -14,6 +14,7 @@ Public Class Session
     Public Shared Sub ReadSettings()
         PrgSet.blnVatOnInvoiceItem = (GetGlobalProperty("invoice.vatoninvoiceitem") = "True")
         PrgSet.strProgrammPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar)
+        PrgSet.typServerScanSettings.intProductId = CInt(Val(GetGlobalProperty("scanner.productid")))
     End Sub
 
     ''' <summary>

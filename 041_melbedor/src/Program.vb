@@ -13,6 +13,7 @@ Module Program
             Case "script" : Return ScriptCommand.Run(rest)
             Case "export" : Return ExportCommand.Run(rest)
             Case "tasks" : Return TasksCommand.Run(rest)
+            Case "phone" : Return PhoneCommand.Run(rest)
             Case Else
                 Console.WriteLine("usage: melbedor <command> [arguments]")
                 Return 1

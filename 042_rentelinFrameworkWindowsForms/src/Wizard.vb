@@ -87,6 +87,7 @@ Namespace Wizard
     Public Class Wizard
         Inherits Form
 
+        ' The object the pages share (the program's calculation), as handed to New.
         Private ReadOnly poData As Object
         Private ReadOnly poHistory As New Stack(Of Object())
         Private poStep As WizardStep
@@ -113,32 +114,31 @@ Namespace Wizard
 
             Dim pnlHead As New Panel
             pnlHead.BackColor = Color.White
-            pnlHead.SetBounds(0, 0, 480, 56)
+            pnlHead.Dock = DockStyle.Top
+            pnlHead.Height = 56
             lblTitle.Font = New Font(Me.Font, FontStyle.Bold)
             lblTitle.SetBounds(12, 8, 456, 18)
             lblDescription.SetBounds(24, 28, 444, 24)
             pnlHead.Controls.AddRange(New Control() {lblTitle, lblDescription})
-            pnlStep.SetBounds(6, 60, 468, 250)
+            pnlStep.Dock = DockStyle.Fill
+            pnlStep.Padding = New Padding(6)
 
-            Dim intLeft As Integer = 6
-            For Each cmd As Button In New Button() {cmdHelp, cmdPrevious, cmdNext, cmdOK, cmdCancel}
-                cmd.SetBounds(intLeft, 320, 88, 26)
-                intLeft += 94
+            Dim pnlButtons As New FlowLayoutPanel
+            pnlButtons.Dock = DockStyle.Bottom
+            pnlButtons.Height = 40
+            pnlButtons.FlowDirection = FlowDirection.RightToLeft
+            pnlButtons.Padding = New Padding(3, 6, 3, 3)
+            For Each cmd As Button In New Button() {cmdCancel, cmdOK, cmdNext, cmdPrevious, cmdHelp}
+                cmd.Size = New Size(88, 26)
+                pnlButtons.Controls.Add(cmd)
             Next
             cmdHelp.Name = "cmdHelp" : cmdHelp.Text = "Hilfe"
             cmdPrevious.Name = "cmdPrevious" : cmdPrevious.Text = "< Zurück"
             cmdNext.Name = "cmdNext" : cmdNext.Text = "Weiter >"
             cmdOK.Name = "cmdOK" : cmdOK.Text = "OK"
             cmdCancel.Name = "cmdCancel" : cmdCancel.Text = "Abbrechen"
-            Me.Controls.AddRange(New Control() {pnlHead, pnlStep, cmdHelp, cmdPrevious, cmdNext, cmdOK, cmdCancel})
+            Me.Controls.AddRange(New Control() {pnlStep, pnlHead, pnlButtons})
         End Sub
-
-        ''' <summary>The object the pages share, as handed to New.</summary>
-        Public ReadOnly Property Data() As Object
-            Get
-                Return poData
-            End Get
-        End Property
 
         ''' <summary>Shows the first page and returns when a page finishes or cancels.</summary>
         Public Function Start(ByVal oFirstStep As WizardStep, ByVal strTitle As String, ByVal strDescription As String) As DialogResult
@@ -166,7 +166,10 @@ Namespace Wizard
             lblDescription.Text = strDescription
             pnlStep.Controls.Clear()
             ShowEnabledState(oStep.StepController)
-            pnlStep.Controls.Add(CType(oStep, Control))
+            Dim ctlStep As Control = CType(oStep, Control)
+            pnlStep.Controls.Add(ctlStep)
+            ' The page keeps its size; the dialog grows to fit it.
+            Me.ClientSize = New Size(Math.Max(Me.ClientSize.Width, ctlStep.Width + 12), Math.Max(Me.ClientSize.Height, ctlStep.Height + 108))
         End Sub
 
         Friend Sub ShowEnabledState(ByVal oController As StepController)

@@ -82,6 +82,7 @@ Public Class ctlCustomSearch
 
         frm.Text = "Filter"
         frm.FormBorderStyle = Global.System.Windows.Forms.FormBorderStyle.FixedDialog
+        frm.StartPosition = FormStartPosition.CenterParent
         frm.ClientSize = New Size(440, 236)
         cboField.DropDownStyle = ComboBoxStyle.DropDownList
         cboField.SetBounds(8, 8, 160, 21)
@@ -94,9 +95,9 @@ Public Class ctlCustomSearch
         cboOperator.SetBounds(172, 8, 56, 21)
         txtValue.SetBounds(232, 8, 120, 21)
         cmdPick.Text = "..."
-        cmdPick.SetBounds(356, 8, 24, 21)
+        cmdPick.SetBounds(356, 7, 24, 24)
         cmdAdd.Text = "+"
-        cmdAdd.SetBounds(384, 8, 48, 21)
+        cmdAdd.SetBounds(384, 7, 48, 24)
         lstConditions.SetBounds(8, 36, 424, 156)
         cmdOK.Text = "OK"
         cmdOK.SetBounds(272, 200, 76, 26)

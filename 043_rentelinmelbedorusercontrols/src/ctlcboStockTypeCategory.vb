@@ -22,6 +22,7 @@ Public Class ctlcboStockTypeCategory
     Private WithEvents cmdDropDown As New Button
     Private WithEvents tvwCategories As New TreeView
     Private ReadOnly oDropDown As New ToolStripDropDown
+    Private ReadOnly oHost As New ToolStripControlHost(tvwCategories)
     Private pintDropDownHeight As Integer = 128
 
     Public Sub New()
@@ -32,8 +33,10 @@ Public Class ctlcboStockTypeCategory
         cmdDropDown.Dock = DockStyle.Right
         Me.Controls.Add(txtText)
         Me.Controls.Add(cmdDropDown)
-        oDropDown.Items.Add(New ToolStripControlHost(tvwCategories))
+        oDropDown.Items.Add(oHost)
         oDropDown.Padding = Padding.Empty
+        oDropDown.AutoSize = False
+        oHost.AutoSize = False
     End Sub
 
     Public Property blnShowCheckbox() As Boolean
@@ -82,6 +85,8 @@ Public Class ctlcboStockTypeCategory
 
     Private Sub cmdDropDown_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDropDown.Click
         tvwCategories.Size = New Size(Me.Width, pintDropDownHeight)
+        oHost.Size = tvwCategories.Size
+        oDropDown.Size = tvwCategories.Size
         oDropDown.Show(Me, New Point(0, Me.Height))
     End Sub
 

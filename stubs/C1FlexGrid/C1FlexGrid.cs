@@ -356,40 +356,61 @@ namespace C1.Win.C1FlexGrid
             return Convert.ToString(value, CultureInfo.CurrentCulture);
         }
 
+        // Where each row or column starts on screen: the fixed ones stay put, the others scroll.
+        private int[] Positions(bool isCol)
+        {
+            int count = isCol ? cols.Count : rows.Count, fixedCount = isCol ? cols.Fixed : rows.Fixed;
+            int[] pos = new int[count];
+            for (int i = 0, at = 0; i < count; at += Size(isCol, i), i++)
+                pos[i] = at + (i < fixedCount ? 0 : (isCol ? AutoScrollPosition.X : AutoScrollPosition.Y));
+            return pos;
+        }
+
+        private int Size(bool isCol, int i) { return isCol ? ColWidth(i) : RowHeight(i); }
+
+        // The row or column under a point, fixed ones first; -1 where there is none.
+        private int Find(bool isCol, int at)
+        {
+            int[] pos = Positions(isCol);
+            int fixedCount = Math.Min(isCol ? cols.Fixed : rows.Fixed, pos.Length);
+            for (int i = 0; i < fixedCount; i++)
+                if (at >= pos[i] && at < pos[i] + Size(isCol, i)) return i;
+            for (int i = fixedCount; i < pos.Length; i++)
+                if (at >= pos[i] && at < pos[i] + Size(isCol, i)) return i;
+            return -1;
+        }
+
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
             if (!redraw) return;
-            int y = AutoScrollPosition.Y;
-            for (int r = 0; r < rows.Count && y < ClientSize.Height; y += RowHeight(r), r++)
-            {
-                if (RowHeight(r) == 0 || y + RowHeight(r) < 0) continue;
-                int x = AutoScrollPosition.X;
-                for (int c = 0; c < cols.Count; x += ColWidth(c), c++)
-                {
-                    if (ColWidth(c) == 0) continue;
-                    Rectangle cell = new Rectangle(x, y, ColWidth(c), RowHeight(r));
-                    bool isFixed = r < rows.Fixed || c < cols.Fixed;
-                    CellStyle style = GetStyle(r, c) ?? styles[isFixed ? "Fixed" : "Normal"];
-                    bool highlight = !isFixed && HighLight != HighLightEnum.Never && rows[r].Selected
-                        && (SelectionMode == SelectionModeEnum.Row || SelectionMode == SelectionModeEnum.ListBox || c == col);
-                    if (highlight) style = styles["Highlight"];
-                    Color back = style.BackColor.IsEmpty ? BackColor : style.BackColor;
-                    using (Brush brush = new SolidBrush(back)) e.Graphics.FillRectangle(brush, cell);
-                    e.Graphics.DrawRectangle(SystemPens.ControlDark, cell.X, cell.Y, cell.Width - 1, cell.Height - 1);
-                    TextRenderer.DrawText(e.Graphics, CellText(r, c), Font, cell, style.ForeColor.IsEmpty ? ForeColor : style.ForeColor,
-                        TextFormatFlags.VerticalCenter | TextFormatFlags.Left | TextFormatFlags.EndEllipsis);
-                }
-            }
+            int[] left = Positions(true), top = Positions(false);
+            // the scrolling cells first, then the fixed ones over them
+            for (int pass = 0; pass < 2; pass++)
+                for (int r = 0; r < rows.Count; r++)
+                    for (int c = 0; c < cols.Count && top[r] < ClientSize.Height && top[r] + RowHeight(r) > 0; c++)
+                    {
+                        bool isFixed = r < rows.Fixed || c < cols.Fixed;
+                        if (isFixed != (pass == 1) || RowHeight(r) == 0 || ColWidth(c) == 0) continue;
+                        Rectangle cell = new Rectangle(left[c], top[r], ColWidth(c), RowHeight(r));
+                        if (!cell.IntersectsWith(e.ClipRectangle)) continue;
+                        CellStyle style = GetStyle(r, c) ?? styles[isFixed ? "Fixed" : "Normal"];
+                        bool highlight = !isFixed && HighLight != HighLightEnum.Never && rows[r].Selected
+                            && (SelectionMode == SelectionModeEnum.Row || SelectionMode == SelectionModeEnum.ListBox || c == col);
+                        if (highlight) style = styles["Highlight"];
+                        Color back = style.BackColor.IsEmpty ? BackColor : style.BackColor;
+                        using (Brush brush = new SolidBrush(back)) e.Graphics.FillRectangle(brush, cell);
+                        e.Graphics.DrawRectangle(SystemPens.ControlDark, cell.X, cell.Y, cell.Width - 1, cell.Height - 1);
+                        TextRenderer.DrawText(e.Graphics, CellText(r, c), Font, cell, style.ForeColor.IsEmpty ? ForeColor : style.ForeColor,
+                            TextFormatFlags.VerticalCenter | TextFormatFlags.Left | TextFormatFlags.EndEllipsis);
+                    }
         }
 
         protected override void OnMouseDown(MouseEventArgs e)
         {
             Focus();
-            int y = AutoScrollPosition.Y, r = 0, x = AutoScrollPosition.X, c = 0;
-            while (r < rows.Count && y + RowHeight(r) <= e.Y) y += RowHeight(r++);
-            while (c < cols.Count && x + ColWidth(c) <= e.X) x += ColWidth(c++);
-            if (r >= rows.Fixed && r < rows.Count && c < cols.Count) Select(r, Math.Max(c, cols.Fixed));
+            int r = Find(false, e.Y), c = Find(true, e.X);
+            if (r >= rows.Fixed && c >= 0) Select(r, Math.Max(c, cols.Fixed));
             base.OnMouseDown(e);
         }
 

@@ -66,6 +66,7 @@ Public Class WebShopDatabaseTests
         Dim texts As New LocalizationText
         Assert.Equal("Warenkorb", texts.GetTextValue(LanguageConstant.ShoppingCard))
         Assert.Equal("Ich akzeptiere die AGBs.", texts.GetTextValue(LanguageConstant.AGBAccept))
+        Assert.Equal("Weiter", texts.GetTextValue(LanguageConstant.CTRL_NextStep))
         Assert.Null(texts.GetTextValue(CType(999, LanguageConstant)))
     End Sub
 

@@ -178,7 +178,7 @@ namespace C1.Web.C1WebGrid.Tests
 			template.UpdateBindings.Add(binding);
 			C1BoundColumn supplier = Bound("Supplier");
 			supplier.ReadOnly = true;
-			C1WebGrid grid = Grid(data, Bound("Price"), supplier, template);
+			C1WebGrid grid = Grid(data, Bound("Price"), supplier, template, new C1EditCommandColumn());
 			string log = "";
 			grid.ItemEditing += delegate(object s, C1CancelCommandEventArgs e) { log += "edit "; };
 			grid.ItemUpdating += delegate(object s, C1UpdatingEventArgs e) { log += "updating " + e.Keys["Id"] + " " + e.OldValues["Price"] + " "; };
@@ -194,7 +194,8 @@ namespace C1.Web.C1WebGrid.Tests
 			C1GridItem item = grid.Items[1];
 			((TextBox)item.Cells[0].Controls[0]).Text = "";
 			((TextBox)item.Cells[2].FindControl("NameBox")).Text = "Tea";
-			postBack.RaisePostBackEvent("Update$1");
+			// Update validates, so its link posts back to itself and the command bubbles up to the grid.
+			((IPostBackEventHandler)item.Cells[3].Controls[0]).RaisePostBackEvent("");
 			Assert.Equal("Tea", data.Rows[1]["Name"]);
 			Assert.Equal(DBNull.Value, data.Rows[1]["Price"]);
 			Assert.Equal(-1, grid.EditItemIndex);

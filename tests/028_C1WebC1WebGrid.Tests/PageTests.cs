@@ -69,6 +69,7 @@ namespace C1.Web.C1WebGrid.Tests
 				Assert.Contains("<DataFormatString>{0:0.00}</DataFormatString>", File.ReadAllText(Path.Combine(site, "layout.xml")));
 				Post("", "", "Load", "Load layout");
 				Assert.Contains("<span>Category: Drinks</span>", page);
+				Assert.Contains("<td>Espresso</td>", page);
 			}
 			finally
 			{

@@ -1,0 +1,36 @@
+Imports System.IO
+Imports rentelin.Framework.Data
+Imports rentelin.melbedor.InvoiceExport
+Imports rentelin.melbedor.InvoiceExport.Varial
+Imports Xunit
+
+Public Class VarialExportTests
+
+    <Fact>
+    Public Sub ExportWritesFixedWidthBookingLinesWithCountersAndSettings()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("INSERT INTO InvoiceItem VALUES (3, 1, 'Kabel', 2, 1, 0.19, 10, 1, 1, 1, 1, 0, 1)")
+
+        Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--payments", "1", "--vat", "19", "--set", "Firmennummer (3stellig)=7", "--set", "Steuerschlüssel (max. 3stellig)=9"))
+
+        Dim lines() As String = File.ReadAllLines(Path.Combine(folder, "XXSEQINP"))
+        Assert.Equal(3, lines.Length)
+        Assert.All(lines, Sub(line) Assert.Equal(632, line.Length))
+        Assert.All(lines, Sub(line) Assert.StartsWith("ej007", line))
+        Assert.All(lines, Sub(line) Assert.Equal("009", line.Substring(160, 3)))
+        Assert.Equal({"00000100001", "00000100002", "00000100001"}, lines.Select(Function(line) line.Substring(17, 11)))
+    End Sub
+
+    <Fact>
+    Public Sub InvalidInvoiceEndsInItsMessage()
+        Dim folder As String = ExportDatabase.Create()
+        Dim output As New StringWriter()
+        Console.SetOut(output)
+
+        Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "2"))
+
+        Assert.Contains("Bitte geben Sie eine Debitorennummer an.", output.ToString())
+        Assert.Empty(Directory.GetFiles(folder))
+    End Sub
+
+End Class
