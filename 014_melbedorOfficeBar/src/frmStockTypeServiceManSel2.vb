@@ -265,7 +265,7 @@ Public Class frmStockTypeServiceManSel2
             ' and Delete.
             fgdSelect.Height = fgdSelect.Height + cmdNew.Height + 4
         ElseIf penmStyle = enmSelectWindowStyle.enmView Then
-            Me.FormBorderStyle = Windows.Forms.FormBorderStyle.SizableToolWindow
+            Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
             cmdOk.Visible = False
             cmdCancel.Visible = False
             cmdClose.Visible = True

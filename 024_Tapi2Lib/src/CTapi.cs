@@ -208,8 +208,7 @@ namespace Tapi2Lib
         private class lineinitializeexparams
         {
             public uint dwTotalSize, dwNeededSize, dwUsedSize, dwOptions;
-            public IntPtr hEvent;
-            public uint dwCompletionKey;
+            public IntPtr hEvent; // a union with dwCompletionKey
         }
         #endregion
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' An address of the main application's object model, read from the Address table.
 ''' </summary>
-Public Class Address
+Partial Public Class Address
     Public IdAddress As Integer
     Public Debtornumber As String
     Public Company As String
@@ -29,6 +29,11 @@ Public Class Address
         Me.EMail = row("EMail").ToString
         Me.WWWAdress = row("WWWAdress").ToString
         If Not row("IdPaymentCondition") Is DBNull.Value Then Me.IdPaymentCondition = CInt(row("IdPaymentCondition"))
+        OnRead(row)
+    End Sub
+
+    ''' <summary>Reads the further columns that other parts' files add.</summary>
+    Partial Private Sub OnRead(ByVal row As DataRow)
     End Sub
 
     ''' <summary>The address's payment condition, Nothing when it has none.</summary>

@@ -15,6 +15,7 @@ Public Class Session
         PrgSet.blnVatOnInvoiceItem = (GetGlobalProperty("invoice.vatoninvoiceitem") = "True")
         PrgSet.strProgrammPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar)
         PrgSet.typServerScanSettings.intProductId = CInt(Val(GetGlobalProperty("scanner.productid")))
+        ReadCustomFieldCaptions()
     End Sub
 
     ''' <summary>

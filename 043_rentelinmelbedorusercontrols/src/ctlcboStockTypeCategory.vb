@@ -35,8 +35,6 @@ Public Class ctlcboStockTypeCategory
         Me.Controls.Add(cmdDropDown)
         oDropDown.Items.Add(oHost)
         oDropDown.Padding = Padding.Empty
-        oDropDown.AutoSize = False
-        oHost.AutoSize = False
     End Sub
 
     Public Property blnShowCheckbox() As Boolean
@@ -57,9 +55,9 @@ Public Class ctlcboStockTypeCategory
         End Set
     End Property
 
-    ''' <summary>The control stays one line high; the height it is given is the drop-down's.</summary>
+    ''' <summary>The control stays one line high; the largest height it is given is the drop-down's.</summary>
     Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
-        If (specified And BoundsSpecified.Height) <> 0 AndAlso height > txtText.PreferredHeight Then pintDropDownHeight = height
+        If (specified And BoundsSpecified.Height) <> 0 Then pintDropDownHeight = Math.Max(pintDropDownHeight, height)
         MyBase.SetBoundsCore(x, y, width, txtText.PreferredHeight, specified)
     End Sub
 
@@ -86,7 +84,6 @@ Public Class ctlcboStockTypeCategory
     Private Sub cmdDropDown_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDropDown.Click
         tvwCategories.Size = New Size(Me.Width, pintDropDownHeight)
         oHost.Size = tvwCategories.Size
-        oDropDown.Size = tvwCategories.Size
         oDropDown.Show(Me, New Point(0, Me.Height))
     End Sub
 

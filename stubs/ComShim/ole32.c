@@ -45,11 +45,16 @@ static int proxy_query_interface(Proxy *p, const GUID *iid, void **ppv) {
   return hr;
 }
 
+/* The proxy keeps its reference to the wrapped object for the life of the process: a finalizer that
+ * released it while the program's application domain unloads would call into that domain. */
+static unsigned int proxy_add_ref_release(Proxy *p) { return 1; }
+
 void *ComShimWrap(void *inner) {
   if (!inner) return NULL;
   if (!proxy_vtbl[0]) {
-    for (int i = 1; i < 64; i++) proxy_vtbl[i] = comshim_thunks[i - 1];
+    for (int i = 3; i < 64; i++) proxy_vtbl[i] = comshim_thunks[i - 1];
     proxy_vtbl[0] = (void *)proxy_query_interface;
+    proxy_vtbl[1] = proxy_vtbl[2] = (void *)proxy_add_ref_release;
   }
   Proxy *p = malloc(sizeof *p);
   p->vtbl = proxy_vtbl;

@@ -49,7 +49,8 @@ namespace Interop.QBFC5
 
         public IMsgSetRequest CreateMsgSetRequest(string Country, short qbXMLMajorVersion, short qbXMLMinorVersion) { return new IMsgSetRequest(); }
 
-        /// <summary>Runs the requests in order on the company file and saves it; the first error stops the set.</summary>
+        /// <summary>Runs the requests in order on the company file and saves what they added; the first error stops the
+        /// set (roeStop, the one mode 002 asks for).</summary>
         public IMsgSetResponse DoRequests(IMsgSetRequest request)
         {
             if (companyFile == null) throw new COMException("No session has been begun.");
@@ -68,7 +69,7 @@ namespace Interop.QBFC5
                     if (status.Code >= 3000) break;
                 }
             }
-            company.Save(companyFile);
+            if (request.Requests.Any(rq => rq is AddRq)) company.Save(companyFile);
             return response;
         }
     }

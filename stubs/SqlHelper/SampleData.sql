@@ -25,11 +25,11 @@ INSERT INTO VatType2InvoiceAccount VALUES (1, 1, 1, '1776'), (2, 1, 2, '1576');
 INSERT INTO VatType2InvoiceAccount2InvoiceItemType VALUES (1, 1, 1, '1776');
 
 INSERT INTO Project VALUES (1, 'P-100', 'Sommerfest', '2024-06-01 00:00:00', '2024-06-03 00:00:00');
-INSERT INTO Job VALUES (1, 1, '100-1', 'Aufbau Bühne', '2024-06-01 08:00:00', '2024-06-03 18:00:00', NULL, NULL);
+INSERT INTO Job VALUES (1, 1, '100-1', 'Aufbau Bühne', '2024-06-01 08:00:00', '2024-06-03 18:00:00', '2024-06-01 07:00:00', '2024-06-03 20:00:00');
 INSERT INTO SalesJob VALUES (1, 'AN-100', '2024-05-01 00:00:00');
 
-INSERT INTO Invoice (IdInvoice, Number, CustomNumber, Caption, IdInvoiceType, InvoiceDate, InvoiceSum, VatFactor, IdVatType, IdPaymentCondition, IdAddress, AddressAccount, VatId, IdCompany, IdUser, Name1, Street, ZipCode, City, Country) VALUES
- (1, 'R-2024-001', 'R1', 'Sommerfest', 1, '2024-06-05 00:00:00', 595, 0.19, 1, 1, 1, '10001', 'DE123456789', 1, 1, 'Bühnentechnik Meier', 'Hauptstr. 1', '80331', 'München', 'Deutschland');
+INSERT INTO Invoice (IdInvoice, Number, CustomNumber, Caption, IdInvoiceType, InvoiceDate, InvoiceSum, VatFactor, IdVatType, IdPaymentCondition, IdAddress, AddressAccount, VatId, IdCompany, IdUser, IdStock, Name1, Street, ZipCode, City, Country) VALUES
+ (1, 'R-2024-001', 'R1', 'Sommerfest', 1, '2024-06-05 00:00:00', 595, 19, 1, 1, 1, '10001', 'DE123456789', 1, 1, 1, 'Bühnentechnik Meier', 'Hauptstr. 1', '80331', 'München', 'Deutschland');
 INSERT INTO InvoiceItem VALUES (1, 1, 'Bühnenpodest', 1, 1, 0.19, 250, 2, 1, 1, 1, 1, 1);
 INSERT INTO InvoicePayment VALUES (1, 1, '1000', '2024-06-10 00:00:00', 595);
 INSERT INTO PurchaseInvoice VALUES (1, 'ER-001', 'E1', 'L-4711', 'Kabel', '2024-06-02 00:00:00', 10, 2, 30, 0, 2, 1);
@@ -38,7 +38,7 @@ INSERT INTO PurchaseInvoiceItem VALUES (1, 1, 'Kabel 10 m', 4, 12.5, 2, 1, 1);
 INSERT INTO Owner VALUES (1, 'Eigenbestand');
 INSERT INTO StockTypeCategoryParent VALUES (1, 'Bühne', 1), (2, 'Licht', 2);
 INSERT INTO StockTypeCategory VALUES (1, 1, 'Podeste', 1), (2, 2, 'Scheinwerfer', 1);
-INSERT INTO StockType VALUES (1, 'ST-1', 'POD2x1', 'Bühnenpodest 2x1 m', '4000001000011', 1, 1, 300, 450, 25, 20, 5),
+INSERT INTO StockType (IdStockType, Number, CustomNumber, Caption, Barcode, IdStockTypeCategory, IdOwner, PurchasePrice, SalesPrice, LeasePrice, SubHirePrice, ImputedPrice) VALUES (1, 'ST-1', 'POD2x1', 'Bühnenpodest 2x1 m', '4000001000011', 1, 1, 300, 450, 25, 20, 5),
  (2, 'ST-2', 'PAR64', 'PAR 64 Scheinwerfer', '4000001000028', 2, 1, 120, 180, 8, 6, 2);
 INSERT INTO StockItem VALUES (1, 1, '@si0001', 'SN-0001', 'INV-0001'), (2, 1, '@si0002', 'SN-0002', 'INV-0002'), (3, 2, '@si0003', 'SN-0003', 'INV-0003');
 INSERT INTO StockType2JobGroup VALUES (1, 1, 'Bühne', 1);

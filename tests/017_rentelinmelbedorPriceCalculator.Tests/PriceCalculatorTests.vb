@@ -9,7 +9,7 @@ Imports Xunit
 ' The program keeps its state in shared fields (Session, mdlMain), so its tests stay in this one class.
 ' Each starts on a fresh database from the schema and runs the program from its Main, while each idle
 ' turn of the message loop takes the next step of a script on the open form.
-Partial Public Class PriceCalculatorTests
+Public Class PriceCalculatorTests
 
     Public Sub New()
         DataService.ConnectionSettings = New ConnectionSettings("localhost", Path.GetTempFileName(), "", "", 0)
@@ -30,14 +30,17 @@ Partial Public Class PriceCalculatorTests
         Dim onIdle As EventHandler =
             Sub(sender, e)
                 Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault()
-                If frm Is Nothing OrElse Not frm.Visible OrElse failure IsNot Nothing Then Exit Sub
-                Try
-                    If steps.Count = 0 Then Throw New InvalidOperationException("unexpected form " & frm.Text)
-                    steps.Dequeue()(frm)
-                Catch ex As Exception
-                    failure = ex
-                    frm.Close()
-                End Try
+                If frm Is Nothing OrElse Not frm.Visible Then Exit Sub
+                If failure Is Nothing Then
+                    Try
+                        If steps.Count = 0 Then Throw New InvalidOperationException("unexpected form " & frm.Text)
+                        steps.Dequeue()(frm)
+                        Exit Sub
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                End If
+                frm.Close()
             End Sub
         AddHandler Application.Idle, onIdle
         Try
@@ -189,6 +192,28 @@ Partial Public Class PriceCalculatorTests
         Assert.StartsWith("frmUserLogin;", strForms)
         Assert.DoesNotContain("Wizard", strForms)
         Assert.Equal(2, strForms.Split(";"c).Length - 1)
+    End Sub
+
+    <Fact>
+    Public Sub Login_KnownNameOpensTheWizard_UnknownNameIsRefused()
+        Dim strWizard As String = ""
+        Run(New String() {},
+            Sub(f)
+                StepOf(Of TextBox)(CType(f, frmUserLogin)).Text = "nobody"
+                f.AcceptButton.PerformClick()
+            End Sub,
+            Sub(f) f.Close(),
+            Sub(f)
+                StepOf(Of TextBox)(CType(f, frmUserLogin)).Text = "anna"
+                f.AcceptButton.PerformClick()
+            End Sub,
+            Sub(f)
+                strWizard = f.GetType().Name
+                Press(f, "cmdCancel")
+            End Sub)
+
+        Assert.Equal("Wizard", strWizard)
+        Assert.Equal(1, Session.PrgSet.oejLoggedUser.ID)
     End Sub
 
     <Fact>

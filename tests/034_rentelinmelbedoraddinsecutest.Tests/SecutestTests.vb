@@ -74,6 +74,7 @@ Public Class SecutestTests
         _tester.Answering = False
         Dim s As Session = Nothing
         Dim opening As New Thread(Sub() s = New Session(9))
+        opening.IsBackground = True
         opening.Start()
         ' SendCommand waits for a reply with no time limit; whatever arrives first is taken as the count.
         Assert.False(opening.Join(1500))

@@ -58,9 +58,27 @@ Public Class FirewallConfigTests
         Return WaitForForm()
     End Function
 
+    ' Runs f on the program's thread once the form is between two of its actions: Mono runs an Invoke
+    ' on the caller's thread before the form's window exists, and also while CheckToDos shows a panel.
     Private Shared Function OnUi(Of T)(ByVal form As Form, ByVal f As Func(Of T)) As T
-        Return CType(form.Invoke(f), T)
+        Do
+            If Not form.InvokeRequired Then Thread.Sleep(50) : Continue Do
+            Dim busy As Boolean, result As T
+            form.Invoke(New MethodInvoker(Sub()
+                                              busy = New StackTrace().ToString().Contains("CheckToDos")
+                                              If Not busy Then result = f()
+                                          End Sub))
+            If Not busy Then Return result
+            Thread.Sleep(50)
+        Loop
     End Function
+
+    Private Shared Sub Click(ByVal form As Form, ByVal button As Func(Of Button))
+        OnUi(form, Function()
+                       button().PerformClick()
+                       Return True
+                   End Function)
+    End Sub
 
     ' The panels shown, each as "<its button>: <its text>".
     Private Shared Function Panels(ByVal form As frmMain) As String()
@@ -69,7 +87,7 @@ Public Class FirewallConfigTests
     End Function
 
     Private Shared Sub ClickFirstPanel(ByVal form As frmMain)
-        form.Invoke(New MethodInvoker(Sub() form.pnlInfo.Controls.OfType(Of UserControl).First().Controls.OfType(Of Button).Single(Function(b) b.Visible).PerformClick()))
+        Click(form, Function() form.pnlInfo.Controls.OfType(Of UserControl).First().Controls.OfType(Of Button).Single(Function(b) b.Visible))
     End Sub
 
     Private Shared Sub AssertAllOk(ByVal form As frmMain)
@@ -121,7 +139,7 @@ Public Class FirewallConfigTests
         Assert.Equal(4, shown.Length)
         Assert.Contains("\melbedorscannerservice.exe'", shown(2))
         Assert.Contains("\melbedorscanner.exe'", shown(3))
-        form.Invoke(New MethodInvoker(AddressOf form.cmdStartConfig.PerformClick))
+        Click(form, Function() form.cmdStartConfig)
         AssertAllOk(form)
 
         Assert.Equal(1, Firewall().GloballyOpenPorts.Count)
