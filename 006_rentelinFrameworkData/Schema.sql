@@ -86,7 +86,6 @@ INSERT INTO StoredProcedures VALUES ('TextExportPayments', '@IdInvoicePayments N
 INSERT INTO StoredProcedures VALUES ('omGetCountry', '@IdCountry INT', 'SELECT Caption, IdAddressFormat FROM Country WHERE IdCountry = @IdCountry');
 INSERT INTO StoredProcedures VALUES ('omGetSalutation', '@IdSalutation INT', 'SELECT Caption FROM Salutation WHERE IdSalutation = @IdSalutation');
 INSERT INTO StoredProcedures VALUES ('omGetAddressType', '@IdAddressType INT', 'SELECT IdAddressType, Caption FROM AddressType WHERE IdAddressType = @IdAddressType');
-INSERT INTO StoredProcedures VALUES ('omGetAddressTypes', '', 'SELECT IdAddressType, Caption FROM AddressType ORDER BY Caption');
 INSERT INTO StoredProcedures VALUES ('omGetStockType', '@IdStockType INT', 'SELECT * FROM StockType WHERE IdStockType = @IdStockType');
 INSERT INTO StoredProcedures VALUES ('omGetStockTypeCategory', '@IdStockTypeCategory INT', 'SELECT IdStockTypeCategoryParent, Caption FROM StockTypeCategory WHERE IdStockTypeCategory = @IdStockTypeCategory');
 INSERT INTO StoredProcedures VALUES ('omGetOwner', '@IdOwner INT', 'SELECT Caption FROM Owner WHERE IdOwner = @IdOwner');
@@ -94,7 +93,6 @@ INSERT INTO StoredProcedures VALUES ('omGetStockTypeExtensions', '@IdStockType I
 INSERT INTO StoredProcedures VALUES ('omGetJob', '@IdJob INT', 'SELECT * FROM Job WHERE IdJob = @IdJob');
 INSERT INTO StoredProcedures VALUES ('omGetProject', '@IdProject INT', 'SELECT * FROM Project WHERE IdProject = @IdProject');
 INSERT INTO StoredProcedures VALUES ('omGetStockTypeService', '@IdStockTypeService INT', 'SELECT * FROM StockTypeService WHERE IdStockTypeService = @IdStockTypeService');
-INSERT INTO StoredProcedures VALUES ('omGetServiceTypes', '', 'SELECT IdServiceType, Caption FROM ServiceType ORDER BY Caption');
 INSERT INTO StoredProcedures VALUES ('omSaveShortCut', '@IdObject INT, @IdShortCutObjectType INT, @FilePath NVARCHAR(400), @Filename NVARCHAR(400)',
  'INSERT INTO ShortCut (IdObject, IdShortCutObjectType, FilePath, Filename) VALUES (@IdObject, @IdShortCutObjectType, @FilePath, @Filename); SELECT last_insert_rowid()');
 INSERT INTO StoredProcedures VALUES ('guimdStockType', '@Search NVARCHAR(100)',

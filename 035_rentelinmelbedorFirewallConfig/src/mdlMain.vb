@@ -199,7 +199,7 @@ Module mdlMain
         If rentelin.melbedor.Settings.Session.PrgSet.typServerScanSettings.intProductId > 0 Then
             ' Scanner programs are authorized only when the scanner product id is above zero.
             FillAutorization("melbedor Scannerservice", oBinPath.FullName & "\" & "melbedorscannerservice.exe", currentProfile.AuthorizedApplications)
-            FillAutorization("melbedor Scannerintegratoin", oBinPath.FullName & "\" & "scannerapplication.exe", currentProfile.AuthorizedApplications)
+            FillAutorization("melbedor Scannerintegratoin", oBinPath.FullName & "\" & "melbedorscanner.exe", currentProfile.AuthorizedApplications)
         End If
 
         ' Vorhandene Services prüfen ob schon vorhanden Einfügen in die grid

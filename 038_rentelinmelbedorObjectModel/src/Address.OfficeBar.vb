@@ -114,7 +114,7 @@ Public Class AddressTypes
     Inherits List(Of AddressType)
 
     Public Sub New()
-        For Each row As DataRow In rentelin.Framework.Data.DataService.ExecuteDataSet("omGetAddressTypes").Tables(0).Rows
+        For Each row As DataRow In rentelin.Framework.Data.DataService.ExecuteDataSet("SELECT IdAddressType, Caption FROM AddressType ORDER BY Caption").Tables(0).Rows
             Me.Add(New AddressType(row))
         Next
     End Sub

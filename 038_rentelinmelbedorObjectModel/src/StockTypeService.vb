@@ -38,7 +38,7 @@ Public Class ServiceTypes
     Inherits List(Of ServiceType)
 
     Public Sub New()
-        For Each row As DataRow In rentelin.Framework.Data.DataService.ExecuteDataSet("omGetServiceTypes").Tables(0).Rows
+        For Each row As DataRow In rentelin.Framework.Data.DataService.ExecuteDataSet("SELECT IdServiceType, Caption FROM ServiceType ORDER BY Caption").Tables(0).Rows
             Dim oType As New ServiceType
             oType.ID = CInt(row("IdServiceType"))
             oType.IdServiceType = oType.ID
