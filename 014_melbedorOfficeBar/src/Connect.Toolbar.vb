@@ -1,5 +1,4 @@
 Imports Microsoft.Office.Core
-Imports Office = Microsoft.Office.Core
 Imports System.IO
 Imports System.Xml
 

@@ -1131,7 +1131,7 @@ Partial Public Class Connect
     End Sub
     Private Function GetFile(ByVal Database As String, ByVal Server As String) As FileInfo
         Dim oFile As New FileInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\rentelin software\melbedor 3.0\" & System.Guid.NewGuid.ToString & ".dqy")
-
+        oFile.Directory.Create()
         Return oFile
     End Function
     Private Function GetDataQueryFile(ByVal Database As String, ByVal Server As String, ByVal User As String, ByVal Psw As String, ByVal Command As String, Optional ByVal File As FileInfo = Nothing) As FileInfo

@@ -27,15 +27,19 @@ Public MustInherit Class frmSearchSel2
         Me.Text = strCaption
         Me.ClientSize = New Size(460, 400)
         Me.StartPosition = FormStartPosition.CenterScreen
+        txtSearch.Name = "txtSearch"
         txtSearch.SetBounds(4, 8, 200, 20)
         fgdSelect.Name = "fgdSelect"
         fgdSelect.SetBounds(4, 36, 452, 324)
         fgdSelect.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
         fgdSelect.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.Row
         fgdSelect.AllowEditing = False
+        fgdSelect.Cols.Fixed = 0
+        cmdOk.Name = "cmdOk"
         cmdOk.Text = "&Ok"
         cmdOk.SetBounds(292, 368, 80, 24)
         cmdOk.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+        cmdCancel.Name = "cmdCancel"
         cmdCancel.Text = "&Abbrechen"
         cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         cmdCancel.SetBounds(376, 368, 80, 24)

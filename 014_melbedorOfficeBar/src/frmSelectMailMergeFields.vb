@@ -15,8 +15,11 @@ Public Class frmSelectMailMergeFields
         Me.ClientSize = New Size(260, 300)
         Me.StartPosition = FormStartPosition.CenterScreen
         lstFields.SetBounds(4, 4, 252, 260)
+        lstFields.Name = "lstFields"
+        cmdOk.Name = "cmdOk"
         cmdOk.Text = "&Ok"
         cmdOk.SetBounds(92, 270, 80, 24)
+        cmdCancel.Name = "cmdCancel"
         cmdCancel.Text = "&Abbrechen"
         cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         cmdCancel.SetBounds(176, 270, 80, 24)

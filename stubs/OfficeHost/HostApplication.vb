@@ -68,7 +68,7 @@ Public Class HostApplication
 
     ''' <summary>Loads the add-ins registered for this host with LoadBehavior 3, as Office does at its start.</summary>
     Public Sub LoadAddIns()
-        Dim oAddIns As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & Name.Replace("Microsoft ", "") & "\Addins")
+        Dim oAddIns As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Office\" & Name.Replace("Microsoft ", "") & "\Addins")
         If oAddIns Is Nothing Then Exit Sub
         Dim custom As Array = New Object() {}
         For Each strProgId As String In oAddIns.GetSubKeyNames()

@@ -1,5 +1,5 @@
 ' Stands in for the Word and Excel programs as hosts of a COM add-in: it finds the add-ins that
-' are registered for the host (HKCU\Software\Microsoft\Office\<Word|Excel>\Addins\<ProgId>,
+' are registered for the host (HKLM\Software\Microsoft\Office\<Word|Excel>\Addins\<ProgId>,
 ' LoadBehavior 3) as Office does, creates each by its ProgId (HKCR\<ProgId>\CLSID,
 ' HKCR\CLSID\{..}\InprocServer32 Class/CodeBase, as regasm /codebase writes them), calls
 ' OnConnection and OnStartupComplete, shows their toolbars in a window over a real document or
@@ -36,7 +36,7 @@ Public Module Program
             Dim oServer As RegistryKey = Registry.ClassesRoot.CreateSubKey("CLSID\" & strClsid & "\InprocServer32")
             oServer.SetValue("Class", t.FullName)
             oServer.SetValue("CodeBase", New Uri(asm.Location).AbsoluteUri)
-            Dim oAddIn As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\" & strHost & "\Addins\" & strProgId)
+            Dim oAddIn As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Microsoft\Office\" & strHost & "\Addins\" & strProgId)
             oAddIn.SetValue("LoadBehavior", 3, RegistryValueKind.DWord)
             oAddIn.SetValue("FriendlyName", strProgId)
         Next

@@ -66,9 +66,12 @@ int32_t stub_ring(const char *callerId) {
 }
 const char *stub_dialled(void) { return dialled; }
 
+/* Watches the ring file while the line is initialised; ends at lineShutdown so the program can exit. */
+static int watching;
 static void *watch(void *path) {
   for (;;) {
     usleep(300000);
+    if (!callback) { watching = 0; free(path); return NULL; }
     FILE *f = fopen(path, "r");
     if (!f) continue;
     char id[64];
@@ -80,7 +83,6 @@ static void *watch(void *path) {
 }
 
 int32_t lineInitializeExW(uintptr_t *app, void *inst, LINECALLBACK cb, const void *name, DWORD *numDevs, DWORD *apiVersion, void *params) {
-  static int watching;
   callback = cb; *app = APP; *numDevs = 1;
   const char *ring = getenv("TAPI_STUB_RING");
   pthread_t t;

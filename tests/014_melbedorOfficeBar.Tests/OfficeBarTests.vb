@@ -34,7 +34,11 @@ Public Class OfficeBarTests
             "INSERT INTO Project VALUES (1, 'P-1', 'Sommerfest', NULL, NULL);" &
             "INSERT INTO Job (IdJob, IdProject, Number, Caption) VALUES (5, 1, 'J-5', 'Aufbau');" &
             "INSERT INTO StockType2JobGroup VALUES (1, 5, 'Bühne', 1);" &
-            "INSERT INTO StockType2Job VALUES (1, 5, 10, 1, 1, 6, 2, 8.5, 0.9)")
+            "INSERT INTO StockType2Job VALUES (1, 5, 10, 1, 1, 6, 2, 8.5, 0.5);" &
+            "INSERT INTO ServiceType VALUES (1, 'Wartung');" &
+            "INSERT INTO StockItem VALUES (1, 10, NULL, 'SN-1', NULL);" &
+            "INSERT INTO StockTypeService VALUES (7, 1, 'Lampe tauschen', '" & Today.ToString("yyyy-MM-dd") & " 00:00:00', 0, 15);" &
+            "INSERT INTO ServiceType2StockTypeService VALUES (1, 1, 7)")
         Directory.CreateDirectory(strInstall)
         File.WriteAllText(strInstall & "ConnectionSettings.xml", "<configuration><Data.ConnectionSettings><XmlSerializerSection><ConnectionSettings>" &
             "<Server>localhost</Server><Database>" & strDb & "</Database><User></User><EncryptedPassword></EncryptedPassword>" &
@@ -46,7 +50,6 @@ Public Class OfficeBarTests
     Private Shared Function StartHost(ByVal strHost As String) As HostApplication
         OfficeHost.Program.Register(strHost, GetType(Connect).Assembly.Location)
         mdlMain.strConnection = Nothing
-        mdlMain.blnAdvanceDebug = True
         Dim app As New HostApplication("Microsoft " & strHost)
         app.NewFile()
         app.LoadAddIns()
@@ -76,8 +79,9 @@ Public Class OfficeBarTests
         Dim onIdle As EventHandler =
             Sub(sender, e)
                 Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso Not TypeOf f Is frmWait)
-                If frm Is Nothing OrElse failure IsNot Nothing OrElse steps.Count = 0 Then Exit Sub
+                If frm Is Nothing OrElse failure IsNot Nothing Then Exit Sub
                 Try
+                    If steps.Count = 0 Then Throw New InvalidOperationException("unexpected form " & frm.Text)
                     steps.Dequeue()(frm)
                 Catch ex As Exception
                     failure = ex
@@ -104,6 +108,16 @@ Public Class OfficeBarTests
                End Sub
     End Function
 
+    Private Shared Function Press(ByVal strButton As String) As Action(Of Form)
+        Return Sub(frm) CType(frm.Controls.Find(strButton, True)(0), Button).PerformClick()
+    End Function
+
+    Private Shared Function SavedSheet(ByVal app As HostApplication) As Worksheet
+        Dim strFile As String = Path.GetTempFileName() & ".xlsx"
+        app.ActiveWorkbook.SaveAs(strFile)
+        Return New HostApplication("Microsoft Excel").Workbooks.Open(strFile).ActiveSheet
+    End Function
+
     Private Shared Function SavedText(ByVal app As HostApplication) As String
         Dim strFile As String = Path.GetTempFileName() & ".docx"
         app.ActiveDocument.SaveAs(strFile)
@@ -115,9 +129,168 @@ Public Class OfficeBarTests
     Public Sub WordAddressBlocksFollowTheCountrysAddressFormat()
         Dim app As HostApplication = StartHost("Word")
         Click(app, "Adressblock einfügen", Pick(1, 2, 3))
-        Assert.Equal("Meier GmbH" & vbCr & "Hans Meier" & vbCr & "Hauptstr. 1" & vbCr & "80331 München" & vbCr & "Deutschland" & vbCr & vbCr &
-                     "Smith Ltd" & vbCr & "John Paul Smith" & vbCr & "1 High St" & vbCr & "London" & vbCr & "Greater London" & vbCr & "SW1A 1AA" & vbCr & "England" & vbCr & vbCr &
-                     "Acme Inc" & vbCr & "Jane Doe" & vbCr & "5th Ave" & vbCr & "New York NY 10001" & vbCr & "USA" & vbCr & vbCr, SavedText(app))
+        Assert.Equal("Acme Inc" & vbCr & "Jane Doe" & vbCr & "5th Ave" & vbCr & "New York NY 10001" & vbCr & "USA" & vbCr & vbCr &
+                     "Meier GmbH" & vbCr & "Hans Meier" & vbCr & "Hauptstr. 1" & vbCr & "80331 München" & vbCr & "Deutschland" & vbCr & vbCr &
+                     "Smith Ltd" & vbCr & "John Paul Smith" & vbCr & "1 High St" & vbCr & "London" & vbCr & "Greater London" & vbCr & "SW1A 1AA" & vbCr & "England" & vbCr & vbCr, SavedText(app))
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub WordAddressLineIsTabSeparated()
+        Dim app As HostApplication = StartHost("Word")
+        Click(app, "Adresszeile einfügen", Pick(2))
+        Assert.Equal(String.Join(vbTab, New String() {"A-2", "", "Smith Ltd", "", "John", "Paul", "Smith", "1 High St", "London", "Greater London", "SW1A 1AA", "England"}.Concat(Enumerable.Repeat("", 14))) & vbCr, SavedText(app))
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub WordArticleLineHasTheCustomFieldsAndOwner()
+        Dim app As HostApplication = StartHost("Word")
+        Click(app, "Artikelzeile einfügen", Pick(10))
+        Assert.Equal(String.Join(vbTab, New String() {"ST-10", "", "PAR 64", "4", "3", "Scheinwerfer", CStr(8.5D), "0", "0", "0", "0", "rot", "", "", "", "", "", "Eigen", "0", "0", "0", "0", "0", "0"}) & vbCr, SavedText(app))
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub WordJobMaterialList()
+        Dim app As HostApplication = StartHost("Word")
+        Click(app, "Auftragsmaterial einfügen", Pick(5))
+        Assert.Equal(String.Join(vbTab, New String() {"Bühne", "Licht", "Scheinwerfer", "6", "PAR 64", "ST-10", "", CStr(8.5), "50", "51", vbCr}), SavedText(app))
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ExcelAddressTableHasTheCustomFieldHeaders()
+        Dim app As HostApplication = StartHost("Excel")
+        Click(app, "Adresstabelle einfügen", Pick(1))
+        Assert.Equal("Mappe2", app.ActiveWorkbook.Name)
+        Dim oSheet As Worksheet = SavedSheet(app)
+        Assert.Equal({"Nummer", "Kundengruppe", "Debitornummer", "A-1", "Herr", "Deutschland", "Gold"},
+                     {oSheet.Range("A1").Text, oSheet.Range("V1").Text, oSheet.Range("AA1").Text, oSheet.Range("A2").Text, oSheet.Range("D2").Text, oSheet.Range("M2").Text, oSheet.Range("V2").Text})
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ExcelAddressBlocks()
+        Dim app As HostApplication = StartHost("Excel")
+        Click(app, "Adressblöcke einfügen", Pick(1))
+        Dim oSheet As Worksheet = SavedSheet(app)
+        Assert.Equal({"Meier GmbH", "Hans Meier", "Hauptstr. 1", "80331 München"}, {oSheet.Range("A1").Text, oSheet.Range("A2").Text, oSheet.Range("A3").Text, oSheet.Range("A4").Text})
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ExcelArticleAndJobTables()
+        Dim app As HostApplication = StartHost("Excel")
+        Click(app, "Artikeltabelle einfügen", Pick(10))
+        Dim oSheet As Worksheet = SavedSheet(app)
+        Assert.Equal(New Object() {"Custom1", "PAR 64", 8.5, "rot", "Eigen"}, {oSheet.Range("M1").Value, oSheet.Range("C2").Value, oSheet.Range("G2").Value, oSheet.Range("M2").Value, oSheet.Range("S2").Value})
+        Click(app, "Auftragsmaterial einfügen", Pick(5))
+        oSheet = SavedSheet(app)
+        Assert.Equal(New Object() {"Gruppe", "Gesamt", "Bühne", 6.0, 51.0}, {oSheet.Range("A1").Value, oSheet.Range("J1").Value, oSheet.Range("A2").Value, oSheet.Range("D2").Value, oSheet.Range("J2").Value})
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub DocumentsAreLinkedToTheChosenRecords()
+        Dim app As HostApplication = StartHost("Word")
+        app.ActiveDocument.SaveAs(Path.GetTempFileName() & ".docx")
+        Click(app, "Dokument mit Adresse verknüpfen", Pick(2))
+        Click(app, "Dokument mit Service verknüpfen", Pick(7))
+        app.Shutdown()
+        app = StartHost("Excel")
+        app.ActiveWorkbook.SaveAs(Path.GetTempFileName() & ".xlsx")
+        Click(app, "Mappe mit Projekt verknüpfen", Pick(1))
+        app.Shutdown()
+        Dim tbl As DataTable = DataService.ExecuteDataSet("SELECT IdObject, IdShortCutObjectType, Filename, FilePath FROM ShortCut ORDER BY IdShortCut").Tables(0)
+        Assert.Equal({"2 1", "7 4", "1 3"}, tbl.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString & " " & r(1).ToString))
+        Assert.EndsWith("\" & tbl.Rows(2)("Filename").ToString, tbl.Rows(2)("FilePath").ToString)
+        Assert.EndsWith(".xlsx", tbl.Rows(2)("Filename").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub MailMergeOverTheFilteredAddresses()
+        Dim app As HostApplication = StartHost("Word")
+        app.PrinterFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Click(app, "Empfänger auswählen",
+              Sub(frm)
+                  CType(frm, frmMailMergeWizard).CtlCustomSearch1.strActWhereClause = "AddressType.Caption = 'Kunde'"
+                  Press("cmdNext")(frm)
+              End Sub,
+              Sub(frm)
+                  Dim fgd As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm, frmMailMergeWizard).fgdPreview
+                  Assert.Equal(3, fgd.Rows.Count)
+                  Press("cmdOk")(frm)
+              End Sub)
+        Click(app, "Seriendruckfeld einfügen",
+              Sub(frm)
+                  CType(frm, frmSelectMailMergeFields).lstFields.SelectedItem = "Firma"
+                  Press("cmdOk")(frm)
+              End Sub)
+        app.Selection.Range.InsertAfter(vbCr)
+        Click(app, "Serienbrief drucken")
+        Dim strPrinted As String = New HostApplication("Microsoft Word").Documents.Open(Directory.GetFiles(app.PrinterFolder).Single()).DisplayText
+        Assert.Equal("Meier GmbH" & vbCr & vbFormFeed & "Smith Ltd" & vbCr, strPrinted)
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub CustomButtonFillsCellsFromItsSql()
+        Directory.CreateDirectory(strInstall & "settings")
+        File.WriteAllText(strInstall & "settings/melbedorOfficeBar.xml", "<melbedorOfficeBar><Excel><Material><Caption>Material</Caption>" &
+            "<SQL>SELECT StockType.Number, StockType2Job.Factor FROM StockType2Job INNER JOIN StockType ON StockType.IdStockType = StockType2Job.IdStockType WHERE StockType2Job.IdJob = %1</SQL>" &
+            "<StartRow>3</StartRow><Parameter><P1><Location>B1</Location><DataType>Numeric</DataType></P1></Parameter>" &
+            "<Column_Mapping><Index0>1</Index0><Index1>3</Index1></Column_Mapping></Material></Excel></melbedorOfficeBar>")
+        Dim app As HostApplication = StartHost("Excel")
+        app.Range("B1").Value = 5
+        Click(app, "Material")
+        Assert.Equal(New Object() {"ST-10", 6.0}, {app.Range("A3").Value, app.Range("C3").Value})
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ToolbarStartsTheMainProgramFromTheInstallFolder()
+        File.WriteAllText(strInstall & "melbedor.exe", "#!/bin/sh" & vbLf & "pwd > started.txt" & vbLf)
+        Process.Start("chmod", "+x " & strInstall & "melbedor.exe").WaitForExit()
+        Dim app As HostApplication = StartHost("Word")
+        Click(app, "melbedor")
+        Dim intWait As Integer = 0
+        While Not File.Exists(strInstall & "started.txt") AndAlso intWait < 50
+            Threading.Thread.Sleep(100)
+            intWait += 1
+        End While
+        Assert.Equal(strInstall.TrimEnd("/"c), File.ReadAllText(strInstall & "started.txt").Trim())
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub NewAndDeleteStayBehindTheUsersRights()
+        DataService.ExecuteNonQuery("INSERT INTO [User] VALUES (1, NULL, 'anna', 'A', 'Anna'); INSERT INTO UserRight VALUES (1, 1, 'AddressEditing')")
+        Dim app As HostApplication = StartHost("Word")
+        For Each oUser As rentelin.melbedor.ObjectModel.User In {Nothing, New rentelin.melbedor.ObjectModel.User(1)}
+            rentelin.melbedor.Settings.Session.PrgSet.oejLoggedUser = oUser
+            Click(app, "Adressblock einfügen",
+                  Sub(frm)
+                      CType(frm, frmAddressManSel2).fgdSelect.SelectedId = 1
+                      Assert.Equal({oUser IsNot Nothing, False}, {CType(frm, frmAddressManSel2).cmdNew.Enabled, CType(frm, frmAddressManSel2).cmdDelete.Enabled})
+                      Press("cmdCancel")(frm)
+                  End Sub)
+        Next
+        rentelin.melbedor.Settings.Session.PrgSet.oejLoggedUser = Nothing
+        Assert.Equal("", app.ActiveDocument.Text)
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub ServicePickerListsTheNext30Days()
+        DataService.ExecuteNonQuery("INSERT INTO StockTypeService VALUES (8, 1, 'Prüfung', '" & Today.AddDays(40).ToString("yyyy-MM-dd") & " 00:00:00', 0, 20)")
+        Dim app As HostApplication = StartHost("Word")
+        Click(app, "Dokument mit Service verknüpfen",
+              Sub(frm)
+                  Dim fgd As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm, frmStockTypeServiceManSel2).fgdSelect
+                  Assert.Equal({"Lampe tauschen"}, Enumerable.Range(fgd.Rows.Fixed, fgd.Rows.Count - fgd.Rows.Fixed).Select(Function(r) CStr(fgd(r, 2))))
+                  Press("cmdCancel")(frm)
+              End Sub)
         app.Shutdown()
     End Sub
 End Class
