@@ -1,11 +1,9 @@
 using System;
-using Microsoft.Win32;
 using C1.Util.Licensing;
 
 /// <summary>
-/// A licence key in its text form "product code-serial". A key with no serial after the product
-/// code is restricted. Installed keys are looked up by assembly name under
-/// HKCU\Software\VelteNor\Licenses and count only for a product the assembly declares.
+/// A licence key in its text form "product code-serial". Nothing in the product says how a key is
+/// verified, so no key text is accepted and no installed key is found: every copy runs unlicensed.
 /// </summary>
 internal class LicenseKey
 {
@@ -13,11 +11,7 @@ internal class LicenseKey
 
 	internal void SetKeyText(string keyText)
 	{
-		if (keyText == null || keyText.Trim().Length == 0)
-		{
-			throw new ArgumentException("Empty licence key.");
-		}
-		_keyText = keyText.Trim();
+		throw new ArgumentException("The licence key can't be verified.");
 	}
 
 	internal string GetKeyText()
@@ -38,28 +32,10 @@ internal class LicenseKey
 	}
 
 	/// <summary>
-	/// The installed key of the type's assembly, or null when none is installed.
+	/// The installed key of the type's assembly: none can be found.
 	/// </summary>
 	internal static LicenseKey FindForType(Type type)
 	{
-		using (RegistryKey keys = Registry.CurrentUser.OpenSubKey("Software\\VelteNor\\Licenses"))
-		{
-			string keyText = keys == null ? null : keys.GetValue(type.Assembly.GetName().Name) as string;
-			if (keyText == null || keyText.Trim().Length == 0)
-			{
-				return null;
-			}
-			LicenseKey key = new LicenseKey();
-			key.SetKeyText(keyText);
-			// Only a key for a product that the type's assembly declares counts.
-			foreach (C1ProductInfoAttribute attr in type.Assembly.GetCustomAttributes(typeof(C1ProductInfoAttribute), true))
-			{
-				if (attr.ProductCode == key.GetProductCode())
-				{
-					return key;
-				}
-			}
-			return null;
-		}
+		return null;
 	}
 }

@@ -82,7 +82,6 @@ Public Class ctlSelectAddress
         End Try
     End Sub
     Private Sub CtlCustomSearch1_NeedObject(ByVal strObjectType As String, ByVal strViewCaption As String, ByRef strReturnValue As String, ByRef intReturnId As Integer) Handles CtlCustomSearch1.NeedObject
-        If Not TypeOf Settings.Session.PrgSet.oMdiMain Is IejApp Then Exit Sub
         Select Case strObjectType
             Case "melbedor.objectmodel.stocktype"
                 Dim oSt As ObjectModel.StockType = Nothing

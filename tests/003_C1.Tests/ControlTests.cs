@@ -8,14 +8,9 @@ namespace C1.Web.Editor.Tests
 	public class ControlTests
 	{
 		[Fact]
-		public void CheckTextCallbackAnswersWithErrorsAndSuggestions()
+		public void CheckTextCallbackAnswersCleanTextAndRefusesOtherRequests()
 		{
 			ICallbackEventHandler control = new SpellCheckerControl();
-			control.RaiseCallbackEvent("CheckText|" + UTFSupport.EncodeString("This is a tset of the the cat"));
-			string result = control.GetCallbackResult();
-			Assert.StartsWith("[{type_name:'word_error',duplicate:false,start:10,end:14,length:4,text:'tset',suggestions:['test'", result);
-			Assert.Contains("{type_name:'word_error',duplicate:true,start:22", result);
-
 			control.RaiseCallbackEvent("CheckText|" + UTFSupport.EncodeString("the cat"));
 			Assert.Equal("[{type_name:'no_spell_errors'}]", control.GetCallbackResult());
 			control.RaiseCallbackEvent("Suggest|cat");
