@@ -1,7 +1,3 @@
-Imports Microsoft.Office.Core
-Imports System.IO
-Imports System.Xml
-
 Partial Public Class Connect
 
     ''' <summary>
@@ -13,7 +9,7 @@ Partial Public Class Connect
             mdlMain.Main()
             strInstallPath = GetInstallPath()
             strVersion = CStr(applicationObject.Version)
-            omelbedorBar = applicationObject.CommandBars.Add("melbedor", MsoBarPosition.msoBarTop, , True)
+            omelbedorBar = applicationObject.CommandBars.Add("melbedor", Microsoft.Office.Core.MsoBarPosition.msoBarTop, , True)
             omelbedorBar.Visible = True
 
             Select Case CStr(applicationObject.Name)
@@ -27,13 +23,13 @@ Partial Public Class Connect
                     butWordAddress = InsertButtonMenu(butWordAddress, "Adressblock einfügen", "WordAddress", "", butWordAddressPopup)
                     butWordAddressLine = InsertButtonMenu(butWordAddressLine, "Adresszeile einfügen", "WordAddressLine", "", butWordAddressPopup)
                     butWordAddressDoc = InsertButtonMenu(butWordAddressDoc, "Dokument mit Adresse verknüpfen", "WordAddressDoc", "", butWordAddressPopup)
-                    butWordStockTypePopup = InsertPopupMenu(butWordStockTypePopup, "Artikel ")
+                    butWordStockTypePopup = InsertPopupMenu(butWordStockTypePopup, "Artikelstamm")
                     butWordStockTypeLine = InsertButtonMenu(butWordStockTypeLine, "Artikelzeile einfügen", "WordStockTypeLine", "", butWordStockTypePopup)
                     butWordStockTypeDoc = InsertButtonMenu(butWordStockTypeDoc, "Dokument mit Artikel verknüpfen", "WordStockTypeDoc", "", butWordStockTypePopup)
                     butWordJobPopup = InsertPopupMenu(butWordJobPopup, "Aufträge")
                     butWordJobLine = InsertButtonMenu(butWordJobLine, "Auftragsmaterial einfügen", "WordJobLine", "", butWordJobPopup)
                     butWordJobDoc = InsertButtonMenu(butWordJobDoc, "Dokument mit Projekt verknüpfen", "WordJobDoc", "", butWordJobPopup)
-                    butWordServicePopup = InsertPopupMenu(butWordServicePopup, "Service ")
+                    butWordServicePopup = InsertPopupMenu(butWordServicePopup, "Serviceaufträge")
                     butWordServiceDoc = InsertButtonMenu(butWordServiceDoc, "Dokument mit Service verknüpfen", "WordServiceDoc", "", butWordServicePopup)
                     butWordMailMergePopup = InsertPopupMenu(butWordMailMergePopup, "Serienbrief")
                     butWordMailMergeWizard = InsertButtonMenu(butWordMailMergeWizard, "Empfänger auswählen", "WordMailMergeWizard", "", butWordMailMergePopup)
@@ -50,13 +46,13 @@ Partial Public Class Connect
                     butExcelAddress = InsertButtonMenu(butExcelAddress, "Adressblöcke einfügen", "ExcelAddress", "", butExcelAddressPopup)
                     butExcelAddressLine = InsertButtonMenu(butExcelAddressLine, "Adresstabelle einfügen", "ExcelAddressLine", "", butExcelAddressPopup)
                     butExcelAddressDoc = InsertButtonMenu(butExcelAddressDoc, "Mappe mit Adresse verknüpfen", "ExcelAddressDoc", "", butExcelAddressPopup)
-                    butExcelStockTypePopup = InsertPopupMenu(butExcelStockTypePopup, "Artikel ")
+                    butExcelStockTypePopup = InsertPopupMenu(butExcelStockTypePopup, "Artikelstamm")
                     butExcelStockTypeLine = InsertButtonMenu(butExcelStockTypeLine, "Artikeltabelle einfügen", "ExcelStockTypeLine", "", butExcelStockTypePopup)
                     butExcelStockTypeDoc = InsertButtonMenu(butExcelStockTypeDoc, "Mappe mit Artikel verknüpfen", "ExcelStockTypeDoc", "", butExcelStockTypePopup)
                     butExcelJobPopup = InsertPopupMenu(butExcelJobPopup, "Aufträge")
                     butExcelJobLine = InsertButtonMenu(butExcelJobLine, "Auftragsmaterial einfügen", "ExcelJobLine", "", butExcelJobPopup)
                     butExcelJobDoc = InsertButtonMenu(butExcelJobDoc, "Mappe mit Projekt verknüpfen", "ExcelJobDoc", "", butExcelJobPopup)
-                    butExcelServicePopup = InsertPopupMenu(butExcelServicePopup, "Service ")
+                    butExcelServicePopup = InsertPopupMenu(butExcelServicePopup, "Serviceaufträge")
                     butExcelServiceDoc = InsertButtonMenu(butExcelServiceDoc, "Mappe mit Service verknüpfen", "ExcelServiceDoc", "", butExcelServicePopup)
             End Select
             butRefresh = InsertButtonMenu(butRefresh, "Aktualisieren", "Refresh", "Eigene Schaltflächen neu laden", Nothing)
@@ -84,19 +80,19 @@ Partial Public Class Connect
         If Not oNewMenuButton Is Nothing Then oNewMenuButton.Delete()
         oNewMenuButton = Nothing
         oXmlApp = Nothing
-        blnXmlExists = File.Exists(strInstallPath & "settings\melbedorOfficeBar.xml")
+        blnXmlExists = IO.File.Exists(strInstallPath & "settings\melbedorOfficeBar.xml")
         If Not blnXmlExists Then Exit Sub
-        oXml = New XmlDocument
+        oXml = New System.Xml.XmlDocument
         oXml.Load(strInstallPath & "settings\melbedorOfficeBar.xml")
         oXmlRoot = oXml.DocumentElement
         oXmlApp = oXmlRoot.SelectSingleNode(CStr(applicationObject.Name).Replace("Microsoft ", ""))
         If oXmlApp Is Nothing Then Exit Sub
         oNewMenuButton = InsertPopupMenu(oNewMenuButton, "Eigene")
         Dim i As Integer = 0
-        For Each oNode As XmlNode In oXmlApp.SelectNodes("*[Caption]")
+        For Each oNode As System.Xml.XmlNode In oXmlApp.SelectNodes("*[Caption]")
             i += 1
             If i > 9 Then Exit For
-            Dim oButton As CommandBarButton = InsertButtonMenu(Nothing, oNode.SelectSingleNode("Caption").InnerText, oNode.Name, "", oNewMenuButton)
+            Dim oButton As Microsoft.Office.Core.CommandBarButton = InsertButtonMenu(Nothing, oNode.SelectSingleNode("Caption").InnerText, oNode.Name, "", oNewMenuButton)
             AddHandler oButton.Click, AddressOf CustomButtonClicked
             Select Case i
                 Case 1 : oNewButton1 = oButton

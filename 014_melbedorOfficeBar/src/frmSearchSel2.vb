@@ -1,5 +1,3 @@
-Imports rentelin.Framework.Windows.Forms
-
 ''' <summary>
 ''' The selection dialog behind frmStockTypeManSel2, frmJobManSel2 and frmProjectManSel2: a keyword
 ''' box over a list that the stored procedure strProcedure fills (its first column the id). Ok
@@ -14,9 +12,9 @@ Public MustInherit Class frmSearchSel2
     Private ReadOnly strProcedure As String
     Private pblnMultiSelect As Boolean
 
-    Private WithEvents oRefreshDelay As RefreshDelay
+    Private WithEvents oRefreshDelay As rentelin.Framework.Windows.Forms.RefreshDelay
     Friend WithEvents txtSearch As New TextBox
-    Friend WithEvents fgdSelect As New CustomFlexGrid
+    Friend WithEvents fgdSelect As New rentelin.Framework.Windows.Forms.CustomFlexGrid
     Friend WithEvents cmdOk As New Button
     Friend WithEvents cmdCancel As New Button
 
@@ -62,9 +60,9 @@ Public MustInherit Class frmSearchSel2
     End Property
 
     Private Sub frmSearchSel2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim oFormSettings As New ejFormSettings(Me, "rentelin software\melbedor 3.0", "OfficeWindowSettings.xml")
-        oFormSettings.Load(ejFormSettings.enmLoadSave.Xml, "OfficeForm", Nothing)
-        oRefreshDelay = New RefreshDelay(New Control() {txtSearch})
+        Dim oFormSettings As New rentelin.Framework.Windows.Forms.ejFormSettings(Me, "rentelin software\melbedor 3.0", "OfficeWindowSettings.xml")
+        oFormSettings.Load(rentelin.Framework.Windows.Forms.ejFormSettings.enmLoadSave.Xml, "OfficeForm", Nothing)
+        oRefreshDelay = New rentelin.Framework.Windows.Forms.RefreshDelay(New Control() {txtSearch})
         FillfgdSelect()
     End Sub
 
@@ -103,8 +101,8 @@ Public MustInherit Class frmSearchSel2
     End Sub
 
     Private Sub frmSearchSel2_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closed
-        Dim oFormSettings As New ejFormSettings(Me, "rentelin software\melbedor 3.0", "OfficeWindowSettings.xml")
-        oFormSettings.Save(ejFormSettings.enmLoadSave.Xml, "OfficeForm")
+        Dim oFormSettings As New rentelin.Framework.Windows.Forms.ejFormSettings(Me, "rentelin software\melbedor 3.0", "OfficeWindowSettings.xml")
+        oFormSettings.Save(rentelin.Framework.Windows.Forms.ejFormSettings.enmLoadSave.Xml, "OfficeForm")
     End Sub
 End Class
 

@@ -72,7 +72,7 @@ Public Class OfficeBarTests
         Return Nothing
     End Function
 
-    ''' <summary>Clicks the toolbar button; each idle turn with a dialog open takes the script's next step on it.</summary>
+    ''' <summary>Clicks the toolbar button; each timer tick with a dialog open takes the script's next step on it.</summary>
     Private Shared Sub Click(ByVal app As HostApplication, ByVal strCaption As String, ByVal ParamArray script() As Action(Of Form))
         Dim steps As New Queue(Of Action(Of Form))(script)
         Dim failure As Exception = Nothing
@@ -88,11 +88,13 @@ Public Class OfficeBarTests
                     frm.Close()
                 End Try
             End Sub
-        AddHandler Application.Idle, onIdle
+        Dim tick As New Timer With {.Interval = 100}
+        AddHandler tick.Tick, onIdle
+        tick.Start()
         Try
             Find(app.CommandBars("melbedor").Controls, strCaption).Execute()
         Finally
-            RemoveHandler Application.Idle, onIdle
+            tick.Dispose()
         End Try
         If failure IsNot Nothing Then Throw failure
         Assert.Empty(steps)
@@ -285,6 +287,7 @@ Public Class OfficeBarTests
     Public Sub ServicePickerListsTheNext30Days()
         DataService.ExecuteNonQuery("INSERT INTO StockTypeService VALUES (8, 1, 'Prüfung', '" & Today.AddDays(40).ToString("yyyy-MM-dd") & " 00:00:00', 0, 20)")
         Dim app As HostApplication = StartHost("Word")
+        app.ActiveDocument.SaveAs(Path.GetTempFileName() & ".docx")
         Click(app, "Dokument mit Service verknüpfen",
               Sub(frm)
                   Dim fgd As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm, frmStockTypeServiceManSel2).fgdSelect
