@@ -18,6 +18,8 @@ Public Class Write64WOWTests
             Assert.NotNull(copy)
             Assert.Equal("/opt/melbedor/", copy.GetValue("InstallLocation"))
         End Using
+        Registry.LocalMachine.DeleteSubKeyTree(InstallerKey)
+        Registry.LocalMachine.DeleteSubKeyTree(InstallerKey.Replace("SOFTWARE\", "SOFTWARE\Wow6432Node\"))
     End Sub
 
     <Fact>

@@ -43,18 +43,21 @@ Public Class OfficeBarTests
         File.WriteAllText(strInstall & "ConnectionSettings.xml", "<configuration><Data.ConnectionSettings><XmlSerializerSection><ConnectionSettings>" &
             "<Server>localhost</Server><Database>" & strDb & "</Database><User></User><EncryptedPassword></EncryptedPassword>" &
             "</ConnectionSettings></XmlSerializerSection></Data.ConnectionSettings></configuration>")
+        Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Products\71180C6F9A8ED104FBF1F7996D4BD895", False)
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\{F3AF139B-7845-407C-9404-0D75D37E92EB}").SetValue("InstallLocation", strInstall)
     End Sub
 
-    ''' <summary>Starts the host with the add-in registered for it and waits for the add-in's settings thread.</summary>
+    ''' <summary>Starts the host with the add-in registered for it and waits for the add-in's settings thread to finish.</summary>
     Private Shared Function StartHost(ByVal strHost As String) As HostApplication
         OfficeHost.Program.Register(strHost, GetType(Connect).Assembly.Location)
         mdlMain.strConnection = Nothing
+        rentelin.melbedor.Settings.Session.PrgSet.strStockType_Custom(4) = Nothing
         Dim app As New HostApplication("Microsoft " & strHost)
         app.NewFile()
         app.LoadAddIns()
         Dim intWait As Integer = 0
-        While mdlMain.strConnection Is Nothing AndAlso intWait < 100
+        ' ReadSettings writes the last custom field caption last.
+        While rentelin.melbedor.Settings.Session.PrgSet.strStockType_Custom(4) Is Nothing AndAlso intWait < 300
             Threading.Thread.Sleep(100)
             intWait += 1
         End While
