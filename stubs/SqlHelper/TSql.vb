@@ -108,16 +108,8 @@ Friend NotInheritable Class TSql
     Private Shared Function NestJoins(ByVal sql As String) As String
         Dim froms As MatchCollection = Regex.Matches(sql, "\bFROM\b", Opts)
         For f As Integer = froms.Count - 1 To 0 Step -1
-            Dim start As Integer = froms(f).Index + 4, i As Integer = start, depth As Integer = 0
-            Do While i < sql.Length
-                If sql(i) = "("c Then depth += 1
-                If sql(i) = ")"c Then
-                    If depth = 0 Then Exit Do
-                    depth -= 1
-                End If
-                If depth = 0 AndAlso (sql(i) = ";"c OrElse New Regex("\G(?<![\w.])(WHERE|GROUP|ORDER|HAVING|UNION|LIMIT)\b", Opts).IsMatch(sql, i)) Then Exit Do
-                i += 1
-            Loop
+            Dim start As Integer = froms(f).Index + 4
+            Dim i As Integer = SpanEnd(sql, start, ClauseAfterFrom)
             Dim tokens As New List(Of String)
             For Each t As Match In Regex.Matches(sql.Substring(start, i - start), "\((?>[^()]+|\((?<d>)|\)(?<-d>))*(?(d)(?!))\)|[^\s()]+")
                 tokens.Add(t.Value)
@@ -136,6 +128,26 @@ Friend NotInheritable Class TSql
             End If
         Next
         Return sql
+    End Function
+
+    Private Shared ReadOnly ClauseAfterFrom As New Regex("\G(?<![\w.])(WHERE|GROUP|ORDER|HAVING|UNION|LIMIT)\b", Opts)
+
+    ''' <summary>
+    ''' Where the span that starts at start ends, at its own parenthesis depth: before the closing
+    ''' parenthesis of what holds it, a ";", or a match of stopAt (when given).
+    ''' </summary>
+    Private Shared Function SpanEnd(ByVal sql As String, ByVal start As Integer, ByVal stopAt As Regex) As Integer
+        Dim depth As Integer = 0, i As Integer = start
+        Do While i < sql.Length
+            If sql(i) = "("c Then depth += 1
+            If sql(i) = ")"c Then
+                If depth = 0 Then Exit Do
+                depth -= 1
+            End If
+            If depth = 0 AndAlso (sql(i) = ";"c OrElse (stopAt IsNot Nothing AndAlso stopAt.IsMatch(sql, i))) Then Exit Do
+            i += 1
+        Loop
+        Return i
     End Function
 
     Private Shared Function IsJoinWord(ByVal token As String) As Boolean
@@ -170,16 +182,7 @@ Friend NotInheritable Class TSql
             Dim m As Match = Regex.Match(sql, "\bSELECT(\s+DISTINCT)?\s+TOP\s*\(?\s*(\d+)\s*\)?(\s+PERCENT)?", Opts)
             If Not m.Success Then Return sql
             Dim limit As String = If(m.Groups(3).Success, "", " LIMIT " & m.Groups(2).Value)
-            Dim depth As Integer = 0, i As Integer = m.Index + m.Length
-            Do While i < sql.Length
-                If sql(i) = "("c Then depth += 1
-                If sql(i) = ")"c Then
-                    If depth = 0 Then Exit Do
-                    depth -= 1
-                End If
-                If sql(i) = ";"c AndAlso depth = 0 Then Exit Do
-                i += 1
-            Loop
+            Dim i As Integer = SpanEnd(sql, m.Index + m.Length, Nothing)
             sql = sql.Substring(0, m.Index) & "SELECT" & m.Groups(1).Value & " " & sql.Substring(m.Index + m.Length, i - m.Index - m.Length).TrimEnd() & limit & " " & sql.Substring(i)
         Loop
     End Function
