@@ -15,10 +15,10 @@
 			table.Columns.Add("Category", typeof(string));
 			table.Columns.Add("Supplier", typeof(string));
 			table.Columns.Add("Price", typeof(decimal));
+			table.Rows.Add(4, "Bread", "Food", "South", 2.25m);
 			table.Rows.Add(1, "Tea & Lemon", "Drinks", "North", 3.5m);
 			table.Rows.Add(2, "Coffee", "Drinks", "North", 4m);
 			table.Rows.Add(3, "Juice", "Drinks", "South", 2m);
-			table.Rows.Add(4, "Bread", "Food", "South", 2.25m);
 			table.Rows.Add(5, "Cheese", "Food", "South", 6m);
 			table.Rows.Add(6, "Soap", "Home", "East", 1.5m);
 			Session["Products"] = table;

@@ -956,7 +956,7 @@ namespace C1.Web.C1WebGrid
 		}
 
 		/// <summary>
-		/// The rows in order: by the grouped columns first (in their group order), then by the
+		/// The rows in order: by the group levels first (in their level order), then by the
 		/// sort expression; an expression may name several fields, separated by commas.
 		/// </summary>
 		private IList SortRows(IEnumerable data)
@@ -970,10 +970,9 @@ namespace C1.Web.C1WebGrid
 					rows.Add(row);
 
 			List<KeyValuePair<string, bool>> keys = new List<KeyValuePair<string, bool>>();
-			if (!AutoGenerateColumns)
-				for (int i = 0; i < GroupedColumns.Count; i++)
-					foreach (string field in DataFieldHelper.SplitFieldNames(GetSortField(GroupedColumns[i])))
-						keys.Add(new KeyValuePair<string, bool>(field, GroupedColumns[i].SortDirection != C1SortDirection.Descending));
+			foreach (C1Column level in GroupLevels())
+				foreach (string field in DataFieldHelper.SplitFieldNames(GetSortField(level)))
+					keys.Add(new KeyValuePair<string, bool>(field, level.SortDirection != C1SortDirection.Descending));
 			if (SortDirection != C1SortDirection.NotSet)
 				foreach (string field in DataFieldHelper.SplitFieldNames(SortExpression))
 					keys.Add(new KeyValuePair<string, bool>(field, SortDirection == C1SortDirection.Ascending));
@@ -1408,6 +1407,16 @@ namespace C1.Web.C1WebGrid
 			int level;
 			if (!rowId.StartsWith("GH") || !int.TryParse(rowId.Substring(rowId.IndexOf('-') + 1), out level))
 				return null;
+			List<C1Column> levels = GroupLevels();
+			return (level >= 1 && level <= levels.Count) ? levels[level - 1].GroupInfo : null;
+		}
+
+		/// <summary>
+		/// The group levels in their numbering order: the grouped columns, then the other columns
+		/// with a group position, as GroupRowBuilder numbers them.
+		/// </summary>
+		private List<C1Column> GroupLevels()
+		{
 			List<C1Column> levels = new List<C1Column>();
 			if (!AutoGenerateColumns)
 				for (int i = 0; i < GroupedColumns.Count; i++)
@@ -1419,7 +1428,7 @@ namespace C1.Web.C1WebGrid
 				if (column != null && column.GroupInfoData != null && !column.Grouped && column.GroupInfoData.Position != GroupPositionEnum.None)
 					levels.Add(column);
 			}
-			return (level >= 1 && level <= levels.Count) ? levels[level - 1].GroupInfo : null;
+			return levels;
 		}
 
 		#endregion

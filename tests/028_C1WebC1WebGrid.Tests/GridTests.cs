@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.IO;
+using System.Text.RegularExpressions;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 using C1.Web.C1WebGrid.Util.Serialization;
@@ -148,6 +149,22 @@ namespace C1.Web.C1WebGrid.Tests
 			((IPostBackEventHandler)grid).RaisePostBackEvent("Ungroup$0");
 			Assert.Empty(grid.GroupedColumns);
 			Assert.True(category.Visible);
+		}
+
+		[Fact]
+		public void SortingKeepsEachGroupTogetherAndSortsInside()
+		{
+			DataTable data = Products();
+			data.Rows.Add(5, "Tea", "Drinks", "North", 1m);
+			C1BoundColumn category = Bound("Category");
+			category.GroupInfo.Position = GroupPositionEnum.Header;
+			C1BoundColumn price = Bound("Price", "{0:0.00}");
+			price.Aggregate = AggregateEnum.Sum;
+			C1WebGrid grid = Grid(data, category, Bound("Name"), price);
+			((IPostBackEventHandler)grid).RaisePostBackEvent("Sort$2:Price");
+			string html = Render(grid).Replace("\r", "").Replace("\n", "");
+			Assert.Single(Regex.Matches(html, "Category: Drinks"));
+			Assert.Matches("Category: Drinks</span></td><td>8.50</td>.*Tea.*A&amp;B.*Coffee.*Category: Food</span></td><td>8.00</td>.*Bread.*Cheese", html);
 		}
 
 		[Fact]

@@ -59,9 +59,9 @@ namespace C1.Web.C1WebGrid.Tests
 				Assert.Contains("<td>4.75</td>", page);
 
 				Post("Grid", "Sort$3:Price");
-				Assert.Matches("id=6\">Soap.*id=3\">Juice.*id=1\">Tea", page.Replace("\n", ""));
+				Assert.Matches("id=3\">Juice.*id=1\">Tea.*id=4\">Bread", page.Replace("\n", ""));
 				Post("Grid", "Delete$0");
-				Assert.DoesNotContain("Soap", page);
+				Assert.DoesNotContain("Juice", page);
 				Post("Grid", "Select$0");
 				Assert.Contains("background-color:Yellow", page);
 
