@@ -4,7 +4,11 @@
 ''' </summary>
 Module Program
 
+    ' Code page 850 as Windows has it (stubs/CodePage850), for the plug-ins that write in it (Datev).
+    Private ReadOnly codePage850Provider As New CodePage850.CodePage850Provider()
+
     Function Main(ByVal args() As String) As Integer
+        Text.Encoding.RegisterProvider(codePage850Provider)
         Dim command As String = If(args.Length > 0, args(0).ToLowerInvariant(), "")
         Dim rest() As String = args.Skip(1).ToArray()
         Select Case command

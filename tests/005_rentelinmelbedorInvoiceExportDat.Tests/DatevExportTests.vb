@@ -19,6 +19,8 @@ Public Class DatevExportTests
         Assert.Contains("+59500a10001bBV001c", records)
         Assert.Contains("+5010a70002bL4711c", records)
         Assert.Contains("x5010yz", records)
+        ' The field separator after the caption, Chr(28), is the byte 0x1C.
+        Assert.Equal(&H1C, CInt(data(records.IndexOf(Chr(30) & "Fest") + 5)))
         Assert.True(File.Exists(Path.Combine(folder, "DE002.notej")))
         Dim archive As String = Directory.GetDirectories(Path.Combine(folder, "DATEV_Archiv")).Single()
         Assert.Equal(data, File.ReadAllBytes(Path.Combine(archive, "DE001")))

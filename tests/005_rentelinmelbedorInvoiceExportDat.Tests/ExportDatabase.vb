@@ -4,7 +4,7 @@ Imports rentelin.Framework.Data
 ''' <summary>
 ''' For the invoice export tests: a fresh database from the schema holding invoice 1 (one item of
 ''' 500 net, VAT 19 %), its payment 1, purchase invoice 1 (50 net), and invoice 2 without address
-''' account and custom number; and a run of "melbedor export" with a plug-in.
+''' account and custom number; and a run of "melbedor export" with a plug-in, from melbedor's start.
 ''' </summary>
 Module ExportDatabase
 
@@ -34,7 +34,7 @@ Module ExportDatabase
     End Function
 
     Function Export(ByVal exporterType As Type, ByVal ParamArray args() As String) As Integer
-        Return Global.melbedor.ExportCommand.Run(New String() {exporterType.Assembly.Location}.Concat(args).ToArray())
+        Return Global.melbedor.Program.Main(New String() {"export", exporterType.Assembly.Location}.Concat(args).ToArray())
     End Function
 
 End Module
