@@ -64,16 +64,20 @@ Public Class ScannerApplicationTests
 
     <Fact>
     Public Sub DragScanLineOverArticleBarcode_ShowsItOnTheDisplay()
-        OnUi(Function()
+        ' While the line is over it, the barcode shows the green picture.
+        Dim green As Drawing.Image = OnUi(Function()
                  _scanner.fgdStockType.Select(1, 2)
                  ' The cursor where the scan line lands in the middle of the article's barcode.
                  Dim pic As PictureBox = _scanner.picBarcodeStockType
                  Cursor.Position = New Drawing.Point(0, pic.Top + pic.Height \ 2 + _scanner.tabSelect.Top + _scanner.Top + _scanner.Height - _scanner.ClientSize.Height - 20)
                  Raise(_scanner.lblScan, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
+                 Dim shown As Drawing.Image = pic.Image
                  Raise(_scanner.lblScan, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
-                 Return 0
+                 Return shown
              End Function)
 
+        Assert.NotNull(green)
+        Assert.Same(OnUi(Function() _scanner.picBarcodeGreen.Image), green)
         Assert.Equal("4000002         ", Line(1))
         Assert.True(OnUi(Function() _scanner.Display1.picLedGreen.Visible))
     End Sub
