@@ -8,9 +8,10 @@
 '''     &lt;Field caption="Mietpreis" field="StockType.LeasePrice" type="Numeric" /&gt;
 '''     &lt;Field caption="Warengruppe" field="StockType.IdStockTypeCategory" type="Object" object="melbedor.objectmodel.stocktypecategory" /&gt;
 ''' </code>
-''' The conditions, joined by AND, become strActWhereClause (without "WHERE") once the caller's
-''' TestTheWhereClause accepts them. The clause is handed on as text, so each value is checked
-''' for its type and strings are quoted.
+''' The conditions, joined by AND, become the filter once the caller's TestTheWhereClause accepts
+''' them; OK with conditions puts the filter in force, OK without any takes it out. strActWhereClause
+''' is the clause in force (without "WHERE"), "" while there is none. The clause is handed on as
+''' text, so each value is checked for its type and strings are quoted.
 ''' </summary>
 Public Class ctlCustomSearch
     Inherits UserControl
@@ -38,26 +39,37 @@ Public Class ctlCustomSearch
 
     Private WithEvents cmdFilter As New Button
     Private ReadOnly poFields As New List(Of XmlElement)
+    Private pblnEnabled As Boolean
+    Private pstrWhere As String = ""
 
     Public Sub New()
+        cmdFilter.Name = "cmdFilter"
         cmdFilter.Text = "..."
         cmdFilter.Dock = DockStyle.Fill
-        cmdFilter.Enabled = False
         Me.Controls.Add(cmdFilter)
     End Sub
 
+    ''' <summary>Whether the filter is in force; a change sets strActWhereClause and raises ActivateChanged.</summary>
     Public Property blnEnabled() As Boolean
         Get
-            Return cmdFilter.Enabled
+            Return pblnEnabled
         End Get
         Set(ByVal value As Boolean)
-            cmdFilter.Enabled = value
+            If value = pblnEnabled Then Exit Property
+            pblnEnabled = value
+            ApplyFilter()
         End Set
     End Property
+
+    Private Sub ApplyFilter()
+        strActWhereClause = If(pblnEnabled, pstrWhere, "")
+        RaiseEvent ActivateChanged(pblnEnabled)
+    End Sub
 
     ''' <summary>Reads the fields of strConfigObjects from strXMLConfigPath.</summary>
     Public Sub Init(ByVal oXmlSettings As XmlDocument)
         Me.oXMLSettings = oXmlSettings
+        strActWhereClause = If(pblnEnabled, pstrWhere, "")
         poFields.Clear()
         If strXMLConfigPath = "" OrElse Not IO.File.Exists(strXMLConfigPath) OrElse strConfigObjects Is Nothing Then Exit Sub
         Dim oConfig As New XmlDocument
@@ -84,6 +96,7 @@ Public Class ctlCustomSearch
         frm.FormBorderStyle = Global.System.Windows.Forms.FormBorderStyle.FixedDialog
         frm.StartPosition = FormStartPosition.CenterParent
         frm.ClientSize = New Size(440, 236)
+        cboField.Name = "cboField"
         cboField.DropDownStyle = ComboBoxStyle.DropDownList
         cboField.SetBounds(8, 8, 160, 21)
         For Each oField As XmlElement In poFields
@@ -93,12 +106,15 @@ Public Class ctlCustomSearch
         cboOperator.Items.AddRange(New Object() {"=", "<>", "<", ">", "<=", ">=", "LIKE"})
         cboOperator.SelectedIndex = 0
         cboOperator.SetBounds(172, 8, 56, 21)
+        txtValue.Name = "txtValue"
         txtValue.SetBounds(232, 8, 120, 21)
         cmdPick.Text = "..."
         cmdPick.SetBounds(356, 7, 24, 24)
+        cmdAdd.Name = "cmdAdd"
         cmdAdd.Text = "+"
         cmdAdd.SetBounds(384, 7, 48, 24)
         lstConditions.SetBounds(8, 36, 424, 156)
+        cmdOK.Name = "cmdOK"
         cmdOK.Text = "OK"
         cmdOK.SetBounds(272, 200, 76, 26)
         cmdCancel.Text = "Abbrechen"
@@ -138,10 +154,11 @@ Public Class ctlCustomSearch
                     MessageBox.Show("Der Filter ist ungültig.", "Filter")
                     Exit Sub
                 End If
-                strActWhereClause = strWhere
+                pstrWhere = strWhere
+                pblnEnabled = strWhere <> ""
                 If octlCustomSearchPreview IsNot Nothing Then octlCustomSearchPreview.Text = String.Join(" UND ", ToStrings(lstConditions.Items))
                 frm.DialogResult = DialogResult.OK
-                RaiseEvent ActivateChanged(strWhere <> "")
+                ApplyFilter()
             End Sub
         frm.ShowDialog(Me)
     End Sub

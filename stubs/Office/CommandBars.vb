@@ -32,9 +32,17 @@ Namespace Microsoft.Office.Core
 
         Private ReadOnly bars As New List(Of CommandBar)
 
+        ''' <summary>The host's own: a toolbar or one of its controls was added or deleted.</summary>
+        Public Event Changed As EventHandler
+
+        Friend Sub OnChanged()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
         Public Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal Position As Object = Nothing, Optional ByVal MenuBar As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBar
             Dim bar As New CommandBar(Me, CStr(Name), If(Position Is Nothing, MsoBarPosition.msoBarFloating, CType(Position, MsoBarPosition)))
             bars.Add(bar)
+            OnChanged()
             Return bar
         End Function
 
@@ -59,6 +67,7 @@ Namespace Microsoft.Office.Core
 
         Friend Sub Remove(ByVal bar As CommandBar)
             bars.Remove(bar)
+            OnChanged()
         End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of CommandBar) Implements IEnumerable(Of CommandBar).GetEnumerator
@@ -76,10 +85,11 @@ Namespace Microsoft.Office.Core
         Public Property Position As MsoBarPosition
         Public Property Visible As Boolean
         Public Property Enabled As Boolean = True
-        Public ReadOnly Property Controls As New CommandBarControls(Nothing)
+        Public ReadOnly Property Controls As CommandBarControls
 
         Friend Sub New(ByVal owner As CommandBars, ByVal name As String, ByVal position As MsoBarPosition)
             Me.owner = owner
+            Me.Controls = New CommandBarControls(Nothing) With {.Bars = owner}
             Me.Name = name
             Me.Position = position
         End Sub
@@ -95,6 +105,7 @@ Namespace Microsoft.Office.Core
 
         Private ReadOnly items As New List(Of CommandBarControl)
         Private ReadOnly parentControl As CommandBarControl
+        Friend Bars As CommandBars
 
         Friend Sub New(ByVal parentControl As CommandBarControl)
             Me.parentControl = parentControl
@@ -109,7 +120,9 @@ Namespace Microsoft.Office.Core
             End If
             ctl.Parent = parentControl
             ctl.Owner = Me
+            If TypeOf ctl Is CommandBarPopup Then CType(ctl, CommandBarPopup).Controls.Bars = Bars
             If Before Is Nothing Then items.Add(ctl) Else items.Insert(CInt(Before) - 1, ctl)
+            Bars.OnChanged()
             Return ctl
         End Function
 
@@ -134,6 +147,7 @@ Namespace Microsoft.Office.Core
 
         Friend Sub Remove(ByVal ctl As CommandBarControl)
             items.Remove(ctl)
+            Bars.OnChanged()
         End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of CommandBarControl) Implements IEnumerable(Of CommandBarControl).GetEnumerator

@@ -99,13 +99,15 @@ Public Class HostApplication
     End Sub
 End Class
 
-''' <summary>The host's window: its toolbars (the add-ins' command bars) over the active document or sheet.</summary>
+''' <summary>The host's window: its toolbars (the add-ins' command bars, rebuilt when they change) over the active document or sheet.</summary>
 Public Class HostWindow
     Inherits Form
 
     Private ReadOnly app As HostApplication
     Private ReadOnly txtDocument As New TextBox
     Private ReadOnly grdSheet As New DataGridView
+    Private ReadOnly lstStrips As New List(Of ToolStrip)
+    Private blnBarsChanged As Boolean
 
     Public Sub New(ByVal app As HostApplication)
         Me.app = app
@@ -122,12 +124,30 @@ Public Class HostWindow
         AddHandler oSaveAs.Click, AddressOf SaveAs
         oFile.Items.Add(oSaveAs)
         Me.Controls.Add(oFile)
+        ShowBars()
+        AddHandler app.CommandBars.Changed,
+            Sub()
+                If blnBarsChanged OrElse Not IsHandleCreated Then Exit Sub
+                blnBarsChanged = True
+                BeginInvoke(New MethodInvoker(AddressOf ShowBars))
+            End Sub
+        ShowContent()
+    End Sub
+
+    ''' <summary>(Re)builds a tool strip per command bar.</summary>
+    Private Sub ShowBars()
+        blnBarsChanged = False
+        For Each oStrip As ToolStrip In lstStrips
+            Me.Controls.Remove(oStrip)
+            oStrip.Dispose()
+        Next
+        lstStrips.Clear()
         For Each oBar As CommandBar In app.CommandBars
             Dim oStrip As New ToolStrip
             AddItems(oBar.Controls, oStrip.Items, False)
+            lstStrips.Add(oStrip)
             Me.Controls.Add(oStrip)
         Next
-        ShowContent()
     End Sub
 
     Private Sub AddItems(ByVal oControls As CommandBarControls, ByVal oItems As ToolStripItemCollection, ByVal blnMenu As Boolean)

@@ -215,16 +215,27 @@ Public Class OfficeBarTests
 
     <Fact>
     Public Sub MailMergeOverTheFilteredAddresses()
+        Directory.CreateDirectory(strInstall & "settings")
+        File.WriteAllText(strInstall & "settings/CustomSelectOptions.xml", "<CustomSelectOptions><Object name=""AddressType"">" &
+            "<Field caption=""Adresstyp"" field=""AddressType.Caption"" type=""String"" /></Object></CustomSelectOptions>")
         Dim app As HostApplication = StartHost("Word")
         app.PrinterFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Click(app, "Empfänger auswählen",
               Sub(frm)
-                  CType(frm, frmMailMergeWizard).CtlCustomSearch1.strActWhereClause = "AddressType.Caption = 'Kunde'"
                   Press("cmdNext")(frm)
+                  Assert.Equal(4, CType(frm, frmMailMergeWizard).fgdPreview.Rows.Count)
+                  Press("cmdBack")(frm)
+                  frm.BeginInvoke(New MethodInvoker(Sub() Press("cmdFilter")(frm)))   ' the filter dialog gets the next step
               End Sub,
               Sub(frm)
-                  Dim fgd As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm, frmMailMergeWizard).fgdPreview
-                  Assert.Equal(3, fgd.Rows.Count)
+                  CType(frm.Controls.Find("cboField", False)(0), ComboBox).SelectedIndex = 0
+                  frm.Controls.Find("txtValue", False)(0).Text = "Kunde"
+                  Press("cmdAdd")(frm)
+                  Press("cmdOK")(frm)
+              End Sub,
+              Sub(frm)
+                  Press("cmdNext")(frm)
+                  Assert.Equal(3, CType(frm, frmMailMergeWizard).fgdPreview.Rows.Count)
                   Press("cmdOk")(frm)
               End Sub)
         Click(app, "Seriendruckfeld einfügen",
@@ -250,6 +261,18 @@ Public Class OfficeBarTests
         app.Range("B1").Value = 5
         Click(app, "Material")
         Assert.Equal(New Object() {"ST-10", 6.0}, {app.Range("A3").Value, app.Range("C3").Value})
+        app.Shutdown()
+    End Sub
+
+    <Fact>
+    Public Sub RefreshRebuildsTheCustomButtonsFromTheChangedSettings()
+        Directory.CreateDirectory(strInstall & "settings")
+        Dim strXml As String = "<melbedorOfficeBar><Excel><A><Caption>Eins</Caption></A>{0}</Excel></melbedorOfficeBar>"
+        File.WriteAllText(strInstall & "settings/melbedorOfficeBar.xml", String.Format(strXml, ""))
+        Dim app As HostApplication = StartHost("Excel")
+        File.WriteAllText(strInstall & "settings/melbedorOfficeBar.xml", String.Format(strXml, "<B><Caption>Zwei</Caption></B>"))
+        Click(app, "Aktualisieren")
+        Assert.Equal({"Eins", "Zwei"}, CType(app.CommandBars("melbedor").Controls("Eigene"), CommandBarPopup).Controls.Select(Function(c) c.Caption))
         app.Shutdown()
     End Sub
 
