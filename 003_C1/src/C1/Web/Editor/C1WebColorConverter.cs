@@ -61,9 +61,9 @@ namespace C1.Web.Editor
             try
             {
                 // The ARGB hex drops the first two digits, the alpha. For example 0xFF336699 gives
-                // "ff336699" and then "#336699"; an alpha below 0x10 gives fewer than eight
-                // digits, so the result is cut short.
-                return "#" + color.ToArgb().ToString("x").Substring(2);
+                // "ff336699" and then "#336699"; an alpha below 0x10 is padded to eight
+                // digits, so the result keeps all six color digits.
+                return "#" + color.ToArgb().ToString("x8").Substring(2);
             }
             catch (Exception)
             {
