@@ -174,7 +174,7 @@ namespace C1.Web.Editor
 					case DockStyleEnum.Bottom:
 						element.SetFixedHeight(current.Height);
 						element.SetFixedWidth(size.Width);
-						element.SetFixedLeft(left);
+						element.SetFixedLeft(0);
 						element.SetFixedTop(size.Height - bottom - current.Height);
 						bottom += current.Height;
 						break;
@@ -207,7 +207,7 @@ namespace C1.Web.Editor
 					case DockStyleEnum.Top:
 						element.SetFixedHeight(current.Height);
 						element.SetFixedWidth(size.Width);
-						element.SetFixedLeft(left);
+						element.SetFixedLeft(0);
 						element.SetFixedTop(top);
 						top += current.Height;
 						break;
