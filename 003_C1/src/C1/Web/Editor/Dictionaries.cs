@@ -335,11 +335,13 @@ namespace C1.Web.Editor {
 
 			// Loaded stores are cached by path across all instances in a static table, so they
 			// share one word store. The cache key does not include the password.
-			if (_dictionaries.ContainsKey(file)) {
-				// No need to reload every dictionary instance
-				this.State = DictionaryState.Loaded;
-				this.wordStore = _dictionaries[file];
-				return true;
+			lock (_dictionaries) {
+				if (_dictionaries.ContainsKey(file)) {
+					// No need to reload every dictionary instance
+					this.State = DictionaryState.Loaded;
+					this.wordStore = _dictionaries[file];
+					return true;
+				}
 			}
 
 			this.wordStore = new WordHashDictionary(150000);
@@ -347,7 +349,9 @@ namespace C1.Web.Editor {
 			this.m_state = this.wordStore.LoadDictionary(this, file, this.password);
 			if (m_state == DictionaryState.Loaded) {
 				// Only successful loads are cached, so a failed load is tried again next time.
-				_dictionaries[file] = wordStore;
+				lock (_dictionaries) {
+					_dictionaries[file] = wordStore;
+				}
 			}
 
 			return (this.m_state == DictionaryState.Loaded);
