@@ -531,8 +531,8 @@ namespace C1.Web.Editor
         {
             get
             {
-                // Empty only when the base style and all three extra keys hold no value.
-                return base.IsEmpty && !IsValueSet("BackgroundImage") && !IsValueSet("Cursor") && !IsValueSet("Transparent");
+                // Empty only when the base style, all three extra keys and the border settings hold no value.
+                return base.IsEmpty && !IsValueSet("BackgroundImage") && !IsValueSet("Cursor") && !IsValueSet("Transparent") && BorderDetailed.StyleString.Length == 0;
             }
         }
 
