@@ -189,6 +189,10 @@ internal class PropertyBuilderDialog : Form
 	{
 		if (this.changedPanels.Count > 0)
 		{
+			if (this.changeService != null)
+			{
+				this.changeService.OnComponentChanging(this.editor, null);
+			}
 			foreach (ImageTextItem item in this.menuBar.Items)
 			{
 				if (this.changedPanels.Contains(item.GetOwner()))
@@ -198,7 +202,6 @@ internal class PropertyBuilderDialog : Form
 			}
 			if (this.changeService != null)
 			{
-				this.changeService.OnComponentChanging(this.editor, null);
 				this.changeService.OnComponentChanged(this.editor, null, null, null);
 			}
 		}
