@@ -309,6 +309,8 @@ internal class ZipEntry
 		this.FileNameLength = (short)name.Length;
 		// comment length 2
 		this.CommentLength = (short)comment.Length;
+		// extra length 2
+		this.ExtraLength = (short)(this.Extra == null ? 0 : this.Extra.Length);
 		BinaryWriter writer = new BinaryWriter(stream);
 
 		// CentralHeader signature 4			
@@ -363,6 +365,8 @@ internal class ZipEntry
 		byte[] name = encoding.GetBytes(this.FileName);
 		// filename length 2
 		this.FileNameLength = (short)name.Length;
+		// extra length 2
+		this.ExtraLength = (short)(this.Extra == null ? 0 : this.Extra.Length);
 		BinaryWriter writer = new BinaryWriter(stream);
 		// Localheader signature 4
 		writer.Write(LocalHeaderSignature);
