@@ -406,7 +406,7 @@ internal class StyleCache
 		}
 		else if (this.sourceStyle is Style)
 		{
-			this.cachedStyle = new Style();
+			this.cachedStyle = Activator.CreateInstance(src.GetType());
 			((Style)cachedStyle).CopyFrom((Style)src);
 		}
 
