@@ -166,10 +166,10 @@ namespace C1.Web.C1WebGrid
 
                 object d = item.DataItem;
 
-                // With no DataField the whole data item is shown. Add throws if this item index
-                // was already recorded.
-                if (!DesignMode)
-                    RawValues.Add(item.ItemIndex, d.ToString());
+                // With no DataField the whole data item is shown. Only the first value for each
+                // item index is kept.
+                if (!DesignMode && !RawValues.ContainsKey(item.ItemIndex))
+                    RawValues.Add(item.ItemIndex, (d != null) ? d.ToString() : null);
                 v = this.FormatDataValue(d);
 
 
