@@ -144,7 +144,7 @@ namespace C1.Web.C1WebGrid
                         {
                             // When the hidden cell lands on its parent band's slot, earlier rows
                             // shift right to make room, and their index entries move with them.
-                            if (parentalBand != null && (_actualColumnIndexTable[parentalBand] == hOffset + _baseRow + _depthSkipIfHidden))
+                            if (parentalBand != null && _actualColumnIndexTable.ContainsKey(parentalBand) && (_actualColumnIndexTable[parentalBand] == hOffset + _baseRow + _depthSkipIfHidden))
                             {
                                 this.ShiftRight(hOffset + _baseRow + _depthSkipIfHidden, vOffset);
                             }
