@@ -549,9 +549,9 @@ namespace C1.Web.C1WebGrid.Design
 					UpdateBinding binding = (UpdateBinding)lvi.Tag;
 					string controlProperty = binding.ControlProperty;
 					int dot = controlProperty.IndexOf('.');
-					// A value with no dot, or with a dot first or last, goes whole into the
+					// A value with no dot, or with a dot first, goes whole into the
 					// control box. "a.b.c" splits into "a" and "b.c".
-					if (dot <= 0 || dot >= controlProperty.Length - 1)
+					if (dot <= 0)
 					{
 						comboControlName.Text = controlProperty;
 						comboPropertyName.Text = "";
