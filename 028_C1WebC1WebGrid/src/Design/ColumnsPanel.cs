@@ -585,12 +585,13 @@ namespace C1.Web.C1WebGrid.Design
 			{
 				// "(All Fields)" adds every schema column at the same target, and each band's
 				// children are added inside that band.
-				AddColumnsToTree((C1ColumnCollection)o, targetNode, childOnly);
+				AddColumnsToTree(((C1ColumnCollection)o).CloneCollection(), targetNode, childOnly);
 				return;
 			}
 			if (o is C1BoundColumn)
 			{
-				AddColumnToTree((C1BaseColumn)o, targetNode, childOnly);
+				// Each pick adds its own copy of the schema column.
+				AddColumnToTree(((C1BoundColumn)o).Clone(), targetNode, childOnly);
 				return;
 			}
 			if (o is ColumnKind)
