@@ -477,13 +477,15 @@ namespace C1.Web.C1WebGrid
                 writer.RenderEndTag();
                 writer.WriteLine();
             }
-            // Cell text is cleared before rendering, so only child controls and the colgroup
-            // produce output.
+            // Text of hidden cells is cleared before rendering; visible cells keep their content.
             for (int j = 0; j < base.Rows.Count; j++)
             {
                 for (int k = 0; k < base.Rows[j].Cells.Count; k++)
                 {
-                    base.Rows[j].Cells[k].Text = string.Empty;
+                    if (!base.Rows[j].Cells[k].Visible)
+                    {
+                        base.Rows[j].Cells[k].Text = string.Empty;
+                    }
                 }
             }
             base.RenderContents(writer);
