@@ -567,7 +567,7 @@ namespace C1.Web.C1WebGrid
             }
             else if (text != null && text.IndexOf("{0}") > -1)
             {
-                text = string.Format(text, groupValue, columns[group.StartColumn].HeaderText);
+                text = string.Format(text, groupValue, columns[group.StartColumn].HeaderText, "{2}");
             }
                      
             TableItemStyle style = (isHeader) ? go.headerItemStyle : go.footerItemStyle;
@@ -629,7 +629,7 @@ namespace C1.Web.C1WebGrid
 				cell.HorizontalAlign = grid.isRTL ? HorizontalAlign.Right : HorizontalAlign.Left;
 			}
 
-            bool addImage = (isHeader && (go.OutlineMode != OutlineModeEnum.StartExpanded));
+            bool addImage = (isHeader && (go.OutlineMode == OutlineModeEnum.StartExpanded || go.OutlineMode == OutlineModeEnum.StartCollapsed));
 
             if (addImage)
             {

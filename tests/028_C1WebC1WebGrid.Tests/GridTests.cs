@@ -149,6 +149,16 @@ namespace C1.Web.C1WebGrid.Tests
 			((IPostBackEventHandler)grid).RaisePostBackEvent("Ungroup$0");
 			Assert.Empty(grid.GroupedColumns);
 			Assert.True(category.Visible);
+
+			// With the default outline mode each header has its toggle, and {2} takes the group
+			// column's aggregate.
+			C1BoundColumn kind = Bound("Category");
+			kind.Aggregate = AggregateEnum.Count;
+			kind.GroupInfo.Position = GroupPositionEnum.Header;
+			kind.GroupInfo.HeaderText = "{0}: {2}";
+			string counted = Render(Grid(Products(), kind, Bound("Name")));
+			Assert.Contains("<span>Drinks: 2</span>", counted);
+			Assert.Equal(2, Regex.Matches(counted, "c1g_showHide").Count);
 		}
 
 		[Fact]
