@@ -123,14 +123,18 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		/// <returns>A clone of this <see>NumericSeries</see> object</returns>
 		public NumericSeries Clone( )
 		{
-			// The new series is built with a fresh points collection and data appearance, and Data
-			// is replaced right after this.
+			// The new series is built with a fresh points collection and data appearance, and the
+			// data settings are copied into it right after this.
 			NumericSeries newSeries = new NumericSeries( this.ChartComponent );
 
-			// This is a reference assignment, so the clone and the source share one
-			// NumericSeriesDataAppearance, and a change to its columns or DataSource shows in
-			// both.
-			newSeries.Data = this.Data;
+			// The data settings are copied into the clone's own NumericSeriesDataAppearance, so a
+			// change to its columns or DataSource does not show in this series.
+			if ( this.Data != null )
+			{
+				newSeries.Data.DataSource	= this.Data.DataSource;
+				newSeries.Data.ValueColumn	= this.Data.ValueColumn;
+				newSeries.Data.LabelColumn	= this.Data.LabelColumn;
+			}
 			newSeries.Key = this.Key;
 			newSeries.Label = this.Label;
 			newSeries.Visible = this.Visible;
