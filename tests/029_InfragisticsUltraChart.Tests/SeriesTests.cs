@@ -74,16 +74,20 @@ public class SeriesTests
 		NumericSeries c = s.Clone();
 		c.Points[0].Value = 7;
 		c.PEs.Add("blue");
+		c.Data.ValueColumn = "Article";
 
 		Assert.Equal(new object[] { "k", "Amount", false, 3 }, new object[] { c.Key, c.Label, c.Visible, c.Points.Count });
 		Assert.Equal(120.5, s.Points[0].Value);
 		Assert.Single(s.PEs);
+		Assert.Equal("Amount", s.Data.ValueColumn);
 
 		NumericTimeSeries t = new NumericTimeSeries();
 		t.DataBind(Rentals(), "Month", "Amount");
 		NumericTimeSeries tc = t.Clone();
 		tc.Points[2].TimeValue = DateTime.MinValue;
+		tc.Data.TimeValueColumn = "Article";
 		Assert.Equal(t.Points.Select(p => p.NumericValue), tc.Points.Select(p => p.NumericValue));
 		Assert.Equal(3, t.Points[2].TimeValue.Month);
+		Assert.Equal("Month", t.Data.TimeValueColumn);
 	}
 }

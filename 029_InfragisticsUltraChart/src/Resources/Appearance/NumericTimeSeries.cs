@@ -98,9 +98,15 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		{
 			NumericTimeSeries newSeries = new NumericTimeSeries( this.ChartComponent );
 
-			// This is a reference assignment, so the clone shares this series'
-			// NumericTimeSeriesDataAppearance and its column settings.
-			newSeries.Data = this.Data;
+			// The data settings are copied into the clone's own NumericTimeSeriesDataAppearance, so
+			// a change to its columns or DataSource does not show in this series.
+			if ( this.Data != null )
+			{
+				newSeries.Data.DataSource		= this.Data.DataSource;
+				newSeries.Data.ValueColumn		= this.Data.ValueColumn;
+				newSeries.Data.TimeValueColumn	= this.Data.TimeValueColumn;
+				newSeries.Data.LabelColumn		= this.Data.LabelColumn;
+			}
 			newSeries.Key = this.Key;
 			newSeries.Label = this.Label;
 			newSeries.Visible = this.Visible;
@@ -157,7 +163,7 @@ namespace Infragistics.UltraChart.Resources.Appearance
 			base.InitializeData();
 
 			// Only a DataTable source with a value column produces points. TimeValueColumn is not
-			// checked here and is read on every row.
+			// checked here and is read on every row when it is set.
 			if (	this.Data													!= null					&&
 					this.Data.DataSource								!= null					&&
 					this.Data.ValueColumn									!= null					&&
@@ -199,7 +205,8 @@ namespace Infragistics.UltraChart.Resources.Appearance
 
 					// The time comes from TimeValueColumn for every row, even when the numeric
 					// value is empty.
-					point.TimeValue = Infragistics.UltraChart.Data.Util.DateTimeFromObject(dataTable.Rows[idx][this.Data.TimeValueColumn]);
+					if (this.Data.TimeValueColumn != null)
+						point.TimeValue = Infragistics.UltraChart.Data.Util.DateTimeFromObject(dataTable.Rows[idx][this.Data.TimeValueColumn]);
 
 					// this is important - do not remove
 					point.DataBound = true;
