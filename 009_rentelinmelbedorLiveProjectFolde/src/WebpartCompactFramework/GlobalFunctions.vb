@@ -17,13 +17,11 @@ Module GlobalFunctions
     ''' <remarks></remarks>
     Public Function IsUserLoggedIn() As Boolean
         Dim obj As Object = System.Web.HttpContext.Current.Session("MemberSessionManager")
-        Dim boolReturn As Boolean
         If (Not obj Is Nothing) Then
-            boolReturn = obj.IsLoggedIn
+            Return obj.IsLoggedIn
         Else
             Return False
         End If
-        Return boolReturn
     End Function
 
     ''' <summary>
@@ -33,13 +31,11 @@ Module GlobalFunctions
     ''' <remarks></remarks>
     Public Function GetUserLoggedInName() As String
         Dim obj As Object = System.Web.HttpContext.Current.Session("MemberSessionManager")
-        Dim str As String
         If (Not obj Is Nothing) Then
-            str = obj.Username
+            Return obj.Username
         Else
             Return ""
         End If
-        Return str
 
     End Function
 
@@ -51,13 +47,11 @@ Module GlobalFunctions
     ''' <remarks></remarks>
     Public Function GetCurrentUserXmlFile() As String
         Dim obj As Object = System.Web.HttpContext.Current.Session("MemberSessionManager")
-        Dim str As String = ""
         If (Not obj Is Nothing) Then
-            str = obj.UserFileName
+            Return obj.UserFileName
         Else
             Return Nothing
         End If
-        Return str
     End Function
 
     ''' <summary>
@@ -67,13 +61,11 @@ Module GlobalFunctions
     ''' <remarks></remarks>
     Public Function GetUserPersonalizationFileName() As String
         Dim obj As Object = System.Web.HttpContext.Current.Session("MemberSessionManager")
-        Dim str As String = ""
         If (Not obj Is Nothing) Then
-            str = obj.UserFileName.Substring(obj.UserFileName.LastIndexOf("/") + 1)
+            Return obj.UserFileName.Substring(obj.UserFileName.LastIndexOf("/") + 1)
         Else
             Return Nothing
         End If
-        Return str
     End Function
 
     ''' <summary>
@@ -84,14 +76,12 @@ Module GlobalFunctions
 
     Public Function GetLoginXmlObject() As WebXml.Logins.Login
         Dim xmlDoc As XmlDocument = Nothing
-        Dim xmlLogin As WebXml.Logins.Login = Nothing
 
         xmlDoc = New XmlDocument
         xmlDoc.XmlResolver = Nothing
         xmlDoc.Load(GetCurrentUserXmlFile)
 
-        xmlLogin = rentelin.melbedor.LiveProjectFolder.Web.Portal.WebXml.Deserialization.GetDeserializedLoginObject(xmlDoc.OuterXml)
-        Return xmlLogin
+        Return rentelin.melbedor.LiveProjectFolder.Web.Portal.WebXml.Deserialization.GetDeserializedLoginObject(xmlDoc.OuterXml)
 
     End Function
 
@@ -120,7 +110,7 @@ Module GlobalFunctions
         Dim File As String = System.Web.HttpUtility.UrlDecode(Filename)
         Dim FileExists As Boolean = False
         Dim fileContent() As Byte
-        Dim fInf As System.IO.FileStream
+        Dim downloadStream As System.IO.FileStream
 
 
         For Each att As WebXml.Projects.Attachment In GetProjectFileObject(GetProjectSession).Attachments
@@ -144,11 +134,11 @@ Module GlobalFunctions
         If Not System.IO.File.Exists(System.Web.HttpRuntime.AppDomainAppPath & PathFolder & File) Then
             Return False
         End If
-        fInf = System.IO.File.Open(System.Web.HttpRuntime.AppDomainAppPath & PathFolder & File, IO.FileMode.Open)
+        downloadStream = System.IO.File.Open(System.Web.HttpRuntime.AppDomainAppPath & PathFolder & File, IO.FileMode.Open)
 
-        ReDim fileContent(CInt(fInf.Length) - 1)
-        fInf.Read(fileContent, 0, fInf.Length)
-        fInf.Close()
+        ReDim fileContent(CInt(downloadStream.Length) - 1)
+        downloadStream.Read(fileContent, 0, downloadStream.Length)
+        downloadStream.Close()
         System.Web.HttpContext.Current.Response.AddHeader("Content-disposition", "attachment; filename=" & File)
         System.Web.HttpContext.Current.Response.ContentType = "application/octet-stream"
         System.Web.HttpContext.Current.Response.BinaryWrite(fileContent)
@@ -174,13 +164,6 @@ Module GlobalFunctions
         Return True
     End Function
 
-    ''' <summary>
-    ''' Gibt einen Wert eines LPF WebProperty Settings zurück
-    ''' </summary>
-    ''' <param name="Name">WebProperty Name</param>
-    ''' <param name="SettingsObject">WebXml.Settings.Settings Object</param>
-    ''' <returns>Wert des Webproperty als String</returns>
-    ''' <remarks></remarks>
     Private Function IsPathInsideFolder(ByVal BaseFolder As String, ByVal TargetPath As String) As Boolean
         Try
             Dim baseFull As String = System.IO.Path.GetFullPath(BaseFolder).TrimEnd(System.IO.Path.DirectorySeparatorChar) & System.IO.Path.DirectorySeparatorChar
@@ -191,6 +174,13 @@ Module GlobalFunctions
         End Try
     End Function
 
+    ''' <summary>
+    ''' Gibt einen Wert eines LPF WebProperty Settings zurück
+    ''' </summary>
+    ''' <param name="Name">WebProperty Name</param>
+    ''' <param name="SettingsObject">WebXml.Settings.Settings Object</param>
+    ''' <returns>Wert des Webproperty als String</returns>
+    ''' <remarks></remarks>
     Public Function GetWebPropertyValueByName(ByVal Name As String, ByVal SettingsObject As WebXml.Settings.Settings) As String
         Dim ReturnString As String = ""
 
@@ -318,11 +308,9 @@ Module GlobalFunctions
     ''' <remarks></remarks>
     Public Function GetCurrentUserIdAddress() As Integer
         Dim UserPersonalizationFile As String = GetUserPersonalizationFileName()
-        Dim idAddress As Integer = 0
         Dim strTemp As String = ""
         strTemp = UserPersonalizationFile.Substring(UserPersonalizationFile.LastIndexOf("IdAddress"), UserPersonalizationFile.LastIndexOf(".") - UserPersonalizationFile.LastIndexOf("IdAddress"))
-        idAddress = CInt(strTemp.Substring(strTemp.IndexOf("=") + 1, strTemp.Length - strTemp.IndexOf("=") - 1))
-        Return idAddress
+        Return CInt(strTemp.Substring(strTemp.IndexOf("=") + 1, strTemp.Length - strTemp.IndexOf("=") - 1))
     End Function
 #End Region
 
@@ -343,8 +331,7 @@ Module GlobalFunctions
 
     Public Function GetNewGfxByNewEntry(ByVal FileDate As Date) As String
         If Not IsChangedAfterLastLogin(FileDate) Then Return ""
-        Dim strHtml As String = "<img src=""" & GetAppPath() & "/Images/new.jpg"" />"
-        Return strHtml
+        Return "<img src=""" & GetAppPath() & "/Images/new.jpg"" />"
     End Function
 #End Region
 
