@@ -57,12 +57,11 @@ Partial Public Class wpItems
         column.HtmlEncode = False
         GridView1.Columns.Add(column)
 
-        ' Caption labels per level. The digit in each name does not match the Type value of its
-        ' row: type5 labels Type 1 rows, type2 labels Type 4 rows.
-        Dim type5 As String = "Job"
-        Dim type4 As String = "Gruppe"
-        Dim type3 As String = "Kategorie"
-        Dim type2 As String = "Warengruppe"
+        ' Caption labels per level.
+        Dim jobLabel As String = "Job"
+        Dim groupLabel As String = "Gruppe"
+        Dim categoryLabel As String = "Kategorie"
+        Dim subcategoryLabel As String = "Warengruppe"
 
         Dim dTable As New DataTable
         ' Type must stay the first column, because the row handlers read it as Row(0). Values: 1
@@ -92,7 +91,7 @@ Partial Public Class wpItems
                 ' Header rows get quantity 0; GridView1_RowDataBound removes their quantity cell,
                 ' so the 0 is never shown.
                 dRow("Quantity") = 0
-                dRow("Caption") = HttpUtility.HtmlEncode(type5 & ": " & job.Number & " " & job.Caption)
+                dRow("Caption") = HttpUtility.HtmlEncode(jobLabel & ": " & job.Number & " " & job.Caption)
                 dTable.Rows.Add(dRow)
                 For Each groups As WebXml.Projects.Jobs.Group In job.Groups
                     dRow = dTable.NewRow
@@ -100,19 +99,19 @@ Partial Public Class wpItems
                     dRow("Quantity") = 0
                     ' The indent is four &nbsp per level: group 4, category 8, subcategory 12.
                     ' Jobs and items get none.
-                    dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(type4 & ": " & groups.caption)
+                    dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(groupLabel & ": " & groups.caption)
                     dTable.Rows.Add(dRow)
                     For Each categories As WebXml.Projects.Jobs.Category In groups.Categories
                         dRow = dTable.NewRow
                         dRow("Type") = 3
                         dRow("Quantity") = 0
-                        dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(type3 & ": " & categories.Caption)
+                        dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(categoryLabel & ": " & categories.Caption)
                         dTable.Rows.Add(dRow)
                         For Each subcategories As WebXml.Projects.Jobs.Subcategory In categories.Subcategories
                             dRow = dTable.NewRow
                             dRow("Type") = 4
                             dRow("Quantity") = 0
-                            dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(type2 & ": " & subcategories.Caption)
+                            dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(subcategoryLabel & ": " & subcategories.Caption)
                             dTable.Rows.Add(dRow)
                             For Each item As WebXml.Projects.Jobs.Item In subcategories.Items
                                 dRow = dTable.NewRow
