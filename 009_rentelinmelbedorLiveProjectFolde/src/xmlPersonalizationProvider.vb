@@ -145,8 +145,8 @@ Public Class xmlPersonalizationProvider
 
 
             ' add 'Personalization' node & Value
-            Dim xmlLastOne As XmlElement = xmlDoc.CreateElement("Personalization")
-            xmlDoc.DocumentElement.PrependChild(xmlLastOne)
+            Dim xmlPersonalizationData As XmlElement = xmlDoc.CreateElement("Personalization")
+            xmlDoc.DocumentElement.PrependChild(xmlPersonalizationData)
 
             If Not dataBlob Is Nothing Then
 
@@ -156,7 +156,7 @@ Public Class xmlPersonalizationProvider
             End If
 
             Dim xmlText As XmlText = xmlDoc.CreateTextNode(strBytes)
-            xmlLastOne.AppendChild(xmlText)
+            xmlPersonalizationData.AppendChild(xmlText)
 
             Try
                 'write to disk
@@ -185,17 +185,11 @@ Public Class xmlPersonalizationProvider
 
     ' path doesn't have the file extension.
     Private Function GetPath(ByVal userName As String, ByVal path As String) As String
-        Dim strPath As String = ""
-
-        Dim sha1Hasher As SHA1CryptoServiceProvider = New SHA1CryptoServiceProvider
-        Dim unicoder As UnicodeEncoding = New UnicodeEncoding
-
         If blnLoginState = True And Not String.IsNullOrEmpty(userName) Then
-            strPath = HttpContext.Current.Server.MapPath(String.Format("~/App_Data/Personalization_Data/Personalization_{0}", WebpartCompactFramework.GlobalFunctions.GetUserPersonalizationFileName()))
+            Return HttpContext.Current.Server.MapPath(String.Format("~/App_Data/Personalization_Data/Personalization_{0}", WebpartCompactFramework.GlobalFunctions.GetUserPersonalizationFileName()))
         Else
             Return String.Empty
         End If
-        Return strPath
     End Function
 
 End Class
