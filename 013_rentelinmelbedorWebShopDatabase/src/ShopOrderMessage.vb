@@ -48,15 +48,15 @@ Public Class ShopOrderMessage
         Dim ResultString As String = MessageTemplate
         ResultString = ResultString.Replace("{Customer.Name}", Name1)
         ResultString = ResultString.Replace("{Now.Date}", Now.ToShortDateString)
-        Dim ic As Integer = ResultString.IndexOf("{Qty}")
+        Dim QtyPosition As Integer = ResultString.IndexOf("{Qty}")
 
-        If ic > 0 Then
+        If QtyPosition > 0 Then
             Dim ItemTableString, NewItemTableString As String
             NewItemTableString = ""
             ' The row runs from {Qty} up to the next line break and must end with one; without
             ' it the length turns negative and Substring throws. Text before {Qty} on that
             ' line is kept.
-            ItemTableString = ResultString.Substring(ic, ResultString.IndexOf(Environment.NewLine, ic) - ic)
+            ItemTableString = ResultString.Substring(QtyPosition, ResultString.IndexOf(Environment.NewLine, QtyPosition) - QtyPosition)
 
             For Each ShopOrderItem As ShopOrderItem In ShopOrderItems
                 ' Each generated line holds only the three padded values, so literal text
