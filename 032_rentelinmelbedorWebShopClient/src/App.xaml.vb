@@ -72,12 +72,12 @@ Partial Public Class App
     Public Sub ResizeApp(ByVal width As Integer, ByVal height As Integer)
 
 #If SILVERLIGHT Then
-        Dim favPage As Page = TryCast(App.Current.RootVisual, Page)
+        Dim oPage As Page = TryCast(App.Current.RootVisual, Page)
 
-        favPage.Width = width
-        favPage.Height = height
+        oPage.Width = width
+        oPage.Height = height
 
-        favPage = Nothing
+        oPage = Nothing
 #End If
     End Sub
 
@@ -87,11 +87,11 @@ Partial Public Class App
     ''' </summary>
     Public Sub SetElementColorByHex(ByVal DFT As Integer, ByVal HtmlHexCode As String)
 #If SILVERLIGHT Then
-        Dim friPage As Page = TryCast(App.Current.RootVisual, Page)
+        Dim oPage As Page = TryCast(App.Current.RootVisual, Page)
 
-        friPage.SetElementColorByDisplayFormatType(CType(DFT, rentelin.melbedor.WebShop.Database.DisplayFormatType), HtmlHexCode, False)
+        oPage.SetElementColorByDisplayFormatType(CType(DFT, rentelin.melbedor.WebShop.Database.DisplayFormatType), HtmlHexCode, False)
 
-        friPage = Nothing
+        oPage = Nothing
 #End If
 
     End Sub
