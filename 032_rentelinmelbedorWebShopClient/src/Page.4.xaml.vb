@@ -134,7 +134,7 @@ Partial Public Class Page
 
         If txtQunatityToCart1.Text = "-" Then txtQunatityToCart1.Text = "1"
 
-        If Not Int32.TryParse(CStr(txtQunatityToCart1.Text), intQuantity) Then
+        If Not Int32.TryParse(txtQunatityToCart1.Text, intQuantity) Then
 
             txtQunatityToCart1.SelectAll()
             txtQunatityToCart1.Focus()
@@ -163,7 +163,7 @@ Partial Public Class Page
 
         If txtQunatityToCart.Text = "-" Then txtQunatityToCart.Text = "1"
 
-        If Not Int32.TryParse(CStr(txtQunatityToCart.Text), intQuantity) Then
+        If Not Int32.TryParse(txtQunatityToCart.Text, intQuantity) Then
 
             txtQunatityToCart.SelectAll()
             txtQunatityToCart.Focus()
@@ -237,9 +237,8 @@ Partial Public Class Page
 #If SILVERLIGHT Then
         For Each ChildElement In TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children
             Dim childCartElement = CType(ChildElement, CartItem)
-            Dim FinalCartElement As CartItem = childCartElement
 
-            priceTotal += FinalCartElement.dblItemPrice * CDbl(FinalCartElement.ItemCount.Text)
+            priceTotal += childCartElement.dblItemPrice * CDbl(childCartElement.ItemCount.Text)
         Next
 
         TryCast(TryCast(Application.Current.RootVisual, Page).FindName("txtItemCount"), TextBlock).Text = CStr(TryCast(TryCast(Application.Current.RootVisual, Page).FindName("CartBox"), System.Windows.Controls.StackPanel).Children.Count)
@@ -334,12 +333,12 @@ Partial Public Class Page
                     'invoke send mail service on melbedor server
                     Try
 
-                        Dim _b As New BasicHttpBinding
-                        _b.Security.Mode = BasicHttpSecurityMode.None
+                        Dim oBinding As New BasicHttpBinding
+                        oBinding.Security.Mode = BasicHttpSecurityMode.None
 
-                        Dim _ea As New EndpointAddress(strWebShopFolder & "/WebserviceASPNet/melbedorOfflineHostIntegration.asmx")
+                        Dim oEndpointAddress As New EndpointAddress(strWebShopFolder & "/WebserviceASPNet/melbedorOfflineHostIntegration.asmx")
 
-                        melbedorService = New melbedorOfflineHostIntegrationSoapClient(_b, _ea)
+                        melbedorService = New melbedorOfflineHostIntegrationSoapClient(oBinding, oEndpointAddress)
 
                         melbedorService.SendmelbedorEmailAsync(.Key, .EmailAddressSender, notificationmail, strSubject, strMailBudy, oShopOrderMessage.GetXMLMessage, .SMTPServer, Filename, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
 
@@ -352,7 +351,6 @@ Partial Public Class Page
                 ElseIf .ServerType = ServerType.PHPOpenSource OrElse .ServerType = ServerType.PHPLicensed Then
 
 
-                    Dim headers As New WebHeaderCollection()
                     Dim sb As New StringBuilder
 
 
@@ -402,12 +400,12 @@ Partial Public Class Page
 
             If esDB.Settings.SendCustomerConfirmation Then
                 'send email to customer
-                Dim _b As New BasicHttpBinding
-                _b.Security.Mode = BasicHttpSecurityMode.None
+                Dim oBinding As New BasicHttpBinding
+                oBinding.Security.Mode = BasicHttpSecurityMode.None
 
-                Dim _ea As New EndpointAddress(strWebShopFolder & "/WebserviceASPNet/melbedorOfflineHostIntegration.asmx")
+                Dim oEndpointAddress As New EndpointAddress(strWebShopFolder & "/WebserviceASPNet/melbedorOfflineHostIntegration.asmx")
 
-                melbedorService = New melbedorOfflineHostIntegrationSoapClient(_b, _ea)
+                melbedorService = New melbedorOfflineHostIntegrationSoapClient(oBinding, oEndpointAddress)
 
                 With esDB.Settings
                     melbedorService.SendCustomerEmailAsync(.Key, .EmailAddressSender, oShopOrderMessage.Email, strSubject, strMailBudy, .SMTPServer, .SMTPAuthenticationRequired, .SMTPUsername, .SMTPPassword, .SMTPPort)
