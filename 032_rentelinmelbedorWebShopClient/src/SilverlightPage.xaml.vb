@@ -281,9 +281,7 @@ Partial Public Class Page
             End If
 
             For Each oItem As Item In oSubCategory.Items
-                Dim oCurrentItem As Item = oItem
-
-                oAddMatrix = New MatrixItem(oCurrentItem, intOffset * (intRowCounter), oFontStream, strFontFamily, oMatrixItemTemplate, oText.GetTextValue(LanguageConstant.NoImageAvailable))
+                oAddMatrix = New MatrixItem(oItem, intOffset * (intRowCounter), oFontStream, strFontFamily, oMatrixItemTemplate, oText.GetTextValue(LanguageConstant.NoImageAvailable))
                 oAddMatrix.Tag = oItem
                 AddHandler oAddMatrix.MouseLeftButtonUp, AddressOf Me.MatrixItem_Click
                 ItemMatixWrapPanel.Children.Add(oAddMatrix)
@@ -330,12 +328,12 @@ Partial Public Class Page
             If TryCast(oActiveButton, Button).Tag.GetType.Name = "Category" Then
                 'Check if current selected subcategory is part of the category -> then do not close
                 Dim idCategory As Integer = GetButtonCategorysID(oLastActiveButton)
-                Dim idCursent As Integer = GetButtonCategorysID(oActiveButton)
+                Dim idCurrent As Integer = GetButtonCategorysID(oActiveButton)
 
                 ' The previous panel is closed only when both buttons resolve to different
                 ' non-zero IDs. Its own closing flag lets this run alongside the show animation.
-                If oLastActiveButton Is Nothing = False And idCategory <> 0 And idCursent <> 0 Then
-                    If idCategory <> idCursent Then
+                If oLastActiveButton Is Nothing = False And idCategory <> 0 And idCurrent <> 0 Then
+                    If idCategory <> idCurrent Then
                         NavigationAnimation(oLastActiveButton, True, blnCloseProcess2)
                     End If
 
@@ -345,10 +343,10 @@ Partial Public Class Page
             Else
                 'Check if current selected subcategory is part of the category -> then do not close
                 Dim idCategory As Integer = GetButtonCategorysID(oLastSubActiveButton)
-                Dim idCursent As Integer = GetButtonCategorysID(oActiveButton)
+                Dim idCurrent As Integer = GetButtonCategorysID(oActiveButton)
 
-                If oLastSubActiveButton Is Nothing = False And idCategory <> 0 And idCursent <> 0 Then
-                    If idCategory <> idCursent Then
+                If oLastSubActiveButton Is Nothing = False And idCategory <> 0 And idCurrent <> 0 Then
+                    If idCategory <> idCurrent Then
                         NavigationAnimation(oLastSubActiveButton, True, blnCloseProcess2)
                     End If
                 End If
@@ -394,14 +392,14 @@ Partial Public Class Page
     ''' ticks.
     ''' </summary>
     Private Sub NavigationAnimation(ByRef oElement As FrameworkElement, ByVal blnHide As Boolean, ByRef blnCloseProc As Boolean)
-        Dim intHeight As Double
-        Dim intActualHeight As Double
+        Dim dblHeight As Double
+        Dim dblActualHeight As Double
 
         If CType(oElement, Button).Parent Is Nothing = False Then
 
-            For Each ex As FrameworkElement In (CType(CType(oElement, Button).Parent, StackPanel)).Children
+            For Each oSibling As FrameworkElement In (CType(CType(oElement, Button).Parent, StackPanel)).Children
                 SplashHide()
-                If ex.GetType.Name() = "StackPanel" Then
+                If oSibling.GetType.Name() = "StackPanel" Then
                     Dim checkID As Integer
 
                     If CType(oElement, Button).Tag.GetType.Name = "Category" Then
@@ -410,20 +408,20 @@ Partial Public Class Page
                         checkID = CType(CType(oElement, Button).Tag, SubCategory).IdSubCategory
                     End If
 
-                    If ex.Tag = checkID Then
+                    If oSibling.Tag = checkID Then
                         ' A fully open panel, or one already mid-close, takes the closing path.
                         ' This is why showing an open panel closes it.
-                        If CType(ex, StackPanel).Opacity >= 1 Or blnCloseProc = True Then
+                        If CType(oSibling, StackPanel).Opacity >= 1 Or blnCloseProc = True Then
 
                             'Decrease Opacity
 
-                            For Each exChild As FrameworkElement In CType(ex, StackPanel).Children
+                            For Each oSiblingChild As FrameworkElement In CType(oSibling, StackPanel).Children
                                 ' Step size comes from the first Button child's ActualHeight. With
                                 ' no Button child both heights stay 0 and the height does not
                                 ' change.
-                                If exChild.GetType.Name() = "Button" Then
-                                    intHeight = CType(exChild, Button).Height
-                                    intActualHeight = CType(exChild, Button).ActualHeight
+                                If oSiblingChild.GetType.Name() = "Button" Then
+                                    dblHeight = CType(oSiblingChild, Button).Height
+                                    dblActualHeight = CType(oSiblingChild, Button).ActualHeight
                                     Exit For
                                 End If
                             Next
@@ -432,25 +430,25 @@ Partial Public Class Page
                                 ' then reduced by a tenth per tick. Category panels use half the
                                 ' row height: 4 children of 30 give 60, step 6. Subcategory panels
                                 ' give 120, step 12.
-                                If blnCloseProc = False Then CType(ex, StackPanel).Height = CType(ex, StackPanel).Children.Count * intActualHeight / 2
-                                CType(ex, StackPanel).Height -= CType(ex, StackPanel).Children.Count * intActualHeight / 10 / 2
-                                oOpenPannel = ex
+                                If blnCloseProc = False Then CType(oSibling, StackPanel).Height = CType(oSibling, StackPanel).Children.Count * dblActualHeight / 2
+                                CType(oSibling, StackPanel).Height -= CType(oSibling, StackPanel).Children.Count * dblActualHeight / 10 / 2
+                                oOpenPannel = oSibling
                             Else
-                                If blnCloseProc = False Then CType(ex, StackPanel).Height = CType(ex, StackPanel).Children.Count * intActualHeight
-                                CType(ex, StackPanel).Height -= CType(ex, StackPanel).Children.Count * intActualHeight / 10
-                                oOpenSubPannel = ex
+                                If blnCloseProc = False Then CType(oSibling, StackPanel).Height = CType(oSibling, StackPanel).Children.Count * dblActualHeight
+                                CType(oSibling, StackPanel).Height -= CType(oSibling, StackPanel).Children.Count * dblActualHeight / 10
+                                oOpenSubPannel = oSibling
                             End If
 
-                            CType(ex, StackPanel).Opacity -= 0.1
+                            CType(oSibling, StackPanel).Opacity -= 0.1
 
                             ' Snaps to fully closed one step early, so repeated 0.1 float steps
                             ' cannot leave a tiny leftover opacity. It then collapses the panel,
                             ' clears the flag and stops whichever timer drove this call.
-                            If CType(ex, StackPanel).Opacity - 0.1 <= 0 Then
+                            If CType(oSibling, StackPanel).Opacity - 0.1 <= 0 Then
 
-                                CType(ex, StackPanel).Opacity = 0
-                                CType(ex, StackPanel).Height = 0
-                                CType(ex, StackPanel).Visibility = Windows.Visibility.Collapsed
+                                CType(oSibling, StackPanel).Opacity = 0
+                                CType(oSibling, StackPanel).Height = 0
+                                CType(oSibling, StackPanel).Visibility = Windows.Visibility.Collapsed
 
                                 blnCloseProc = False
                                 If blnHide Then
@@ -464,33 +462,33 @@ Partial Public Class Page
                                 blnCloseProc = True
                             End If
 
-                        ElseIf (CType(ex, StackPanel).Opacity < 1 And blnCloseProc = False) Then
-                            CType(ex, StackPanel).Visibility = Windows.Visibility.Visible
+                        ElseIf (CType(oSibling, StackPanel).Opacity < 1 And blnCloseProc = False) Then
+                            CType(oSibling, StackPanel).Visibility = Windows.Visibility.Visible
                             'Increase Opacity
-                            For Each exChild As FrameworkElement In CType(ex, StackPanel).Children
-                                If exChild.GetType.Name() = "Button" Then
-                                    intHeight = CType(exChild, Button).Height
-                                    intActualHeight = CType(exChild, Button).ActualHeight
+                            For Each oSiblingChild As FrameworkElement In CType(oSibling, StackPanel).Children
+                                If oSiblingChild.GetType.Name() = "Button" Then
+                                    dblHeight = CType(oSiblingChild, Button).Height
+                                    dblActualHeight = CType(oSiblingChild, Button).ActualHeight
                                     Exit For
                                 End If
                             Next
                             If CType(oElement, Button).Tag.GetType.Name = "Category" Then
-                                CType(ex, StackPanel).Height += CType(ex, StackPanel).Children.Count * intActualHeight / 10 / 2
-                                oOpenPannel = ex
+                                CType(oSibling, StackPanel).Height += CType(oSibling, StackPanel).Children.Count * dblActualHeight / 10 / 2
+                                oOpenPannel = oSibling
                             Else
-                                CType(ex, StackPanel).Height += CType(ex, StackPanel).Children.Count * intActualHeight / 10
-                                oOpenSubPannel = ex
+                                CType(oSibling, StackPanel).Height += CType(oSibling, StackPanel).Children.Count * dblActualHeight / 10
+                                oOpenSubPannel = oSibling
                             End If
 
-                            CType(ex, StackPanel).Opacity += 0.1
+                            CType(oSibling, StackPanel).Opacity += 0.1
 
 
                             ' Snaps to fully open on the step that would reach 1, for the same
                             ' float reason as the close.
-                            If CType(ex, StackPanel).Opacity + 0.1 >= 1 Then
+                            If CType(oSibling, StackPanel).Opacity + 0.1 >= 1 Then
 
-                                CType(ex, StackPanel).Opacity = 1
-                                CType(ex, StackPanel).Height = intHeight
+                                CType(oSibling, StackPanel).Opacity = 1
+                                CType(oSibling, StackPanel).Height = dblHeight
 
                                 ' Recording the fully opened button lets the next click on another
                                 ' button close this panel.
