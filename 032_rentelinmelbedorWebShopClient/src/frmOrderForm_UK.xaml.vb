@@ -10,7 +10,7 @@ Partial Public Class frmOrderForm_UK
     ''' </summary>
     Public Sub New(ByVal strFontFamily As String)
         InitializeComponent()
-        Dim tb As New LocalizationText
+        Dim locText As New LocalizationText
         Dim db As SourceDB = Page.GetSourceDB
         Dim fontfamily As New Windows.Media.FontFamily(strFontFamily)
         ' Hiding the service boxes does not clear them, so GetShopOrderMessage still reads
@@ -49,45 +49,45 @@ Partial Public Class frmOrderForm_UK
         txtStreet.FontFamily = fontfamily
 
         lblAdressSecond.FontFamily = fontfamily
-        lblAdressSecond.Text = tb.GetTextValue(LanguageConstant.LblAdressSecond)
+        lblAdressSecond.Text = locText.GetTextValue(LanguageConstant.LblAdressSecond)
         lblCity.FontFamily = fontfamily
-        lblCity.Text = tb.GetTextValue(LanguageConstant.LblCity)
+        lblCity.Text = locText.GetTextValue(LanguageConstant.LblCity)
         lblCompany.FontFamily = fontfamily
-        lblCompany.Text = tb.GetTextValue(LanguageConstant.LblCompany)
+        lblCompany.Text = locText.GetTextValue(LanguageConstant.LblCompany)
         lblCountry.FontFamily = fontfamily
-        lblCountry.Text = tb.GetTextValue(LanguageConstant.LblCountry)
+        lblCountry.Text = locText.GetTextValue(LanguageConstant.LblCountry)
         lblZipCode.FontFamily = fontfamily
-        lblZipCode.Text = tb.GetTextValue(LanguageConstant.LblZipCode)
+        lblZipCode.Text = locText.GetTextValue(LanguageConstant.LblZipCode)
         lblCustomercode.FontFamily = fontfamily
-        lblCustomercode.Text = tb.GetTextValue(LanguageConstant.LblCustomercode)
+        lblCustomercode.Text = locText.GetTextValue(LanguageConstant.LblCustomercode)
         lblFirstname.FontFamily = fontfamily
-        lblFirstname.Text = tb.GetTextValue(LanguageConstant.LblFirstname)
+        lblFirstname.Text = locText.GetTextValue(LanguageConstant.LblFirstname)
         lblLastname.FontFamily = fontfamily
-        lblLastname.Text = tb.GetTextValue(LanguageConstant.LblLastname)
+        lblLastname.Text = locText.GetTextValue(LanguageConstant.LblLastname)
         lblMail.FontFamily = fontfamily
-        lblMail.Text = tb.GetTextValue(LanguageConstant.LblMail)
+        lblMail.Text = locText.GetTextValue(LanguageConstant.LblMail)
         lblPeriod.FontFamily = fontfamily
-        lblPeriod.Text = tb.GetTextValue(LanguageConstant.LblPeriod)
+        lblPeriod.Text = locText.GetTextValue(LanguageConstant.LblPeriod)
         lblPhone.FontFamily = fontfamily
-        lblPhone.Text = tb.GetTextValue(LanguageConstant.LblPhone)
+        lblPhone.Text = locText.GetTextValue(LanguageConstant.LblPhone)
         lblStreet.FontFamily = fontfamily
-        lblStreet.Text = tb.GetTextValue(LanguageConstant.LblStreet)
-        lblCountry.Text = tb.GetTextValue(LanguageConstant.LblCountry)
+        lblStreet.Text = locText.GetTextValue(LanguageConstant.LblStreet)
+        lblCountry.Text = locText.GetTextValue(LanguageConstant.LblCountry)
         cboStartDate.FontFamily = fontfamily
         cboEndDate.FontFamily = fontfamily
-        lblStock.Text = tb.GetTextValue(LanguageConstant.LblPickUpStock)
+        lblStock.Text = locText.GetTextValue(LanguageConstant.LblPickUpStock)
         lblStock.FontFamily = fontfamily
         cboStock.FontFamily = fontfamily
         labComment.FontFamily = fontfamily
-        labComment.Text = tb.GetTextValue(LanguageConstant.LblComment)
+        labComment.Text = locText.GetTextValue(LanguageConstant.LblComment)
         labService.FontFamily = fontfamily
-        labService.Text = tb.GetTextValue(LanguageConstant.LblService)
+        labService.Text = locText.GetTextValue(LanguageConstant.LblService)
         cboDeleiery.FontFamily = fontfamily
-        cboDeleiery.Content = tb.GetTextValue(LanguageConstant.LblServiceDelivery)
+        cboDeleiery.Content = locText.GetTextValue(LanguageConstant.LblServiceDelivery)
         cboSetup.FontFamily = fontfamily
-        cboSetup.Content = tb.GetTextValue(LanguageConstant.LblServiceSetup)
-        btnNext.Content = tb.GetTextValue(LanguageConstant.BtnNext)
-        btnBack.Content = tb.GetTextValue(LanguageConstant.BtnBack)
+        cboSetup.Content = locText.GetTextValue(LanguageConstant.LblServiceSetup)
+        btnNext.Content = locText.GetTextValue(LanguageConstant.BtnNext)
+        btnBack.Content = locText.GetTextValue(LanguageConstant.BtnBack)
 
         For Each c In db.Countrys
             cboCounty.Items.Add(c)
