@@ -74,7 +74,7 @@ internal class ZipEntry
 	public DateTime GetLastModified()
 	{
 		// Returns DateTime.MinValue when the stored DOS date is zero or invalid.
-		return DosTime2DateTime((int)ModifiedDate, (int)ModifiedTime);
+		return DosTime2DateTime(ModifiedDate, ModifiedTime);
 	}
 	/// <summary>
 	/// Gets comment stored entry.
@@ -124,7 +124,7 @@ internal class ZipEntry
 			// Reads at most UncompressedSize bytes in 32 KB chunks and stops early when the stream
 			// ends.
 			int left = UncompressedSize; // entry size
-			byte[] buffer = new byte[32768];
+			byte[] buffer = new byte[DictionaryFile.BufferSize];
 			while (left > 0)
 			{
 				int toRead = Math.Min(buffer.Length, left);
@@ -187,16 +187,16 @@ internal class ZipEntry
 	internal bool ReadLocalHeader(Stream stream)
 	{
 		//Set stream position to local header
-		stream.Position = (long)(owner.StartOffset + LocalHeaderOffset);
+		stream.Position = owner.StartOffset + LocalHeaderOffset;
 	
 		BinaryReader reader = new BinaryReader(stream);
 
 		// Localheader signature 4
-		byte[] dataDescryptor = reader.ReadBytes(LocalHeaderSignature.Length);
+		byte[] signature = reader.ReadBytes(LocalHeaderSignature.Length);
 		// Returns false instead of throwing when the signature is truncated or does not match, so
 		// callers can reject the entry.
-		if(dataDescryptor.Length != LocalHeaderSignature.Length ||
-			!DictionaryFile.MatchSignature(dataDescryptor, LocalHeaderSignature, 0))
+		if(signature.Length != LocalHeaderSignature.Length ||
+			!DictionaryFile.MatchSignature(signature, LocalHeaderSignature, 0))
 			return false;
 
 		// extract version 2
@@ -267,7 +267,7 @@ internal class ZipEntry
 		this.ExternalAttributes = reader.ReadInt32();
 		// relative offset of local header
 		this.LocalHeaderOffset = reader.ReadUInt32();
-		byte[] name = reader.ReadBytes((int)FileNameLength);
+		byte[] name = reader.ReadBytes(FileNameLength);
 		// A short read means the archive ended inside the entry, so the name cannot be trusted.
 		if (name.Length != this.FileNameLength)
 		{
@@ -279,12 +279,12 @@ internal class ZipEntry
 		this.Extra = null;
 		// read the entry extra data
 		if (this.ExtraLength > 0)
-			this.Extra = reader.ReadBytes((int)this.ExtraLength);
+			this.Extra = reader.ReadBytes(this.ExtraLength);
 
 		this.Comment = string.Empty;
 		if (this.CommentLength > 0)
 		{
-			name = reader.ReadBytes((int)this.CommentLength);
+			name = reader.ReadBytes(this.CommentLength);
 			if(name.Length != this.CommentLength)
 			{
 				string errorMessage = C1.Util.Localization.C1Localizer.GetString("Zip file is corrupted (wrong entry comment size).");
@@ -354,7 +354,7 @@ internal class ZipEntry
 		// comment
 		writer.Write(comment);
 		// For example, a 10-byte name with no extra field or comment gives 46 + 10 = 56 bytes.
-		return 46 + this.FileNameLength + this.ExtraLength + this.CommentLength;
+		return CentralHeaderSize + this.FileNameLength + this.ExtraLength + this.CommentLength;
 	}
 	/// <summary>
 	/// Write localHeader from the current stream position.
@@ -394,7 +394,7 @@ internal class ZipEntry
 		if (this.ExtraLength > 0)
 			writer.Write(this.Extra);
 		// For example, a 10-byte name with a 4-byte extra field gives 30 + 10 + 4 = 44 bytes.
-		return 30 + this.FileNameLength + this.ExtraLength;
+		return LocalHeaderSize + this.FileNameLength + this.ExtraLength;
 	}
 	#endregion
 	#region Static Helper Functions
@@ -490,17 +490,17 @@ internal class ZipEntry
 	private void SetGeneralPurposeAndCompressMethod()
 	{
 		this.Flags = 0;
-		switch (owner.Method)
+		switch (owner.Level)
 		{
-			case ProcessState.Completed:
-				// Bits 1 and 2 encode the deflate option chosen from the owner's Compress state:
+			case CompressionLevel.BestCompression:
+				// Bits 1 and 2 encode the deflate option chosen from the owner's compression level:
 				// 2, 4, or 6 for both bits set.
 				this.Flags = 2;
 				break;
-			case ProcessState.Active:
+			case CompressionLevel.BestSpeed:
 				this.Flags = 4;
 				break;
-			case ProcessState.Unset:
+			case CompressionLevel.NoCompression:
 				this.Flags = 6;
 				break;
 		}

@@ -39,11 +39,11 @@ class DictionaryFile : IDisposable
 	internal bool SystemOverwriteFlag = false;
 
 	internal byte[] CopyBuffer;
-	internal ProcessState Method;
+	internal CompressionLevel Level;
 	internal ZipEntryCollection EntryIndex;
 	internal Stream ArchiveStream;
-	internal int SizeThreshold2;
-	internal string TempFolder2;
+	internal int SizeThresholdValue;
+	internal string TempFolderPath;
 
 	#endregion
 
@@ -51,14 +51,14 @@ class DictionaryFile : IDisposable
 
 	public DictionaryFile()
 	{
-		Method = ProcessState.Failed;
+		Level = CompressionLevel.DefaultCompression;
 		CommentText = string.Empty;
 		ArchiveName = string.Empty;
 		PasswordText = string.Empty;
 		EntryList= new ArrayList();
 		EntryIndex=new ZipEntryCollection(this);
-		SizeThreshold2 = 512 * 1024;
-		TempFolder2 = null;
+		SizeThresholdValue = 512 * 1024;
+		TempFolderPath = null;
 		ArchiveStream=null;
 		CopyBuffer=new byte[BufferSize];
 	}
@@ -267,10 +267,10 @@ class DictionaryFile : IDisposable
 		}
 	}
 
-	public ProcessState CompressionMethod
+	public CompressionLevel CompressionLevel
 	{
-		get { return Method; }
-		set { Method = value; }
+		get { return Level; }
+		set { Level = value; }
 	}
 
 	public ZipEntryCollection Entries
@@ -385,8 +385,8 @@ class DictionaryFile : IDisposable
 	/// </summary>
 	public int SizeThreshold 
 	{
-		get { return SizeThreshold2; }
-		set { SizeThreshold2 = value; }
+		get { return SizeThresholdValue; }
+		set { SizeThresholdValue = value; }
 	}
 
 	/// <summary>
@@ -394,8 +394,8 @@ class DictionaryFile : IDisposable
 	/// </summary>
 	public string TempFolder 
 	{
-		get { return TempFolder2; }
-		set { TempFolder2 = value; }
+		get { return TempFolderPath; }
+		set { TempFolderPath = value; }
 	}
 
 	#endregion
@@ -435,9 +435,9 @@ class DictionaryFile : IDisposable
 		if(fs != null)
 			sourcePath = fs.Name;
 
-		// Streams below SizeThreshold2 (524288 bytes by default) are buffered in memory. Copying
+		// Streams below SizeThreshold (524288 bytes by default) are buffered in memory. Copying
 		// starts at the stream's current position.
-		bool inMemory = stream.Length < SizeThreshold2;
+		bool inMemory = stream.Length < SizeThresholdValue;
 		Stream entryStream = CreateStream(sourcePath, name, inMemory);
 		long length = stream.Length - stream.Position;
 		if(!CopyData(entryStream, stream, (uint)length, name))
@@ -794,7 +794,7 @@ class DictionaryFile : IDisposable
 
 		// Each central header is at least 46 fixed bytes, so a smaller directory cannot hold
 		// TotalEntries headers.
-		if((long)CentralDirSize < TotalEntries * 46)
+		if(CentralDirSize < TotalEntries * ZipEntry.CentralHeaderSize)
 			throw new ZipException("Zip file is corrupted (wrong header size).", FileName);
 
 		// Any bytes before the first entry would make this non-zero. Such archives are rejected
@@ -869,7 +869,7 @@ class DictionaryFile : IDisposable
 			entry.ReadLocalHeader(stream);
 			// Entry data starts after the 30-byte fixed local header, the name and the extra
 			// field.
-			stream.Position = StartOffset + entry.LocalHeaderOffset + 30u + entry.FileNameLength + entry.ExtraLength;
+			stream.Position = StartOffset + entry.LocalHeaderOffset + ZipEntry.LocalHeaderSize + entry.FileNameLength + entry.ExtraLength;
 
 			if(entry.IsEncrypted())
 			{
@@ -882,7 +882,7 @@ class DictionaryFile : IDisposable
 
 				// The 12-byte encryption header read by CheckPassword is part of the compressed
 				// size but not of the compressed data.
-				int size = entry.GetCompressedSize() - 12;
+				int size = entry.GetCompressedSize() - ZipCryptoStream.HeaderLength;
 				decompressor = new DecompressionStream(crypto, true, size, (int)entry.Compression);
 			}
 			else
@@ -915,7 +915,7 @@ class DictionaryFile : IDisposable
 		{
 			stream = OpenStream(FileName, true, false);
 			entry.ReadLocalHeader(stream);
-			stream.Position = StartOffset + entry.LocalHeaderOffset + 30u + entry.FileNameLength + entry.ExtraLength;
+			stream.Position = StartOffset + entry.LocalHeaderOffset + ZipEntry.LocalHeaderSize + entry.FileNameLength + entry.ExtraLength;
 
 			ZipCryptoStream crypto = new ZipCryptoStream(entry, stream);
 			valid = crypto.CheckPassword();

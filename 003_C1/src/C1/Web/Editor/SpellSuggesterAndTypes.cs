@@ -23,13 +23,13 @@ internal class SpellSuggester {
         _normalizedWord = new char[text.Length + 1];
         _words.Clear();
         // All candidates are built from a lowercase copy, and the case style found above is put
-        // back on each one by ApplyCorrectJustify.
+        // back on each one by ApplyCaseStyle.
         _originalWord = (_currentWordCaseMode == CaseStyle.AllLower) ? text : text.ToLower();
         _originalWordLetters = GetInterestingLetters();
         // Only an all-lowercase word gets a capitalised variant, added with allowDuplicate true so
-        // it keeps that case and is not re-cased by ApplyCorrectJustify.
+        // it keeps that case and is not re-cased by ApplyCaseStyle.
         SetNormalizedWord();
-        TryToSwapLettersCode();
+        TryToSwapLetters();
         TryAddLetter();
         TryRemoveSuperfluosLetters();
         TryModifyLetterInPlacees();
@@ -52,7 +52,7 @@ internal class SpellSuggester {
             AddToSuggestion(_normalizedWord, _textLength, true);
         }
     }
-    void TryToSwapLettersCode() {
+    void TryToSwapLetters() {
         for (int currentPosition = 0; currentPosition < _textLength - 1; currentPosition++) {
             _originalWord.CopyTo(0, _normalizedWord, 0, _textLength);
             // Only neighbours of the same case are swapped. Because the word is lowercased first,
@@ -128,7 +128,7 @@ internal class SpellSuggester {
                     if (_spell.CheckWord(right)) {
                         // Each half is re-cased on its own, so a title-case word also capitalises
                         // the second half, and an all-caps word uppercases both halves.
-                        string suggestion = string.Format("{0} {1}", ApplyCorrectJustify(left), ApplyCorrectJustify(right));
+                        string suggestion = string.Format("{0} {1}", ApplyCaseStyle(left), ApplyCaseStyle(right));
                         _words.Add(suggestion);
                         if (_words.Count >= _wordsToSuggestCount) {
                             return;
@@ -153,7 +153,7 @@ internal class SpellSuggester {
             return;
         }
         if (!allowDuplicate) {
-            newWord = ApplyCorrectJustify(newWord);
+            newWord = ApplyCaseStyle(newWord);
         }
         if (_words.Contains(newWord)) {
             return;
@@ -198,7 +198,7 @@ internal class SpellSuggester {
         }
         return result;
     }
-    string ApplyCorrectJustify(string text) {
+    string ApplyCaseStyle(string text) {
         switch (_currentWordCaseMode) {
             case CaseStyle.AllUpper:
                 text = text.ToUpper();
@@ -345,11 +345,11 @@ internal class PathSelectorControl : System.Web.UI.WebControls.WebControl {
         writer.RenderEndTag();
     }
 }
-internal enum ProcessState {
-    Unset = 0,
-    Active = 1,
-    Completed = 9,
-    Failed = -1
+internal enum CompressionLevel {
+    NoCompression = 0,
+    BestSpeed = 1,
+    BestCompression = 9,
+    DefaultCompression = -1
 }
 internal enum Priority {
     Low = 0,
