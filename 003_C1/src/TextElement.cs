@@ -26,8 +26,8 @@ internal class TextElement : UIElement
 
 	virtual public string GetText()
 	{ 
-		object ctype = ViewState["Text"];
-		return (ctype != null) ? (string)ViewState["Text"] : ""; 
+		object stored = ViewState["Text"];
+		return (stored != null) ? (string)ViewState["Text"] : ""; 
 	}
 
 	virtual public void SetText(string value)

@@ -25,9 +25,9 @@ internal class TextInputElement : UIElement
 
 	virtual public TextBoxMode GetTextMode()
 	{ 
-		object ctype = ViewState["TextMode"];
+		object stored = ViewState["TextMode"];
 		// Defaults to SingleLine when no mode has been stored.
-		return (ctype != null) ? (TextBoxMode)ViewState["TextMode"] : TextBoxMode.SingleLine; 
+		return (stored != null) ? (TextBoxMode)ViewState["TextMode"] : TextBoxMode.SingleLine; 
 	}
 
 	virtual public void SetTextMode(TextBoxMode value)
@@ -37,9 +37,9 @@ internal class TextInputElement : UIElement
 
 	virtual public string GetText()
 	{ 
-		object ctype = ViewState["Text"];
+		object stored = ViewState["Text"];
 		// Returns an empty string when no text has been stored, so callers never get null.
-		return (ctype != null) ? (string)ViewState["Text"] : ""; 
+		return (stored != null) ? (string)ViewState["Text"] : ""; 
 	}
 
 	virtual public void SetText(string value)

@@ -10,18 +10,18 @@ using System.Drawing;
 	{
 		#region fields
 
-		private string offsetCaption;
+		private string captionText;
 		private Image img;
-		private	ICommandHandler	offsetElement;
+		private	ICommandHandler	owner;
 
 		static private SolidBrush selectionBrush;
 		static private StringFormat StringFormatBase;
 
 		
-		internal ImageTextItem(string caption, string resource, ICommandHandler offsetElement)
+		internal ImageTextItem(string caption, string resource, ICommandHandler owner)
 		{
-			offsetCaption = caption;			
-			this.offsetElement = offsetElement;
+			captionText = caption;			
+			this.owner = owner;
 
 			img = GetResourceImage(resource + ".png");
 
@@ -47,12 +47,12 @@ using System.Drawing;
 
 		internal	ICommandHandler GetOwner()
 		{
-			return offsetElement;
+			return owner;
 		}
 
 		internal	void SetVisible( bool value)
 		{
-			System.Windows.Forms.Control ctrl = offsetElement as System.Windows.Forms.Control;
+			System.Windows.Forms.Control ctrl = owner as System.Windows.Forms.Control;
 			if ( ctrl != null)
 			{
 				ctrl.Visible = value;
@@ -85,7 +85,7 @@ using System.Drawing;
 			r.X = r.Right + 2;r.Width = e.Bounds.Width - r.X;
 			
 			e.Graphics.DrawString(
-				offsetCaption, listBox.Font,System.Drawing.SystemBrushes.ControlText, r, StringFormatBase);
+				captionText, listBox.Font,System.Drawing.SystemBrushes.ControlText, r, StringFormatBase);
 			if ((isSelected && isFocused) || isHot)
 				System.Windows.Forms.ControlPaint.DrawBorder3D(g, e.Bounds, System.Windows.Forms.Border3DStyle.RaisedInner);
 			
@@ -136,11 +136,11 @@ using System.Drawing;
 	/// </summary>
 	internal		bool		isDesignTime = (System.Web.HttpContext.Current == null);
 
-	private		int			buttonWidth	= -1;
-	private		int			buttonHeight = -1;
+	private		int			fixedWidth	= -1;
+	private		int			fixedHeight = -1;
 	private		int			fixedTop = -1;
 	private		int			fixedLeft = -1;
-	private		string		floatClass = "";
+	private		string		floatValue = "";
 
 
 	private		System.Web.UI.Page		stylePage;
@@ -349,10 +349,10 @@ using System.Drawing;
 	
 	public UIElement GetRootElement()
 	{
-		UIElement edelm = this;
-		while (edelm.parentElement != null)
-			edelm = edelm.parentElement;
-		return edelm;
+		UIElement element = this;
+		while (element.parentElement != null)
+			element = element.parentElement;
+		return element;
 	}
 	
 	#region overrides
@@ -538,10 +538,10 @@ using System.Drawing;
 		{
 			// CssClass never returns null; unset yields "PalominoUIElementDefault", one of the
 			// names CreateDefaultStyles registers.
-			string	cso = "PalominoUIElementDefault";
-			object cdtso = ViewState["CssClassDefault"];
-			if (cdtso != null) cso = (string)ViewState["CssClassDefault"];
-			return cso;
+			string	cssClass = "PalominoUIElementDefault";
+			object stored = ViewState["CssClassDefault"];
+			if (stored != null) cssClass = (string)ViewState["CssClassDefault"];
+			return cssClass;
 		}
 		set { ViewState["CssClassDefault"] = value; }
 	}
@@ -753,7 +753,6 @@ using System.Drawing;
 		System.Web.UI.WebControls.Unit tUnit = this.Width;
 		if (tUnit.Type == System.Web.UI.WebControls.UnitType.Pixel)
 		{
-			tUnit = this.Width;
 			s.Width = (int)tUnit.Value;
 		}
 		tUnit = this.Height;
@@ -775,30 +774,30 @@ using System.Drawing;
 	
 	protected virtual System.Web.UI.WebControls.Style GetCurrentStyle()
 	{
-		System.Web.UI.WebControls.Style cso;
+		System.Web.UI.WebControls.Style style;
 		if (isDesignTime && !this.Enabled)
-			cso = this.GetRegisteredStyle(this.GetCssClassDisabled());
+			style = this.GetRegisteredStyle(this.GetCssClassDisabled());
 		else
-			cso = this.GetRegisteredStyle(this.CssClass);
-		return cso;
+			style = this.GetRegisteredStyle(this.CssClass);
+		return style;
 	}
 	
-	internal 			int GetFixedWidth()	{	return this.buttonWidth;	}
+	internal 			int GetFixedWidth()	{	return this.fixedWidth;	}
 	internal 			void SetFixedWidth(int value)	
-	{	this.buttonWidth = value;	}
+	{	this.fixedWidth = value;	}
 		
-	internal 			int GetFixedHeight()	{	return this.buttonHeight;	}
+	internal 			int GetFixedHeight()	{	return this.fixedHeight;	}
 	internal 			void SetFixedHeight(int value)	
-	{	this.buttonHeight = value;	}
+	{	this.fixedHeight = value;	}
 	internal 			int GetFixedTop()	{	return this.fixedTop;	}
 	internal 			void SetFixedTop(int value)	
 	{	this.fixedTop = value;	}
 	internal 			int GetFixedLeft()	{	return this.fixedLeft;	}
 	internal 			void SetFixedLeft(int value)	
 	{	this.fixedLeft = value;	}
-	internal 			string GetFloatValue()	{	return this.floatClass;	}
+	internal 			string GetFloatValue()	{	return this.floatValue;	}
 	internal 			void SetFloatValue(string value)	
-	{	this.floatClass = value;	}
+	{	this.floatValue = value;	}
 	#endregion
 
 	#region ScriptControl
@@ -807,11 +806,11 @@ using System.Drawing;
 	/// </summary>
 	public System.Collections.Generic.IEnumerable<System.Web.UI.ScriptDescriptor> GetScriptDescriptors()
 	{
-		System.Collections.Generic.List<System.Web.UI.ScriptDescriptor> cso = new System.Collections.Generic.List<System.Web.UI.ScriptDescriptor>();
-		System.Web.UI.ScriptControlDescriptor screenScriptDescripto = new System.Web.UI.ScriptControlDescriptor(this.GetClientTypeName(), this.ClientID);
-		this.AddScriptProperties(screenScriptDescripto);
-		cso.Add(screenScriptDescripto);
-		return cso;
+		System.Collections.Generic.List<System.Web.UI.ScriptDescriptor> descriptors = new System.Collections.Generic.List<System.Web.UI.ScriptDescriptor>();
+		System.Web.UI.ScriptControlDescriptor descriptor = new System.Web.UI.ScriptControlDescriptor(this.GetClientTypeName(), this.ClientID);
+		this.AddScriptProperties(descriptor);
+		descriptors.Add(descriptor);
+		return descriptors;
 	}
 	
 	/// <summary>
@@ -819,8 +818,7 @@ using System.Drawing;
 	/// </summary>
 	public System.Collections.Generic.IEnumerable<System.Web.UI.ScriptReference> GetScriptReferences()
 	{
-		System.Collections.Generic.List<System.Web.UI.ScriptReference> cso = new System.Collections.Generic.List<System.Web.UI.ScriptReference>();
-		return cso;
+		return new System.Collections.Generic.List<System.Web.UI.ScriptReference>();
 	}
 	#endregion
 
@@ -878,19 +876,19 @@ using System.Drawing;
 		}
 		writer.AddStyleAttribute(System.Web.UI.HtmlTextWriterStyle.Overflow, "hidden");
 			
-		string cso = this.GetCssClassName();
-		System.Web.UI.WebControls.Style styleso = this.GetCurrentStyle();
+		string cssClass = this.GetCssClassName();
+		System.Web.UI.WebControls.Style style = this.GetCurrentStyle();
 		// At design time there is no page stylesheet, so the style is written inline; at run time
 		// only the class name is emitted and the shared rule supplies the look.
 		if (this.isDesignTime)
 		{
-			styleso.AddAttributesToRender(writer, this);
+			style.AddAttributesToRender(writer, this);
 		}
-		if (styleso.CssClass != "")
+		if (style.CssClass != "")
 		{
-			cso = ((cso == "") ? "" : (cso + " ")) + styleso.CssClass;
+			cssClass = ((cssClass == "") ? "" : (cssClass + " ")) + style.CssClass;
 		}
-		writer.AddAttribute(System.Web.UI.HtmlTextWriterAttribute.Class, cso);
+		writer.AddAttribute(System.Web.UI.HtmlTextWriterAttribute.Class, cssClass);
 
 		if (!this.IsDisplayVisible())
 			writer.AddStyleAttribute(System.Web.UI.HtmlTextWriterStyle.Display, "none");
@@ -983,14 +981,14 @@ using System.Drawing;
 
 	}
 
-	protected string ResolveCssClass(string spsm)
+	protected string ResolveCssClass(string cssClass)
 	{
-		System.Web.UI.WebControls.Style styleso = this.GetRegisteredStyle(spsm);
+		System.Web.UI.WebControls.Style style = this.GetRegisteredStyle(cssClass);
 		// Appends the registered style's own CssClass, so "PalominoUIElementHot" with a style
 		// class "x" becomes "PalominoUIElementHot x".
-		if ( spsm != "" && styleso != null && styleso.CssClass != "" )
-			spsm = spsm + " " + styleso.CssClass;
-		return spsm;
+		if ( cssClass != "" && style != null && style.CssClass != "" )
+			cssClass = cssClass + " " + style.CssClass;
+		return cssClass;
 	}
     #endregion
 
@@ -1064,27 +1062,27 @@ using System.Drawing;
 		/// </summary>
 		protected    System.Web.UI.WebControls.Table CreateTable()
 		{
-			System.Web.UI.WebControls.Table unit = new System.Web.UI.WebControls.Table();
-			unit.Attributes.Add("retargettouielem", "1");
-			unit.CellPadding = 0;
-			unit.CellSpacing = 0;
-			return unit;
+			System.Web.UI.WebControls.Table table = new System.Web.UI.WebControls.Table();
+			table.Attributes.Add("retargettouielem", "1");
+			table.CellPadding = 0;
+			table.CellSpacing = 0;
+			return table;
 		}	
 		
-		protected     System.Web.UI.WebControls.TableRow CreateRow(System.Web.UI.WebControls.Table line)
+		protected     System.Web.UI.WebControls.TableRow CreateRow(System.Web.UI.WebControls.Table table)
 		{
 			System.Web.UI.WebControls.TableRow row = new System.Web.UI.WebControls.TableRow();
 			row.Attributes.Add("retargettouielem", "1");
-			line.Controls.Add(row);
+			table.Controls.Add(row);
 			return row;
 		}
 		
 		protected     System.Web.UI.WebControls.TableCell CreateCell(System.Web.UI.WebControls.TableRow row)
 		{
-			System.Web.UI.WebControls.TableCell unit = new System.Web.UI.WebControls.TableCell();
-			unit.Attributes.Add("retargettouielem", "1");
-			unit.VerticalAlign = System.Web.UI.WebControls.VerticalAlign.Top;
-			row.Controls.Add(unit);
-			return unit;
+			System.Web.UI.WebControls.TableCell cell = new System.Web.UI.WebControls.TableCell();
+			cell.Attributes.Add("retargettouielem", "1");
+			cell.VerticalAlign = System.Web.UI.WebControls.VerticalAlign.Top;
+			row.Controls.Add(cell);
+			return cell;
 		}
 	}
