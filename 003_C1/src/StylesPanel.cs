@@ -22,10 +22,10 @@ internal class StylesPanel : UserControl, ICommandHandler
 	private LinedLabel linedLabel2;
 	private LinedLabel linedLabel1;
 
-	private C1WebEditor wc1WebEditor1 = null;
+	private C1WebEditor editor = null;
 
 	private bool initialized = false;
-	private PropertyBuilderDialog dialogFD = null;
+	private PropertyBuilderDialog dialog = null;
 
 	/// <summary>
 	/// Constructor.
@@ -150,12 +150,12 @@ internal class StylesPanel : UserControl, ICommandHandler
 	#region ICommandHandler interface
 	/// <summary>
 	/// Binds the page to its dialog and editor; runs before the page is shown, because
-	/// OnVisibleChanged does nothing while dialogFD is null.
+	/// OnVisibleChanged does nothing while dialog is null.
 	/// </summary>
 	void ICommandHandler.Execute(PropertyBuilderDialog dialog)
 	{
-		this.dialogFD = dialog;
-		this.wc1WebEditor1 = dialog.editor;
+		this.dialog = dialog;
+		this.editor = dialog.editor;
 		// While either reset button has focus, the dialog's accept button is cleared so Enter
 		// presses the reset button and does not close the dialog.
 		btnReset.LostFocus += new EventHandler(btnReset_LostFocus);
@@ -223,7 +223,7 @@ internal class StylesPanel : UserControl, ICommandHandler
 	{
 		base.OnVisibleChanged(e);
 
-		if (this.Visible == false || this.dialogFD == null)
+		if (this.Visible == false || this.dialog == null)
 			return;
 
 		// Kept false while the tree is rebuilt so adding nodes and selecting does not mark the
@@ -232,26 +232,26 @@ internal class StylesPanel : UserControl, ICommandHandler
 
 		this.treeObjects.Nodes.Clear();
 
-		AddStyleCache(C1Localizer.GetString("Top ToolBar Panel"), this.wc1WebEditor1.TopToolBarPanelStyle, null, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Bottom ToolBar Panel"), this.wc1WebEditor1.BottomToolBarPanelStyle, null, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Top ToolBar Panel"), this.editor.TopToolBarPanelStyle, null, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Bottom ToolBar Panel"), this.editor.BottomToolBarPanelStyle, null, this.treeObjects);
 
-		TreeNode toolBar = AddStyleCache("ToolBar", this.wc1WebEditor1.ToolBarStyle, null, this.treeObjects);
+		TreeNode toolBar = AddStyleCache("ToolBar", this.editor.ToolBarStyle, null, this.treeObjects);
 		// "Items" only groups the item-state styles, so it gets no cache and selecting it empties
 		// the grid.
 		TreeNode toolBarItem = AddStyleCache("Items", null, toolBar, this.treeObjects);
 
-		AddStyleCache(C1Localizer.GetString("Normal"), this.wc1WebEditor1.ToolBarItemStyle, toolBarItem, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Hot"), this.wc1WebEditor1.ToolBarItemHotStyle, toolBarItem, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Pressed"), this.wc1WebEditor1.ToolBarItemPressedStyle, toolBarItem, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Selected"), this.wc1WebEditor1.ToolBarItemSelectedStyle, toolBarItem, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Disabled"), this.wc1WebEditor1.ToolBarItemDisabledStyle, toolBarItem, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Normal"), this.editor.ToolBarItemStyle, toolBarItem, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Hot"), this.editor.ToolBarItemHotStyle, toolBarItem, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Pressed"), this.editor.ToolBarItemPressedStyle, toolBarItem, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Selected"), this.editor.ToolBarItemSelectedStyle, toolBarItem, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Disabled"), this.editor.ToolBarItemDisabledStyle, toolBarItem, this.treeObjects);
 
-		AddStyleCache(C1Localizer.GetString("Drag Holder"), this.wc1WebEditor1.ToolBarDragHolderSeparatorStyle, toolBar, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Separator"), this.wc1WebEditor1.ToolBarSeparatorStyle, toolBar, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Drag Holder"), this.editor.ToolBarDragHolderSeparatorStyle, toolBar, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Separator"), this.editor.ToolBarSeparatorStyle, toolBar, this.treeObjects);
 
-		AddStyleCache(C1Localizer.GetString("Path Selector"), this.wc1WebEditor1.PathSelectorStyle, null, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("DropDown Dialog"), this.wc1WebEditor1.DropDownDialogStyle, null, this.treeObjects);
-		AddStyleCache(C1Localizer.GetString("Spell Checker Theme"), this.wc1WebEditor1.SpellCheckerTheme, null, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Path Selector"), this.editor.PathSelectorStyle, null, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("DropDown Dialog"), this.editor.DropDownDialogStyle, null, this.treeObjects);
+		AddStyleCache(C1Localizer.GetString("Spell Checker Theme"), this.editor.SpellCheckerTheme, null, this.treeObjects);
 
 		toolBar.Expand();
 
@@ -291,7 +291,7 @@ internal class StylesPanel : UserControl, ICommandHandler
 		if (!initialized)
 			return;
 
-		this.dialogFD.MarkPanelChanged(this);
+		this.dialog.MarkPanelChanged(this);
 	}
 
 	private void treeObjects_AfterSelect(object sender, TreeViewEventArgs e)
@@ -300,10 +300,10 @@ internal class StylesPanel : UserControl, ICommandHandler
 			return;
 
 		TreeView tv = (TreeView)sender;
-		TreeViewEventHandler(tv);
+		ShowSelectedStyle(tv);
 	}
 
-	private void TreeViewEventHandler(TreeView tv)
+	private void ShowSelectedStyle(TreeView tv)
 	{
 		if (tv.SelectedNode != null && tv.SelectedNode.Tag != null)
 		{
@@ -326,9 +326,9 @@ internal class StylesPanel : UserControl, ICommandHandler
 		if (!initialized)
 			return;
 
-		dialogFD.MarkPanelChanged(this);
+		dialog.MarkPanelChanged(this);
 		// Reselecting the node refreshes the grid after a change.
-		TreeViewEventHandler(this.treeObjects);
+		ShowSelectedStyle(this.treeObjects);
 	}
 
 	private void btnReset_Click(object sender, EventArgs e)
@@ -352,12 +352,12 @@ internal class StylesPanel : UserControl, ICommandHandler
 
 	private void btnReset_LostFocus(object sender, EventArgs e)
 	{
-		this.dialogFD.AcceptButton = this.dialogFD.okButton;
+		this.dialog.AcceptButton = this.dialog.okButton;
 	}
 
 	private void btnReset_GotFocus(object sender, EventArgs e)
 	{
-		this.dialogFD.AcceptButton = null;
+		this.dialog.AcceptButton = null;
 	}
 
 	private void btnResetAll_Click(object sender, EventArgs e)
@@ -400,8 +400,7 @@ internal class StyleCache
 		}
 		else if (this.sourceStyle is C1WebSpellCheckerTheme)
 		{
-			C1WebSpellCheckerTheme testStyle = new C1WebSpellCheckerTheme();
-			this.cachedStyle = testStyle;
+			this.cachedStyle = new C1WebSpellCheckerTheme();
 			((C1WebSpellCheckerTheme)cachedStyle).CopyFrom((C1WebSpellCheckerTheme)src);
 		}
 		else if (this.sourceStyle is Style)
