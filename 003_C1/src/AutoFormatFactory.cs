@@ -38,7 +38,7 @@ internal class AutoFormatFactory : StyleSetBase
 
 	private C1.Web.Editor.ExtendedItemStyle wBottomToolBarPanelStyle;
 
-	private C1WebSpellCheckerTheme wc1Wc1WebSpellCheckerThemeStyle;
+	private C1WebSpellCheckerTheme wSpellCheckerTheme;
 
 	private PathSelectorStyle wpathSelectorStyle;
 
@@ -208,11 +208,11 @@ internal class AutoFormatFactory : StyleSetBase
 	{
 		get
 		{
-			if (wc1Wc1WebSpellCheckerThemeStyle == null)
+			if (wSpellCheckerTheme == null)
 			{
-				wc1Wc1WebSpellCheckerThemeStyle = new C1WebSpellCheckerTheme();
+				wSpellCheckerTheme = new C1WebSpellCheckerTheme();
 			}
-			return wc1Wc1WebSpellCheckerThemeStyle;
+			return wSpellCheckerTheme;
 		}
 	}
     /// <summary>
@@ -303,16 +303,16 @@ internal class AutoFormatFactory : StyleSetBase
 
 		// update design time html.
 		IDesignerHost host = (editor != null && editor.Site != null) ? editor.Site.GetService(typeof(IDesignerHost)) as IDesignerHost : null;
-		ControlDesigner designer = (host is IDesignerHost) ? host.GetDesigner(editor) as ControlDesigner : null;
-		if (!(designer is ControlDesigner)) return;
+		ControlDesigner designer = (host != null) ? host.GetDesigner(editor) as ControlDesigner : null;
+		if (designer == null) return;
 		designer.UpdateDesignTimeHtml();	
 	}
 
 	/// <summary>
 	/// Wraps this preset so it can be given to the designer as a DesignerAutoFormat.
 	/// </summary>
-	internal static DesignerAutoFormat CreateAutoFormat(AutoFormatFactory rhs)
+	internal static DesignerAutoFormat CreateAutoFormat(AutoFormatFactory factory)
 	{
-		return new EditorDesignerAutoFormat(rhs);
+		return new EditorDesignerAutoFormat(factory);
 	}
 }

@@ -10,11 +10,11 @@ using System.Web.UI;
 /// </summary>
 internal class EditorDesignerAutoFormat : DesignerAutoFormat
 {
-	private AutoFormatFactory wHostC1EditorAutoFormat;
-	internal EditorDesignerAutoFormat(AutoFormatFactory HostC1EditorAutoFormat)
-		: base(HostC1EditorAutoFormat.Name)
+	private AutoFormatFactory _factory;
+	internal EditorDesignerAutoFormat(AutoFormatFactory factory)
+		: base(factory.Name)
 	{
-		wHostC1EditorAutoFormat = HostC1EditorAutoFormat;
+		_factory = factory;
 	}
 
 
@@ -38,7 +38,7 @@ internal class EditorDesignerAutoFormat : DesignerAutoFormat
 
 		if (transparent)
 		{
-			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.Style);
+			editor.ControlStyle.CopyFrom(_factory.Style);
 		}
 		else
 		{
@@ -46,35 +46,35 @@ internal class EditorDesignerAutoFormat : DesignerAutoFormat
 			Unit w = editor.Width;
 			Unit h = editor.Height;
 			editor.ControlStyle.Reset();
-			editor.ControlStyle.CopyFrom(wHostC1EditorAutoFormat.Style);
+			editor.ControlStyle.CopyFrom(_factory.Style);
 			editor.PathSelectorStyle.Reset();
-			editor.PathSelectorStyle.CopyFrom(wHostC1EditorAutoFormat.PathSelectorStyle);
+			editor.PathSelectorStyle.CopyFrom(_factory.PathSelectorStyle);
 			editor.SpellCheckerTheme.Reset();
-			editor.SpellCheckerTheme.CopyFrom(wHostC1EditorAutoFormat.SpellCheckerTheme);
+			editor.SpellCheckerTheme.CopyFrom(_factory.SpellCheckerTheme);
 			editor.DropDownDialogStyle.Reset();
-			editor.DropDownDialogStyle.CopyFrom(wHostC1EditorAutoFormat.DropDownDialogStyle);
+			editor.DropDownDialogStyle.CopyFrom(_factory.DropDownDialogStyle);
 			editor.ToolBarStyle.Reset();
-			editor.ToolBarStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarStyle);
+			editor.ToolBarStyle.CopyFrom(_factory.ToolBarStyle);
 
 			editor.ToolBarItemStyle.Reset();
-			editor.ToolBarItemStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarItemStyle);
+			editor.ToolBarItemStyle.CopyFrom(_factory.ToolBarItemStyle);
 			editor.ToolBarItemDisabledStyle.Reset();
-			editor.ToolBarItemDisabledStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarItemDisabledStyle);
+			editor.ToolBarItemDisabledStyle.CopyFrom(_factory.ToolBarItemDisabledStyle);
 			editor.ToolBarItemPressedStyle.Reset();
-			editor.ToolBarItemPressedStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarItemPressedStyle);
+			editor.ToolBarItemPressedStyle.CopyFrom(_factory.ToolBarItemPressedStyle);
 			editor.ToolBarItemSelectedStyle.Reset();
-			editor.ToolBarItemSelectedStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarItemSelectedStyle);
+			editor.ToolBarItemSelectedStyle.CopyFrom(_factory.ToolBarItemSelectedStyle);
 			editor.ToolBarItemHotStyle.Reset();
-			editor.ToolBarItemHotStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarItemHotStyle);
+			editor.ToolBarItemHotStyle.CopyFrom(_factory.ToolBarItemHotStyle);
 			editor.ToolBarDragHolderSeparatorStyle.Reset();
-			editor.ToolBarDragHolderSeparatorStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarDragHolderSeparatorStyle);
+			editor.ToolBarDragHolderSeparatorStyle.CopyFrom(_factory.ToolBarDragHolderSeparatorStyle);
 			editor.ToolBarSeparatorStyle.Reset();
-			editor.ToolBarSeparatorStyle.CopyFrom(wHostC1EditorAutoFormat.ToolBarSeparatorStyle);
+			editor.ToolBarSeparatorStyle.CopyFrom(_factory.ToolBarSeparatorStyle);
 
 			editor.TopToolBarPanelStyle.Reset();
-			editor.TopToolBarPanelStyle.CopyFrom(wHostC1EditorAutoFormat.TopToolBarPanelStyle);
+			editor.TopToolBarPanelStyle.CopyFrom(_factory.TopToolBarPanelStyle);
 			editor.BottomToolBarPanelStyle.Reset();
-			editor.BottomToolBarPanelStyle.CopyFrom(wHostC1EditorAutoFormat.BottomToolBarPanelStyle);
+			editor.BottomToolBarPanelStyle.CopyFrom(_factory.BottomToolBarPanelStyle);
 			editor.Width = w;
 			editor.Height = h;
 
@@ -88,8 +88,8 @@ internal class EditorDesignerAutoFormat : DesignerAutoFormat
 
 		// update design time html.
 		IDesignerHost host = (editor != null && editor.Site != null) ? editor.Site.GetService(typeof(IDesignerHost)) as IDesignerHost : null;
-		ControlDesigner designer = (host is IDesignerHost) ? host.GetDesigner(editor) as ControlDesigner : null;
-		if (!(designer is ControlDesigner)) return;
+		ControlDesigner designer = (host != null) ? host.GetDesigner(editor) as ControlDesigner : null;
+		if (designer == null) return;
 		designer.UpdateDesignTimeHtml();
 	}
 }
