@@ -53,9 +53,9 @@ namespace C1.Web.Editor
 		private ISpellDictionary _dictCustom;
 		private ISpellParser _parser;
 		private SpellOptions _options;
-		private SpellSuggester _spell;
+		private SpellSuggester _suggester;
 
-		private bool _initialized;
+		private bool _initializing;
 		private WordList _ignore;
 		private WordDictionary _autoReplace;
 		private char[] _urlChars;
@@ -72,12 +72,12 @@ namespace C1.Web.Editor
 		{
 			// Between BeginInit and EndInit, Enabled reports false, so no dictionary loads while
 			// the properties are still being set.
-			_initialized = true;
+			_initializing = true;
 		}
 
 		void ISupportInitialize.EndInit()
 		{
-			_initialized = false;
+			_initializing = false;
 		}
 
 		private void Init()
@@ -90,7 +90,7 @@ namespace C1.Web.Editor
 			_ignore = new WordList(this);
 			_autoReplace = new WordDictionary();
 			_options = new SpellOptions(this);
-			_spell = new SpellSuggester(this);
+			_suggester = new SpellSuggester(this);
 			_dictMain = new SpellDictionary(this);
 			_dictUser = new UserDictionary(this);
 		}
@@ -108,7 +108,7 @@ namespace C1.Web.Editor
 			{
 				// Enabled also loads the main dictionary on first access, so reading it can take
 				// time.
-				if (_initialized || DesignMode) return false;
+				if (_initializing || DesignMode) return false;
 				return _dictMain.EnsureLoaded();
 			}
 		}
@@ -372,7 +372,7 @@ namespace C1.Web.Editor
 		/// <returns>Array of string suggestions.</returns>
 		public string[] GetSuggestions(string word, int maxCount)
 		{
-			return _spell.Suggest(word, maxCount);
+			return _suggester.Suggest(word, maxCount);
 		}
 
 		/// <summary>

@@ -375,7 +375,7 @@ namespace C1.Web.Editor {
 		private bool _splitWords;
 		private TextureBrush _brush;
 		private Color _foreColor;
-		private DialogLanguage _dlog;
+		private DialogLanguage _dialogLanguage;
 
 		internal SpellOptions(C1SpellChecker spell) {
 			_spell = spell;
@@ -386,7 +386,7 @@ namespace C1.Web.Editor {
 			_maxSuggestions = 6;
 			_splitWords = true;
 			_foreColor = Color.Red;
-			_dlog = DialogLanguage.Automatic;
+			_dialogLanguage = DialogLanguage.Automatic;
 		}
 
 		#region --- Properties
@@ -412,8 +412,8 @@ namespace C1.Web.Editor {
 		[C1Description("DialogLanguage", "Gets or sets the language used when displaying the built-in spell dialog.")]
 		[DefaultValue(DialogLanguage.Automatic)]
 		public DialogLanguage DialogLanguage {
-			get { return _dlog; }
-			set { _dlog = value; }
+			get { return _dialogLanguage; }
+			set { _dialogLanguage = value; }
 		}
 
 		/// <summary>
