@@ -118,14 +118,13 @@ namespace C1.Web.Editor
         #endregion Sub Controls
 
         #region Scripting
-        private IC1UrlResolutionService C1urlResolver
+        private IC1UrlResolutionService UrlResolver
         {
             get
             {
                 if (this is IC1UrlResolutionService)
                 {
-                    IC1UrlResolutionService c1urlSolver = (IC1UrlResolutionService)this;
-                    return c1urlSolver;
+                    return (IC1UrlResolutionService)this;
                 }
 
                 return null;
@@ -137,7 +136,7 @@ namespace C1.Web.Editor
         /// to be hosted by a designer, and every script, ScriptManager and style path below is
         /// switched on this flag.
         /// </summary>
-        internal bool isDesignTime = (HttpContext.Current == null) ? true : false;
+        internal bool isDesignTime = HttpContext.Current == null;
 
         /// <summary>
         /// Makes the run-time licence check for the control's type with this request: an
@@ -212,7 +211,7 @@ namespace C1.Web.Editor
         }
 
         /// <summary>
-        /// Find the ClientID of C1Gridview script object.
+        /// Gets the client expression that finds this control's script object.
         /// </summary>
         protected string FindScriptObject
         {
@@ -249,9 +248,9 @@ namespace C1.Web.Editor
             }
             else
             {
-                foreach (Control c1 in Controls)
+                foreach (Control child in Controls)
                 {
-                    c1.RenderControl(writer);
+                    child.RenderControl(writer);
                 }
             }
             PalominoRenderEnd(writer);
@@ -279,7 +278,7 @@ namespace C1.Web.Editor
             // A control that implements IC1UrlResolutionService resolves the image URL itself,
             // which covers the "res:" form of the default; any other control uses the standard
             // ResolveClientUrl.
-            string url = (C1urlResolver != null) ? C1urlResolver.ResolveClientUrlOrResource(AjaxRequestImageUrl) : this.ResolveClientUrl(AjaxRequestImageUrl);
+            string url = (UrlResolver != null) ? UrlResolver.ResolveClientUrlOrResource(AjaxRequestImageUrl) : this.ResolveClientUrl(AjaxRequestImageUrl);
             ctlDescriptor.AddProperty("ajaxRequestImageUrl", url);
 
             ctlDescriptor.AddProperty("visible", Visible);
@@ -363,12 +362,12 @@ namespace C1.Web.Editor
             // receive the full post collection and read what they need from it.
             if ((postDataKey == this.ClientID) || (postDataKey == this.UniqueID))
             {
-                string pendingC1GridViewClientState = postCollection.Get(ClientStateField.ClientID);
-                if (pendingC1GridViewClientState == null)
+                string clientState = postCollection.Get(ClientStateField.ClientID);
+                if (clientState == null)
                 {
                     // Falls back to the UniqueID name, which is the form name under which a
                     // HiddenField is normally posted.
-                    pendingC1GridViewClientState = postCollection.Get(ClientStateField.UniqueID);
+                    clientState = postCollection.Get(ClientStateField.UniqueID);
                 }
             }
 

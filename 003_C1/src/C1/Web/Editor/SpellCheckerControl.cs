@@ -335,15 +335,15 @@ namespace C1.Web.Editor
 			mainPanel.ID = "LeftPanel";
 			mainPanel.SetFloatValue("left");
 
-			UIElement topSpaceMain = new UIElement(new Rectangle(0, 0, 10, 20), "");
-			topSpaceMain.SetFloatValue("left");
-			_content.GetChildren().Add(topSpaceMain);
+			UIElement leftSpace = new UIElement(new Rectangle(0, 0, 10, 20), "");
+			leftSpace.SetFloatValue("left");
+			_content.GetChildren().Add(leftSpace);
 
 			_content.GetChildren().Add(mainPanel);
 
-			UIElement topSpaceMain2 = new UIElement(new Rectangle(0, 0, 10, 20), "");
-			topSpaceMain2.SetFloatValue("right");
-			_content.GetChildren().Add(topSpaceMain2);
+			UIElement rightSpace = new UIElement(new Rectangle(0, 0, 10, 20), "");
+			rightSpace.SetFloatValue("right");
+			_content.GetChildren().Add(rightSpace);
 
 			UIElement rightPanel = new UIElement("");
 			rightPanel.ID = "RightPanel";
@@ -359,28 +359,28 @@ namespace C1.Web.Editor
 
 			// Create and add the TextBox Form objects to the Controls
 			// collection of the Panel object.
-			TextInputElement federation = new TextInputElement(new Rectangle(150, 5, 300, 18), this.ClientID + "TextInput", "");
-			federation.SetCssClassDisabled(this.ClientID + "TextInputDisabled");
-			federation.ID = "NotInDictField";
-			federation.Enabled = false;
-			mainPanel.GetChildren().Add(federation);
+			TextInputElement textInput = new TextInputElement(new Rectangle(150, 5, 300, 18), this.ClientID + "TextInput", "");
+			textInput.SetCssClassDisabled(this.ClientID + "TextInputDisabled");
+			textInput.ID = "NotInDictField";
+			textInput.Enabled = false;
+			mainPanel.GetChildren().Add(textInput);
 
 			txt = new TextElement(new Rectangle(0, 0, 100, 18), this.ClientID + "TextStyle", "Change To:");
 			mainPanel.GetChildren().Add(txt);
 
-			federation = new TextInputElement(new Rectangle(150, 30, 300, 18), this.ClientID + "TextInput", "");
-			federation.ID = "ChangeToField";
-			mainPanel.GetChildren().Add(federation);
+			textInput = new TextInputElement(new Rectangle(150, 30, 300, 18), this.ClientID + "TextInput", "");
+			textInput.ID = "ChangeToField";
+			mainPanel.GetChildren().Add(textInput);
 
 			txt = new TextElement(new Rectangle(0, 0, 100, 18), this.ClientID + "TextStyle", "Suggestions:");
 			mainPanel.GetChildren().Add(txt);
 
 			ContentElement suggestions = new ContentElement(new Rectangle(150, 55, 305, 20), this.ClientID + "TextInput");
 			suggestions.ID = "SuggestionsCombo";
-			HtmlSelect dd = new HtmlSelect();
-			dd.Style.Add("width", "305px");
-			dd.ID = "SuggestionsComboDropdown";
-			suggestions.GetChildControls().Add(dd);
+			HtmlSelect suggestionsList = new HtmlSelect();
+			suggestionsList.Style.Add("width", "305px");
+			suggestionsList.ID = "SuggestionsComboDropdown";
+			suggestions.GetChildControls().Add(suggestionsList);
 			mainPanel.GetChildren().Add(suggestions);
 
 
@@ -540,8 +540,7 @@ namespace C1.Web.Editor
 				// Each "&nbsp;" (6 characters) becomes 6 spaces. The text length stays the same,
 				// so the start and end offsets still match the client's text.
 				text = text.Replace("&nbsp;", "      ");
-				string returnString = CheckTextToJson(text);
-				return returnString;
+				return CheckTextToJson(text);
 			}
 			else
 			{
@@ -688,9 +687,9 @@ namespace C1.Web.Editor
 		/// is not registered or has no service or document.
 		/// </summary>
 		[EditorBrowsable(EditorBrowsableState.Never)]
-		internal static string GetActiveDocumentPath(IServiceProvider isp)
+		internal static string GetActiveDocumentPath(IServiceProvider serviceProvider)
 		{
-			BindingFlags biFlags = BindingFlags.Instance | BindingFlags.Public |
+			BindingFlags flags = BindingFlags.Instance | BindingFlags.Public |
 			  BindingFlags.GetProperty;
 
 			//--------------------------------------------------------------------
@@ -701,16 +700,16 @@ namespace C1.Web.Editor
 
 			if (dte2Type != null)
 			{
-				var dteObj = isp.GetService(dte2Type);
+				var dteObj = serviceProvider.GetService(dte2Type);
 				if (dteObj != null)
 				{
-					object activeDoc = dte2Type.InvokeMember("ActiveDocument", biFlags,
+					object activeDoc = dte2Type.InvokeMember("ActiveDocument", flags,
 						null, dteObj, null);
 
 					if (activeDoc != null)
 					{
 						System.Type t = activeDoc.GetType();
-						object path = t.InvokeMember("Path", biFlags, null, activeDoc, null);
+						object path = t.InvokeMember("Path", flags, null, activeDoc, null);
 						return path as string;
 					}
 				}
@@ -878,8 +877,7 @@ namespace C1.Web.Editor
 		/// </summary>
 		private object GetSubState(int index, bool create)
 		{
-			int indexCounter = index;
-			if (indexCounter == 0)
+			if (index == 0)
 			{
 				if (create)
 					return this.GetOwnTheme();
