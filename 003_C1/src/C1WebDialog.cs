@@ -350,8 +350,7 @@ internal class C1WebDialog: ScriptControl, IC1UrlResolutionService
             }
             if (page != null)
             {
-                string resourceUrl = page.ClientScript.GetWebResourceUrl(this.GetType(), BuildResourceName(url.Remove(0, 4)));
-                return resourceUrl;
+                return page.ClientScript.GetWebResourceUrl(this.GetType(), BuildResourceName(url.Remove(0, 4)));
             }
         }
         // Also reached for "res:" URLs when no page can be found, so those get passed through as
@@ -447,8 +446,7 @@ internal class C1WebDialog: ScriptControl, IC1UrlResolutionService
     protected override IEnumerable<ScriptReference> GetScriptReferences()
     {
         // Returns an empty list, so the client scripts must be registered some other way.
-        List<ScriptReference> references = new List<ScriptReference>();
-        return references;
+        return new List<ScriptReference>();
     }
 
     /// <summary>

@@ -335,14 +335,14 @@ internal class DialogFrame : CompositeControl
             cell.Style.Add("Background-Position", "right");
         }
 
-        TableCell border = new TableCell();
-        row.Cells.Add(border);
-        border.CssClass = "C1WebDialog_Content";
-        border.ApplyStyle(this.parent.GetTheme().ContentStyle);
-        border.HorizontalAlign = this.parent.GetTheme().ContentStyle.HorizontalAlign;
-        border.VerticalAlign = this.parent.GetTheme().ContentStyle.VerticalAlign;
-        border.Width = Unit.Percentage(100.0);
-        this.ApplyBackImage(border, this.parent.GetTheme().ContentStyle.BackgroundImageUrl);
+        TableCell contentCell = new TableCell();
+        row.Cells.Add(contentCell);
+        contentCell.CssClass = "C1WebDialog_Content";
+        contentCell.ApplyStyle(this.parent.GetTheme().ContentStyle);
+        contentCell.HorizontalAlign = this.parent.GetTheme().ContentStyle.HorizontalAlign;
+        contentCell.VerticalAlign = this.parent.GetTheme().ContentStyle.VerticalAlign;
+        contentCell.Width = Unit.Percentage(100.0);
+        this.ApplyBackImage(contentCell, this.parent.GetTheme().ContentStyle.BackgroundImageUrl);
         // Height.Value is read with no check of its unit, so a percentage or em height is treated
         // as pixels. When it is 40 or less, or unset (0), the cell keeps no explicit height.
         double height = this.parent.Height.Value;
@@ -352,12 +352,12 @@ internal class DialogFrame : CompositeControl
             // bar. For example, a 300px dialog gives a 268px content cell.
             height -= 16.0; //top
             height -= 16.0; //bottom
-            border.Height = Unit.Pixel((int) height);
+            contentCell.Height = Unit.Pixel((int) height);
         }
 
         // The parent's content container is moved into this cell. A control can have only one
         // parent, so it is taken out of wherever it was before.
-        border.Controls.Add(this.parent.GetContentContainer());
+        contentCell.Controls.Add(this.parent.GetContentContainer());
         if (!string.IsNullOrEmpty(this.parent.GetTheme().DialogBorder.RightUrl))
         {
             TableCell cell = new TableCell();

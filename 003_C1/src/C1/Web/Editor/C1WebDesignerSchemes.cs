@@ -175,8 +175,7 @@ namespace C1.Web.Editor
 	{
 		internal static DialogTheme CreateEmptyTheme()
 		{
-			DialogTheme empty = new DialogTheme("Empty", string.Empty);
-			return empty;
+			return new DialogTheme("Empty", string.Empty);
 		}
 				
 		internal static DialogTheme CreateOffice2007BlueTheme()
@@ -353,13 +352,13 @@ namespace C1.Web.Editor
 	   reloadButton = GetDialogTheme().CaptionButtons.ReloadButton,
 	   restoreButton = GetDialogTheme().CaptionButtons.RestoreButton;
 	  VerticalAlign
-	   iconAlign = VerticalAlign.Top,
+	   buttonAlign = VerticalAlign.Top,
 	   topAlign = VerticalAlign.Top;
 	  restoreButton.VerticalAlign = topAlign;
 	  closeButton.VerticalAlign = 
 		  maximizeButton.VerticalAlign =
 		  minimizeButton.VerticalAlign =
-		  reloadButton.VerticalAlign = iconAlign;
+		  reloadButton.VerticalAlign = buttonAlign;
 	 }  
 	}
 

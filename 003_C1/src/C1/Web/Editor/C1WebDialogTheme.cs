@@ -806,15 +806,15 @@ namespace C1.Web.Editor
 			// overwritten, empty values included.
 			if(aStyle is DialogBorder)
 			{
-				DialogBorder textBoxStyle = aStyle as DialogBorder;
-				BottomUrl = textBoxStyle.BottomUrl;
-				LeftBottomUrl = textBoxStyle.LeftBottomUrl;
-				LeftTopUrl = textBoxStyle.LeftTopUrl;
-				LeftUrl = textBoxStyle.LeftUrl;
-				RightBottomUrl = textBoxStyle.RightBottomUrl;
-				RightTopUrl = textBoxStyle.RightTopUrl;
-				RightUrl = textBoxStyle.RightUrl;
-				TopUrl = textBoxStyle.TopUrl;
+				DialogBorder border = aStyle as DialogBorder;
+				BottomUrl = border.BottomUrl;
+				LeftBottomUrl = border.LeftBottomUrl;
+				LeftTopUrl = border.LeftTopUrl;
+				LeftUrl = border.LeftUrl;
+				RightBottomUrl = border.RightBottomUrl;
+				RightTopUrl = border.RightTopUrl;
+				RightUrl = border.RightUrl;
+				TopUrl = border.TopUrl;
 			}
 		}
 
@@ -831,23 +831,23 @@ namespace C1.Web.Editor
 			// win. Arguments that are not a DialogBorder are ignored.
 			if(aStyle is DialogBorder)
 			{
-				DialogBorder textBoxStyle = aStyle as DialogBorder;
+				DialogBorder border = aStyle as DialogBorder;
 				if (BottomUrl == string.Empty)
-					BottomUrl = textBoxStyle.BottomUrl;
+					BottomUrl = border.BottomUrl;
 				if (LeftBottomUrl == string.Empty)
-					LeftBottomUrl = textBoxStyle.LeftBottomUrl;
+					LeftBottomUrl = border.LeftBottomUrl;
 				if (LeftTopUrl == string.Empty)
-					LeftTopUrl = textBoxStyle.LeftTopUrl;
+					LeftTopUrl = border.LeftTopUrl;
 				if (LeftUrl == string.Empty)
-					LeftUrl = textBoxStyle.LeftUrl;
+					LeftUrl = border.LeftUrl;
 				if (RightBottomUrl == string.Empty)
-					RightBottomUrl = textBoxStyle.RightBottomUrl;
+					RightBottomUrl = border.RightBottomUrl;
 				if (RightTopUrl == string.Empty)
-					RightTopUrl = textBoxStyle.RightTopUrl;
+					RightTopUrl = border.RightTopUrl;
 				if (RightUrl == string.Empty)
-					RightUrl = textBoxStyle.RightUrl;
+					RightUrl = border.RightUrl;
 				if (TopUrl == string.Empty)
-					TopUrl = textBoxStyle.TopUrl;
+					TopUrl = border.TopUrl;
 			}
 		}
 

@@ -100,7 +100,7 @@ namespace C1.Web.Editor
                 {
                     // Resolved on every read, so an app-relative path or a resource name becomes a
                     // client URL only when serialized.
-                    return Resolver.ResolveClientUrlOrResource(((CaptionButton)(object)Node).HoverImageUrl);
+                    return Resolver.ResolveClientUrlOrResource(((CaptionButton)Node).HoverImageUrl);
                 }
             }
 
@@ -108,7 +108,7 @@ namespace C1.Web.Editor
             {
                 get
                 {
-                    return ((CaptionButton)(object)Node).Tooltip;
+                    return ((CaptionButton)Node).Tooltip;
                 }
             }
         }
