@@ -471,8 +471,7 @@ internal class GeneralPanel : UserControl, ICommandHandler
 		removed.AddRange(this.GetRemovedItems(this.htmlElementsListBox));
 		removed.AddRange(this.GetRemovedItems(this.styleListBox));
 		removed.AddRange(this.GetRemovedItems(this.tableEditingListBox));
-		string[] removedButtons = (string[])removed.ToArray(typeof(string));
-		this.editor.RemovedButtons = removedButtons;
+		this.editor.RemovedButtons = (string[])removed.ToArray(typeof(string));
 	}
 
 	private ArrayList GetRemovedItems(CheckedListBox listBox)

@@ -30,13 +30,13 @@ internal class StringArrayConverter : TypeConverter
 
 		// Each item is trimmed after splitting on the first character of the culture's list
 		// separator, so "a, b" gives { "a", "b" }; empty items are kept.
-		string[] array2 = ((string) value).Split(culture.TextInfo.ListSeparator[0]);
-		for (int i = 0; i < array2.Length; i++)
+		string[] items = ((string) value).Split(culture.TextInfo.ListSeparator[0]);
+		for (int i = 0; i < items.Length; i++)
 		{
-			array2[i] = array2[i].Trim();
+			items[i] = items[i].Trim();
 		}
 		
-		return array2;
+		return items;
 	}
 
 	// Converts the given value to the specified type, using the specified context and culture information.

@@ -399,7 +399,7 @@ namespace C1.Web.Editor
 			}
 			for (int i = 0; i < Count; i++)
 			{
-				if (!other[i].Equals((object)base[i]))
+				if (!other[i].Equals(base[i]))
 				{
 					return false;
 				}
