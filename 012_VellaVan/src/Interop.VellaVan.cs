@@ -162,32 +162,32 @@ public void OnShutdown()
         /// </summary>
         private void Init()
         {
-            System.Runtime.InteropServices.UCOMIConnectionPoint tmp;
-            System.Guid g;
-            byte[] tmp2 = new byte[16];
-            tmp2[0] = (byte)60;
-            tmp2[1] = (byte)238;
-            tmp2[2] = (byte)62;
-            tmp2[3] = (byte)149;
-            tmp2[4] = (byte)128;
-            tmp2[5] = (byte)154;
-            tmp2[6] = (byte)99;
-            tmp2[7] = (byte)75;
-            tmp2[8] = (byte)148;
-            tmp2[9] = (byte)9;
-            tmp2[10] = (byte)169;
-            tmp2[11] = (byte)217;
-            tmp2[12] = (byte)60;
-            tmp2[13] = (byte)101;
-            tmp2[14] = (byte)70;
-            tmp2[15] = (byte)87;
+            System.Runtime.InteropServices.UCOMIConnectionPoint connectionPoint;
+            System.Guid iid;
+            byte[] iidBytes = new byte[16];
+            iidBytes[0] = 60;
+            iidBytes[1] = 238;
+            iidBytes[2] = 62;
+            iidBytes[3] = 149;
+            iidBytes[4] = 128;
+            iidBytes[5] = 154;
+            iidBytes[6] = 99;
+            iidBytes[7] = 75;
+            iidBytes[8] = 148;
+            iidBytes[9] = 9;
+            iidBytes[10] = 169;
+            iidBytes[11] = 217;
+            iidBytes[12] = 60;
+            iidBytes[13] = 101;
+            iidBytes[14] = 70;
+            iidBytes[15] = 87;
             // Guid(byte[]) needs exactly 16 bytes. The result is the interface ID handed to
             // FindConnectionPoint, and changing any byte looks up a different outgoing interface.
             // FindConnectionPoint throws if the container does not expose a connection point for
             // that ID.
-            g = new System.Guid(tmp2);
-            m_ConnectionPointContainer.FindConnectionPoint(ref g, out tmp);
-            m_ConnectionPoint = ((System.Runtime.InteropServices.UCOMIConnectionPoint)(tmp));
+            iid = new System.Guid(iidBytes);
+            m_ConnectionPointContainer.FindConnectionPoint(ref iid, out connectionPoint);
+            m_ConnectionPoint = connectionPoint;
             // The list is created together with the connection point. Both are set after Init and
             // both are cleared when the last sink is removed.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -212,15 +212,15 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
                 // Advise runs before the handler and the list entry are set. If it throws, the
                 // helper is dropped and nothing is recorded. Every add advises its own sink and
                 // gets its own cookie, even for a handler already subscribed.
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnUnloadPageDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnUnloadPageDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -240,29 +240,29 @@ public void OnShutdown()
                 // The list holds helpers for every event of this interface, not just OnUnloadPage.
                 // So this count covers all live subscriptions on the connection point, and the
                 // "last one" test below spans all eight events.
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
                         // Delegate.Equals compares target and method, so a new delegate built from
                         // the same method on the same object still matches. Helpers created for
                         // other events have this field null and are skipped. Only the first match
                         // is removed, so a handler added twice needs two removes.
-                        if (((tmp3.m_OnUnloadPageDelegate != null) 
-                                    && tmp3.m_OnUnloadPageDelegate.Equals(handler)))
+                        if (((sink.m_OnUnloadPageDelegate != null) 
+                                    && sink.m_OnUnloadPageDelegate.Equals(handler)))
                         {
                             // The helper leaves the list before Unadvise runs, so it is no longer
                             // tracked even if Unadvise throws.
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            // tmp is the count taken before RemoveAt. A value above 1 means other
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            // count was taken before RemoveAt. A value above 1 means other
                             // sinks are still advised, so the connection point must stay open. For
                             // example, with three helpers, removing one leaves two, and the method
                             // stops here.
-                            if ((tmp > 1))
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -278,9 +278,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -298,12 +298,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnNavigateDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnNavigateDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -316,19 +316,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnNavigateDelegate != null) 
-                                    && tmp3.m_OnNavigateDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnNavigateDelegate != null) 
+                                    && sink.m_OnNavigateDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -339,9 +339,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -359,12 +359,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnImportPostExDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnImportPostExDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -377,19 +377,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnImportPostExDelegate != null) 
-                                    && tmp3.m_OnImportPostExDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnImportPostExDelegate != null) 
+                                    && sink.m_OnImportPostExDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -400,9 +400,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -420,12 +420,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnImportPostDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnImportPostDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -438,19 +438,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnImportPostDelegate != null) 
-                                    && tmp3.m_OnImportPostDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnImportPostDelegate != null) 
+                                    && sink.m_OnImportPostDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -461,9 +461,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -481,12 +481,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnCompanyCloseDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnCompanyCloseDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -499,19 +499,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnCompanyCloseDelegate != null) 
-                                    && tmp3.m_OnCompanyCloseDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnCompanyCloseDelegate != null) 
+                                    && sink.m_OnCompanyCloseDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -522,9 +522,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -542,12 +542,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnModalRequestDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnModalRequestDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -560,19 +560,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnModalRequestDelegate != null) 
-                                    && tmp3.m_OnModalRequestDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnModalRequestDelegate != null) 
+                                    && sink.m_OnModalRequestDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -583,9 +583,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -603,12 +603,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnChangeSystemDateDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnChangeSystemDateDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -621,19 +621,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnChangeSystemDateDelegate != null) 
-                                    && tmp3.m_OnChangeSystemDateDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnChangeSystemDateDelegate != null) 
+                                    && sink.m_OnChangeSystemDateDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -644,9 +644,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -664,12 +664,12 @@ public void OnShutdown()
                 {
                     Init();
                 }
-                VellaVan._IApplicationEvents_SinkHelper tmp = new VellaVan._IApplicationEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnShutdownDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IApplicationEvents_SinkHelper sink = new VellaVan._IApplicationEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnShutdownDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -682,19 +682,19 @@ public void OnShutdown()
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IApplicationEvents_SinkHelper tmp3 = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnShutdownDelegate != null) 
-                                    && tmp3.m_OnShutdownDelegate.Equals(handler)))
+                        VellaVan._IApplicationEvents_SinkHelper sink = ((VellaVan._IApplicationEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnShutdownDelegate != null) 
+                                    && sink.m_OnShutdownDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -705,9 +705,9 @@ public void OnShutdown()
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -784,30 +784,30 @@ public void OnCloseWindow(VellaVan.SetupCheckListItems item)
         /// </summary>
         private void Init()
         {
-            System.Runtime.InteropServices.UCOMIConnectionPoint tmp;
-            System.Guid g;
-            byte[] tmp2 = new byte[16];
-            tmp2[0] = (byte)84;
-            tmp2[1] = (byte)154;
-            tmp2[2] = (byte)218;
-            tmp2[3] = (byte)36;
-            tmp2[4] = (byte)244;
-            tmp2[5] = (byte)246;
-            tmp2[6] = (byte)57;
-            tmp2[7] = (byte)76;
-            tmp2[8] = (byte)163;
-            tmp2[9] = (byte)97;
-            tmp2[10] = (byte)33;
-            tmp2[11] = (byte)129;
-            tmp2[12] = (byte)86;
-            tmp2[13] = (byte)82;
-            tmp2[14] = (byte)81;
-            tmp2[15] = (byte)231;
+            System.Runtime.InteropServices.UCOMIConnectionPoint connectionPoint;
+            System.Guid iid;
+            byte[] iidBytes = new byte[16];
+            iidBytes[0] = 84;
+            iidBytes[1] = 154;
+            iidBytes[2] = 218;
+            iidBytes[3] = 36;
+            iidBytes[4] = 244;
+            iidBytes[5] = 246;
+            iidBytes[6] = 57;
+            iidBytes[7] = 76;
+            iidBytes[8] = 163;
+            iidBytes[9] = 97;
+            iidBytes[10] = 33;
+            iidBytes[11] = 129;
+            iidBytes[12] = 86;
+            iidBytes[13] = 82;
+            iidBytes[14] = 81;
+            iidBytes[15] = 231;
             // The 16 bytes form the interface ID of the setup checklist event interface. Any
             // change points FindConnectionPoint at another interface.
-            g = new System.Guid(tmp2);
-            m_ConnectionPointContainer.FindConnectionPoint(ref g, out tmp);
-            m_ConnectionPoint = ((System.Runtime.InteropServices.UCOMIConnectionPoint)(tmp));
+            iid = new System.Guid(iidBytes);
+            m_ConnectionPointContainer.FindConnectionPoint(ref iid, out connectionPoint);
+            m_ConnectionPoint = connectionPoint;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
@@ -824,12 +824,12 @@ public void OnCloseWindow(VellaVan.SetupCheckListItems item)
                 {
                     Init();
                 }
-                VellaVan._ISetupCheckListEvents_SinkHelper tmp = new VellaVan._ISetupCheckListEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnCloseWindowDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._ISetupCheckListEvents_SinkHelper sink = new VellaVan._ISetupCheckListEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnCloseWindowDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -846,22 +846,22 @@ public void OnCloseWindow(VellaVan.SetupCheckListItems item)
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._ISetupCheckListEvents_SinkHelper tmp3 = ((VellaVan._ISetupCheckListEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnCloseWindowDelegate != null) 
-                                    && tmp3.m_OnCloseWindowDelegate.Equals(handler)))
+                        VellaVan._ISetupCheckListEvents_SinkHelper sink = ((VellaVan._ISetupCheckListEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnCloseWindowDelegate != null) 
+                                    && sink.m_OnCloseWindowDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
                             // This is the pre-removal count. At 1, the removed sink was the last,
                             // so the connection point is released and Init will run on the next
                             // add.
-                            if ((tmp > 1))
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -872,9 +872,9 @@ public void OnCloseWindow(VellaVan.SetupCheckListItems item)
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -974,30 +974,30 @@ public void OnCreate(System.Object item)
         /// </summary>
         private void Init()
         {
-            System.Runtime.InteropServices.UCOMIConnectionPoint tmp;
-            System.Guid g;
-            byte[] tmp2 = new byte[16];
-            tmp2[0] = (byte)160;
-            tmp2[1] = (byte)201;
-            tmp2[2] = (byte)149;
-            tmp2[3] = (byte)154;
-            tmp2[4] = (byte)205;
-            tmp2[5] = (byte)182;
-            tmp2[6] = (byte)106;
-            tmp2[7] = (byte)79;
-            tmp2[8] = (byte)138;
-            tmp2[9] = (byte)190;
-            tmp2[10] = (byte)62;
-            tmp2[11] = (byte)209;
-            tmp2[12] = (byte)169;
-            tmp2[13] = (byte)63;
-            tmp2[14] = (byte)79;
-            tmp2[15] = (byte)19;
+            System.Runtime.InteropServices.UCOMIConnectionPoint connectionPoint;
+            System.Guid iid;
+            byte[] iidBytes = new byte[16];
+            iidBytes[0] = 160;
+            iidBytes[1] = 201;
+            iidBytes[2] = 149;
+            iidBytes[3] = 154;
+            iidBytes[4] = 205;
+            iidBytes[5] = 182;
+            iidBytes[6] = 106;
+            iidBytes[7] = 79;
+            iidBytes[8] = 138;
+            iidBytes[9] = 190;
+            iidBytes[10] = 62;
+            iidBytes[11] = 209;
+            iidBytes[12] = 169;
+            iidBytes[13] = 63;
+            iidBytes[14] = 79;
+            iidBytes[15] = 19;
             // The 16 bytes form the interface ID of the purchase event interface that
             // FindConnectionPoint looks up.
-            g = new System.Guid(tmp2);
-            m_ConnectionPointContainer.FindConnectionPoint(ref g, out tmp);
-            m_ConnectionPoint = ((System.Runtime.InteropServices.UCOMIConnectionPoint)(tmp));
+            iid = new System.Guid(iidBytes);
+            m_ConnectionPointContainer.FindConnectionPoint(ref iid, out connectionPoint);
+            m_ConnectionPoint = connectionPoint;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
@@ -1014,12 +1014,12 @@ public void OnCreate(System.Object item)
                 {
                     Init();
                 }
-                VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnDeleteDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnDeleteDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -1036,21 +1036,21 @@ public void OnCreate(System.Object item)
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp3 = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnDeleteDelegate != null) 
-                                    && tmp3.m_OnDeleteDelegate.Equals(handler)))
+                        VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnDeleteDelegate != null) 
+                                    && sink.m_OnDeleteDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
                             // This is the pre-removal count. A value above 1 means at least one
                             // purchase sink is still advised.
-                            if ((tmp > 1))
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -1063,9 +1063,9 @@ public void OnCreate(System.Object item)
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -1083,12 +1083,12 @@ public void OnCreate(System.Object item)
                 {
                     Init();
                 }
-                VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnUpdateDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnUpdateDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -1104,19 +1104,19 @@ public void OnCreate(System.Object item)
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp3 = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnUpdateDelegate != null) 
-                                    && tmp3.m_OnUpdateDelegate.Equals(handler)))
+                        VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnUpdateDelegate != null) 
+                                    && sink.m_OnUpdateDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -1127,9 +1127,9 @@ public void OnCreate(System.Object item)
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
@@ -1151,12 +1151,12 @@ public void OnCreate(System.Object item)
                 {
                     Init();
                 }
-                VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
-                int tmp2 = 0;
-                m_ConnectionPoint.Advise(tmp, out tmp2);
-                tmp.m_dwCookie = tmp2;
-                tmp.m_OnCreateDelegate = handler;
-                m_aEventSinkHelpers.Add(tmp);
+                VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = new VellaVan._IPurchaseEventSinkEvents_SinkHelper();
+                int cookie = 0;
+                m_ConnectionPoint.Advise(sink, out cookie);
+                sink.m_dwCookie = cookie;
+                sink.m_OnCreateDelegate = handler;
+                m_aEventSinkHelpers.Add(sink);
             }
             finally
             {
@@ -1172,19 +1172,19 @@ public void OnCreate(System.Object item)
             System.Threading.Monitor.Enter(this);
             try
             {
-                int tmp = m_aEventSinkHelpers.Count;
-                int tmp2 = 0;
-                if ((0 < tmp))
+                int count = m_aEventSinkHelpers.Count;
+                int index = 0;
+                if ((0 < count))
                 {
                     do
                     {
-                        VellaVan._IPurchaseEventSinkEvents_SinkHelper tmp3 = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[tmp2]));
-                        if (((tmp3.m_OnCreateDelegate != null) 
-                                    && tmp3.m_OnCreateDelegate.Equals(handler)))
+                        VellaVan._IPurchaseEventSinkEvents_SinkHelper sink = ((VellaVan._IPurchaseEventSinkEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                        if (((sink.m_OnCreateDelegate != null) 
+                                    && sink.m_OnCreateDelegate.Equals(handler)))
                         {
-                            m_aEventSinkHelpers.RemoveAt(tmp2);
-                            m_ConnectionPoint.Unadvise(tmp3.m_dwCookie);
-                            if ((tmp > 1))
+                            m_aEventSinkHelpers.RemoveAt(index);
+                            m_ConnectionPoint.Unadvise(sink.m_dwCookie);
+                            if ((count > 1))
                             {
                                 break;
                             }
@@ -1195,9 +1195,9 @@ public void OnCreate(System.Object item)
                             break;
                         }
 
-                        tmp2 = (tmp2 + 1);
+                        index = (index + 1);
                     }
-                    while ((tmp2 < tmp));
+                    while ((index < count));
                 }
             }
             finally
