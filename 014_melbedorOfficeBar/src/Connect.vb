@@ -1115,7 +1115,7 @@ Partial Public Class Connect
     Private Sub InitMailMerge(ByVal cmd As String)
 
         If applicationObject.ActiveDocument Is Nothing Then Exit Sub
-        AttachDataSource(applicationObject.ActiveDocument, strServer, strDatabase, strUser, strEncryptedPassword, cmd)
+        AttachDataSource(applicationObject.ActiveDocument, strServer, strDatabase, strUser, strPassword, cmd)
 
     End Sub
     Private Sub AttachDataSource(ByVal Doc As Object, ByVal Server As String, ByVal Database As String, ByVal User As String, ByVal Psw As String, ByVal Command As String)

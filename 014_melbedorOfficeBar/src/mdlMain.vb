@@ -8,7 +8,7 @@ Public Module mdlMain
     Private strInstallPath As String
     Public strServer As String
     Public strDatabase As String
-    Public strEncryptedPassword As String
+    Public strPassword As String
     Public strUser As String
     Public strConnection As String
     Public blnAdvanceDebug As Boolean
@@ -71,7 +71,7 @@ Public Module mdlMain
     End Function
 
     Private Function GetDbConnection() As String
-        Return GetConnectionOldSession(strDatabase, strServer, strUser, strEncryptedPassword)
+        Return GetConnectionOldSession(strDatabase, strServer, strUser, strPassword)
     End Function
 
     ''' <summary>
@@ -100,10 +100,9 @@ Public Module mdlMain
         Dim crypt As New rentelin.Framework.Encryption.RijndaelCrypto( _
             "<RIJNDAEL-KEY>", _
             "<RIJNDAEL-IV>")
-        ' Despite its name, strEncryptedPassword holds the decrypted password from here on.
-        strEncryptedPassword = crypt.Decrypt(node.SelectSingleNode("EncryptedPassword").InnerText)
+        strPassword = crypt.Decrypt(node.SelectSingleNode("EncryptedPassword").InnerText)
 
-        rentelin.Framework.Data.DataService.ConnectionSettings = New rentelin.Framework.Data.ConnectionSettings(strServer, strDatabase, strUser, strEncryptedPassword, 0)
+        rentelin.Framework.Data.DataService.ConnectionSettings = New rentelin.Framework.Data.ConnectionSettings(strServer, strDatabase, strUser, strPassword, 0)
 
     End Sub ' FillConnectionsettings
 
