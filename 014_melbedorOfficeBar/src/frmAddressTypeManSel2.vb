@@ -126,7 +126,7 @@ Partial Public Class frmAddressTypeManSel2
         End Set
     End Property
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmAddressTypeManSel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim objFormSettings As New rentelin.Framework.Windows.Forms.ejFormSettings(Me, "rentelin software\melbedor 3.0", "OfficeWindowSettings.xml")
         objFormSettings.Load()
         SetFormStyle()
@@ -256,7 +256,7 @@ Partial Public Class frmAddressTypeManSel2
 
     End Sub
 
-    Private Sub frmEditSelect_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub frmAddressTypeManSel_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Dim objFormSettings As New rentelin.Framework.Windows.Forms.ejFormSettings(Me)
         objFormSettings.Save()
     End Sub

@@ -26,7 +26,7 @@ Public Class frmMailMergeWizard
     End Property
 
 
-    Private Sub frmGarbageCollector_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMailMergeWizard_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         PreLoadForm()
 

@@ -185,7 +185,7 @@ Public Class frmStockTypeServiceManSel2
         End Set
     End Property
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmStockTypeServiceManSel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Loads the layout saved under "OfficeForm" in the same file that the Closed handler
         ' writes to.
         Dim oFormSettings As New ejFormSettings(Me, "ExampleVendor\melbedor 3.0", "OfficeWindowSettings.xml")
@@ -403,7 +403,7 @@ Public Class frmStockTypeServiceManSel2
         EnableControls()
     End Sub
 
-    Private Sub frmEditSelect_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub frmStockTypeServiceManSel_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Dim oFormSettings As New ejFormSettings(Me, "ExampleVendor\melbedor 3.0", "OfficeWindowSettings.xml")
         oFormSettings.Save(ejFormSettings.enmLoadSave.Form, "OfficeForm", True, Nothing)
     End Sub
