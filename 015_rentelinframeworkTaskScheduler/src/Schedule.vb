@@ -178,9 +178,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public Property ErrorRetryCount() As Short
 		Get
-			Dim result As Short
-			result = m_ITaskObj.GetErrorRetryCount
-			Return result
+			Return m_ITaskObj.GetErrorRetryCount
 		End Get
 		Set(ByVal Value As Short)
 			m_ITaskObj.SetErrorRetryCount(Value)
@@ -195,9 +193,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public Property ErrorRetryInterval() As Short
 		Get
-			Dim retval As Short
-			retval = m_ITaskObj.GetErrorRetryInterval
-			Return retval
+			Return m_ITaskObj.GetErrorRetryInterval
 		End Get
 		Set(ByVal Value As Short)
 			m_ITaskObj.SetErrorRetryInterval(Value)
@@ -212,9 +208,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public ReadOnly Property ExitCode() As Integer
 		Get
-			Dim result As Integer
-			result = m_ITaskObj.GetExitCode()
-			Return result
+			Return m_ITaskObj.GetExitCode()
 		End Get
 	End Property
 
@@ -245,9 +239,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public Property IdleWait() As Short
 		Get
-			Dim retval As Short
-			retval = m_ITaskObj.GetIdleWait
-			Return retval
+			Return m_ITaskObj.GetIdleWait
 		End Get
 		Set(ByVal Value As Short)
 			' The wait is given in minutes.
@@ -266,9 +258,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public Property MaxRunTime() As Integer
 		Get
-			Dim retval As Integer
-			retval = m_ITaskObj.GetMaxRunTime()
-			Return retval
+			Return m_ITaskObj.GetMaxRunTime()
 		End Get
 		Set(ByVal Value As Integer)
 			' The scheduler measures this in milliseconds.
@@ -284,9 +274,7 @@ Public NotInheritable Class Task : Inherits MarshalByRefObject : Implements IDis
 	'''--------------------------------------------------------------------------------
 	Public Property Priority() As Integer
 		Get
-			Dim retval As Integer
-			retval = m_ITaskObj.GetPriority()
-			Return retval
+			Return m_ITaskObj.GetPriority()
 		End Get
 		Set(ByVal Value As Integer)
 			m_ITaskObj.SetPriority(Value)
@@ -1064,9 +1052,7 @@ Public NotInheritable Class Trigger : Inherits MarshalByRefObject : Implements I
 	'''--------------------------------------------------------------------------------
 	Public Property TriggerType() As Types
 		Get
-			Dim i As Types
-			i = m_Trigger.TriggerType
-			Return i
+			Return m_Trigger.TriggerType
 		End Get
 		Set(ByVal Value As Types)
 			' Changes only the type code. Set the new type's schedule fields afterwards,
@@ -1088,9 +1074,7 @@ Public NotInheritable Class Trigger : Inherits MarshalByRefObject : Implements I
 	'''--------------------------------------------------------------------------------
 	Public Property Duration() As Integer
 		Get
-			Dim retval As Integer
-			retval = m_Trigger.MinutesDuration
-			Return retval
+			Return m_Trigger.MinutesDuration
 		End Get
 		Set(ByVal Value As Integer)
 			m_Trigger.MinutesDuration = Value
@@ -1145,9 +1129,7 @@ Public NotInheritable Class Trigger : Inherits MarshalByRefObject : Implements I
 		Get
 			' If any stored year, month or day is zero, the Date constructor throws
 			' ArgumentOutOfRangeException.
-			Dim retval As Date = New Date(m_Trigger.wBeginYear, m_Trigger.wBeginMonth, m_Trigger.wBeginDay)
-
-			Return retval
+			Return New Date(m_Trigger.wBeginYear, m_Trigger.wBeginMonth, m_Trigger.wBeginDay)
 		End Get
 		Set(ByVal value As Date)
 
@@ -1170,8 +1152,7 @@ Public NotInheritable Class Trigger : Inherits MarshalByRefObject : Implements I
 		Get
 			' If any stored field is zero, the Date constructor throws
 			' ArgumentOutOfRangeException.
-			Dim retval As Date = New Date(m_Trigger.wEndYear, m_Trigger.wEndMonth, m_Trigger.wEndDay)
-			Return retval
+			Return New Date(m_Trigger.wEndYear, m_Trigger.wEndMonth, m_Trigger.wEndDay)
 		End Get
 		Set(ByVal value As Date)
 			' Only the date part is stored. HasEndDate in Flags decides whether the scheduler
@@ -1212,8 +1193,7 @@ Public NotInheritable Class Trigger : Inherits MarshalByRefObject : Implements I
 		Get
 			' The date part is always the minimum Date. Seconds are not stored, so setting
 			' 14:35:50 reads back as 14:35:00.
-			Dim retval As Date = New Date(1, 1, 1, m_Trigger.wStartHour, m_Trigger.wStartMinute, 0)
-			Return retval
+			Return New Date(1, 1, 1, m_Trigger.wStartHour, m_Trigger.wStartMinute, 0)
 		End Get
 		Set(ByVal value As Date)
 			m_Trigger.wStartHour = CType(value.Hour, Short)
