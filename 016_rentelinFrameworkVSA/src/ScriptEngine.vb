@@ -152,30 +152,30 @@ Public Class ScriptEngine
     End Sub
 
     Public Sub RaiseErrorMsg(ByVal ex As Exception)
-        Dim title As String = "Ihr Benutzernummer Script in den Programmeinstellungen wurde deaktiviert."
+        Dim message As String = "Ihr Benutzernummer Script in den Programmeinstellungen wurde deaktiviert."
         Dim caption As String = "Benutzernummer Script Fehler!"
 
-        title &= System.Environment.NewLine
-        title &= ex.Message
-        title &= System.Environment.NewLine
-        title &= "Parameter:"
-        title &= System.Environment.NewLine
+        message &= System.Environment.NewLine
+        message &= ex.Message
+        message &= System.Environment.NewLine
+        message &= "Parameter:"
+        message &= System.Environment.NewLine
         For Each de As DictionaryEntry In oGlobals
             ' The connection string is left out regardless of case. Every other global and the
             ' full generated source are shown.
             If Not de.Key.ToString.ToLower.Equals("connectionstring") Then
                 If de.Value Is Nothing Then
-                    title &= de.Key.ToString & " = Nothing"
+                    message &= de.Key.ToString & " = Nothing"
                 Else
-                    title &= de.Key.ToString & " = " & de.Value.ToString
+                    message &= de.Key.ToString & " = " & de.Value.ToString
                 End If
-                title &= System.Environment.NewLine
+                message &= System.Environment.NewLine
             End If
         Next
 
-        title &= "Script:"
-        title &= System.Environment.NewLine
-        title &= _Script.ToString
-        System.Windows.Forms.MessageBox.Show(title, caption, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
+        message &= "Script:"
+        message &= System.Environment.NewLine
+        message &= _Script.ToString
+        System.Windows.Forms.MessageBox.Show(message, caption, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
     End Sub
 End Class
