@@ -54,9 +54,8 @@ Public Class ctlCalcBase
         oPriceCalc.dblFactor = CDbl(txtPercent.Text) / 100
 
         Dim oCtl As ctlRound = New ctlRound
-        Dim strName As String = ""
 
-        Me.poStepController.SetNextStep(oCtl, "Rundungsbasis definieren", strName)
+        Me.poStepController.SetNextStep(oCtl, "Rundungsbasis definieren", "")
     End Sub
 
     Public Sub OkPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.OkPressed

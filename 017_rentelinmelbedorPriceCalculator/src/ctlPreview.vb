@@ -23,8 +23,7 @@ Public Class ctlPreview
 
     Public Sub NextPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.NextPressed
         Dim ctl As New ctlEnd
-        Dim blubb As String = ""
-        poStepController.SetNextStep(ctl, blubb, "Aktualisierungsvorschau")
+        poStepController.SetNextStep(ctl, "", "Aktualisierungsvorschau")
     End Sub
 
     Public Sub OkPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.OkPressed

@@ -39,8 +39,7 @@ Public Class ctlPrice
             oPriceCalc.strCalcFieldNameView = rgbPriceList.CheckedRadioButton().Text
         End If
         Dim ctl As New ctlCalcBase
-        Dim blubb As String = ""
-        poStepController.SetNextStep(ctl, "Kalkulationsbasis bestimmen", blubb)
+        poStepController.SetNextStep(ctl, "Kalkulationsbasis bestimmen", "")
     End Sub
 
     Public Sub OkPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.OkPressed

@@ -51,17 +51,13 @@ Public Class ctlRound
         ' Aufrunden, 2 Abrunden. Reordering the buttons changes the stored value.
         oPriceCalc.intRoundType = rgbRoundType.CheckedIndex
 
-        Dim str As String
-
         ' When intType is 0 the address selection step comes next. Otherwise the wizard goes
         ' straight to the preview.
         If oPriceCalc.intType = 0 Then
             Dim ctlWeiter As New ctlSelectAddress
-            str = ""
-            Me.poStepController.SetNextStep(ctlWeiter, "Aktualisierende Artikle bestimmen", str)
+            Me.poStepController.SetNextStep(ctlWeiter, "Aktualisierende Artikle bestimmen", "")
         Else
             Dim ctlVorschau As New ctlPreview
-            str = ""
             ' The step title is read from the preview control's Tag.
             Me.poStepController.SetNextStep(ctlVorschau, ctlVorschau.Tag.ToString, "Aktualisierungsvorschau")
         End If

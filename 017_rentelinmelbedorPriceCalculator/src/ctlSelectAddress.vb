@@ -39,8 +39,7 @@ Public Class ctlSelectAddress
         End If
 
         Dim oPreview As New ctlPreview
-        Dim strIcon As String = ""
-        poStepController.SetNextStep(oPreview, "Aktualisierungsvorschau", strIcon)
+        poStepController.SetNextStep(oPreview, "Aktualisierungsvorschau", "")
     End Sub
     Public Sub OkPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.OkPressed
     End Sub

@@ -13,8 +13,7 @@ Public Class ctlStart
     End Sub
     Public Sub NextPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.NextPressed
         Dim oType As ctlType = New ctlType
-        Dim strIcon As String = ""
-        poStepController.SetNextStep(oType, "Aktualisierungsart auswählen", strIcon)
+        poStepController.SetNextStep(oType, "Aktualisierungsart auswählen", "")
     End Sub
     Public Sub OkPressed() Implements rentelin.Framework.Windows.Forms.Wizard.WizardStep.OkPressed
     End Sub
