@@ -29,7 +29,7 @@ namespace Tapi2Lib
         }
    
        [StructLayout(LayoutKind.Sequential)]
-        internal class HelperStruct
+        internal class LineTranslateCaps
         {
             //TOTAL SIZE
             //SIZE NEEDED
@@ -110,15 +110,15 @@ namespace Tapi2Lib
 
             CTapi.LineErrReturn retVal = CTapi.LineErrReturn.LINEERR_STRUCTURETOOSMALL;
 
-            HelperStruct                    ms = new HelperStruct();
+            LineTranslateCaps                    translateCaps = new LineTranslateCaps();
             int                               allocationSize = 1;
             byte[]                          buffer = null;
-            int                fixedStructSize = Marshal.SizeOf(ms);
+            int                fixedStructSize = Marshal.SizeOf(translateCaps);
   
             int resizedStructSize = fixedStructSize;
             
 			int                             scratch = fixedStructSize ;
-            ms.TotalSize = (uint)resizedStructSize;
+            translateCaps.TotalSize = (uint)resizedStructSize;
 
             bool bSelectNext = true;
             while(bSelectNext)
@@ -134,23 +134,23 @@ namespace Tapi2Lib
 				}
 				
 				// Inform CAPI of the total buffer size
-				ms.TotalSize = (uint)(allocationSize + fixedStructSize - 1);
+				translateCaps.TotalSize = (uint)(allocationSize + fixedStructSize - 1);
 
 				//allocate enough memory in unmanaged address space
 				IntPtr lpMainStructure = Marshal.AllocHGlobal(resizedStructSize);
 
 				// do this for dwTotalSize to be meaningfull 
-				Marshal.StructureToPtr(ms, lpMainStructure, true);
+				Marshal.StructureToPtr(translateCaps, lpMainStructure, true);
 
 
 				retVal = lineGetTranslateCaps(tapi.hTapi, 0x00030002, lpMainStructure);
 
 				// read the unmanaged memory address lpMainStructure
-				Marshal.PtrToStructure(lpMainStructure,ms);
+				Marshal.PtrToStructure(lpMainStructure,translateCaps);
 
                 //check if structSize assignments would be made in the loop and used
-				scratch	= (int)ms.TotalSize;
-				resizedStructSize = (int)ms.NeededSize; 
+				scratch	= (int)translateCaps.TotalSize;
+				resizedStructSize = (int)translateCaps.NeededSize; 
                 
                 //check to see if the loop should continue
                 // all is well, get out and process the buffer
@@ -172,68 +172,68 @@ namespace Tapi2Lib
             
             
             // if we have some locations, create the array and fill it ...
-            if ((int)ms.NumLocations > 0)
+            if ((int)translateCaps.NumLocations > 0)
             {
-                locations = new LocationCollection((int)ms.NumLocations);
-                PopulateLocations(buffer, ms , (int)ms.NumLocations);
+                locations = new LocationCollection((int)translateCaps.NumLocations);
+                PopulateLocations(buffer, translateCaps , (int)translateCaps.NumLocations);
             }
-            currentLocation = (int)ms.CurrentLocationID;
+            currentLocation = (int)translateCaps.CurrentLocationID;
             
             // if we have some cards, create the array and fill it ...
-            if ((int)ms.NumCards > 0)
+            if ((int)translateCaps.NumCards > 0)
             {
-                callingCards =new CallingCardCollection((int)ms.NumCards);
-                PopulateCallingCards(buffer, ms , (int)ms.NumCards);
+                callingCards =new CallingCardCollection((int)translateCaps.NumCards);
+                PopulateCallingCards(buffer, translateCaps , (int)translateCaps.NumCards);
             }
-            currentPreferredCardID = (int)ms.CurrentPreferredCardID;
+            currentPreferredCardID = (int)translateCaps.CurrentPreferredCardID;
 
             
             return retVal;
         }
 
-        private void PopulateLocations(byte[] arr, HelperStruct hStruct, int numberLocations)
+        private void PopulateLocations(byte[] arr, LineTranslateCaps translateCaps, int numberLocations)
         {
             LineLocationEntry       locationentry;
-			int currOffset = (int)hStruct.LocationListOffset; 
+			int currOffset = (int)translateCaps.LocationListOffset; 
 		    Location loc;
 			Decoder dc;
 			dc=(new UnicodeEncoding()).GetDecoder();
 			for(int c1 = 0; c1 < numberLocations ; c1++ )
 			{
 				locationentry							= new LineLocationEntry();
-				locationentry.PermanentLocationID					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.PermanentLocationID					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.LocationNameSize						= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LocationNameSize						= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.LocationNameOffset						= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LocationNameOffset						= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CountryCode								= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CountryCode								= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CityCodeSize							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CityCodeSize							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CityCodeOffset							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CityCodeOffset							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.PreferredCardID						= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.PreferredCardID						= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.LocalAccessCodeSize					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LocalAccessCodeSize					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.LocalAccessCodeOffset					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LocalAccessCodeOffset					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4;
-				locationentry.LongDistanceAccessCodeSize				= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LongDistanceAccessCodeSize				= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4;
-				locationentry.LongDistanceAccessCodeOffset			= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.LongDistanceAccessCodeOffset			= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4;
-				locationentry.TollPrefixListSize						= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.TollPrefixListSize						= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.TollPrefixListOffset					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.TollPrefixListOffset					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CountryID								= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CountryID								= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.Options									= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.Options									= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CancelCallWaitingSize					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CancelCallWaitingSize					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				locationentry.CancelCallWaitingOffset					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				locationentry.CancelCallWaitingOffset					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
 			
 				loc														= new Location();
@@ -275,60 +275,60 @@ namespace Tapi2Lib
                                               
         }
 
-        private void PopulateCallingCards(byte[] arr, HelperStruct hStruct, int numberCallingCards)
+        private void PopulateCallingCards(byte[] arr, LineTranslateCaps translateCaps, int numberCallingCards)
         {
             LineCardEntry           cardentry;
-		    CallingCard car;
+		    CallingCard card;
 			Decoder dc;
-            int currOffset = (int)hStruct.CardListOffset; 
+            int currOffset = (int)translateCaps.CardListOffset; 
 			dc=(new UnicodeEncoding()).GetDecoder();
 
 			for(int c1 = 0 ; c1 < numberCallingCards ; c1++ )
 			{
 				cardentry							= new LineCardEntry();
-				cardentry.PermanentCardID					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.PermanentCardID					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.CardNameSize							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.CardNameSize							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.CardNameOffset						= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.CardNameOffset						= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.CardNumberDigits								= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.CardNumberDigits								= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.SameAreaRuleSize							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.SameAreaRuleSize							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.SameAreaRuleOffset							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.SameAreaRuleOffset							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.LongDistanceRuleSize								= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.LongDistanceRuleSize								= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.LongDistanceRuleOffset							= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.LongDistanceRuleOffset							= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.InternationalRuleSize					= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.InternationalRuleSize					= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.InternationalRuleOffset				= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.InternationalRuleOffset				= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
-				cardentry.Options								= (int)System.BitConverter.ToInt32(arr,currOffset);
+				cardentry.Options								= System.BitConverter.ToInt32(arr,currOffset);
 				currOffset												+=4 ;
 				
-				car											= new CallingCard();
+				card											= new CallingCard();
 		
-				car.permanentCardID							= cardentry.PermanentCardID;
-				car.name									= CAPIUtils.StringFromByteArray(arr,cardentry.CardNameOffset, 
+				card.permanentCardID							= cardentry.PermanentCardID;
+				card.name									= CAPIUtils.StringFromByteArray(arr,cardentry.CardNameOffset, 
                     cardentry.CardNameSize,dc);
-				car.numberDigits								= cardentry.CardNumberDigits;
-				car.sameAreaDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.SameAreaRuleOffset, 
+				card.numberDigits								= cardentry.CardNumberDigits;
+				card.sameAreaDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.SameAreaRuleOffset, 
                     cardentry.SameAreaRuleSize,dc);
 				
-				car.longDistanceDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.LongDistanceRuleOffset, 
+				card.longDistanceDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.LongDistanceRuleOffset, 
                     cardentry.LongDistanceRuleSize,dc);
 				
-				car.internationalDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.InternationalRuleOffset, 
+				card.internationalDialingRule								=CAPIUtils.StringFromByteArray(arr,cardentry.InternationalRuleOffset, 
                     cardentry.InternationalRuleSize,dc);
 				
 
 				// DWORD Conversion .... 
-				car.options									= (CTapi.LineCardOption)(uint)cardentry.Options;
+				card.options									= (CTapi.LineCardOption)(uint)cardentry.Options;
 			
-				callingCards.Add(car);
+				callingCards.Add(card);
 			}
 
 
