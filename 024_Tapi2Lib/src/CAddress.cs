@@ -77,7 +77,7 @@ namespace Tapi2Lib
 				// do this for dwTotalSize to be meaningfull 
 				Marshal.StructureToPtr(addresscaps, lpAddressCaps, true);
 
-				lResult										= CTapi.lineGetAddressCaps(m_AddressLine.hTapi,(uint)m_AddressLine.DeviceID,
+				lResult										= CTapi.lineGetAddressCaps(m_AddressLine.hTapi,m_AddressLine.DeviceID,
                                                                 m_AddressID,m_AddressLine.TapiNegotiatedVer,dwExtVersion,lpAddressCaps);
 
 				// read the unmanaged memory address lpAddressCaps
@@ -108,7 +108,7 @@ namespace Tapi2Lib
 			} while(bSelectNext);
 
             // we have the address capabilities ... read info off the buffer 
-			if ((int)lResult == (int)CTapi.LineErrReturn.LINEERR_OK)
+			if (lResult == CTapi.LineErrReturn.LINEERR_OK)
 				if(buffer != null ) FillAddressCaps(addresscaps,buffer);
             
             // have any errors, the address is not valid
@@ -136,7 +136,7 @@ namespace Tapi2Lib
             try
             {   //info is encoded based on the StringFormat in CLine
                 Decoder dc=null;
-                dc=CTapi.GetDecoder((CTapi.StringFormat)(m_AddressLine.StringFormat));
+                dc=CTapi.GetDecoder(m_AddressLine.StringFormat);
                 // page 49 TAPI 2.1 Reference
                 m_AddressName=CAPIUtils.StringFromByteArray(buffer, (int)addresscaps.dwAddressOffset,(int)addresscaps.dwAddressSize, dc);
                 m_Flags=(CTapi.LineAddressCapFlags) addresscaps.dwAddrCapFlags;

@@ -328,7 +328,7 @@ namespace Tapi2Lib
 			{
 				address =  new CAddress(this,(uint)c1,ExtVersion );
 				retVal = address.GetAddrCaps();
-				if ((int)retVal == (int)CTapi.LineErrReturn.LINEERR_OK)
+				if (retVal == CTapi.LineErrReturn.LINEERR_OK)
 					address.AddressValid =true;
 				else
 					address.AddressValid =false;
@@ -376,7 +376,7 @@ namespace Tapi2Lib
 
         public CTapi.LineErrReturn LineClose()
         {
-            if ((IntPtr)m_hLine != IntPtr.Zero)
+            if (m_hLine != IntPtr.Zero)
                 return CTapi.lineClose(m_hLine);
             else
                 return CTapi.LineErrReturn.LINEERR_OK;

@@ -51,7 +51,7 @@ namespace Tapi2Lib
         public CLine Item( int index)
         {
             if(index < 0 || index > lines.Count -1)
-                throw new ArgumentOutOfRangeException("index",(object)index, 
+                throw new ArgumentOutOfRangeException("index",index, 
                     "Needs to between 0 and count -1" );
             return (CLine)lines[index];
         }
