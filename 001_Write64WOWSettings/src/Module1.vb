@@ -37,18 +37,18 @@ Module Module1
     Public Sub WriteWOW(ByVal RegKey As String, Optional ByVal ValName As String = "")
         Dim subval As String
         Dim rkLocalMachine As RegistryKey = Registry.LocalMachine
-        Dim rkShortFilesKey As RegistryKey
-        Dim rkOsk As RegistryKey = rkLocalMachine.OpenSubKey(RegKey)
+        Dim rkWowKey As RegistryKey
+        Dim rkSourceKey As RegistryKey = rkLocalMachine.OpenSubKey(RegKey)
 
         ' A missing source key creates nothing in Wow6432Node.
-        If rkOsk Is Nothing Then
+        If rkSourceKey Is Nothing Then
             Console.WriteLine(String.Format("Key {0} not found", RegKey))
             Exit Sub
         End If
         If ValName <> "" Then
             ' ValName only switches the copy on and labels the output; the value read and written
             ' is always InstallLocation.
-            subval = rkOsk.GetValue("InstallLocation")
+            subval = rkSourceKey.GetValue("InstallLocation")
             Console.WriteLine(ValName & ":" & subval)
         End If
 
@@ -56,14 +56,14 @@ Module Module1
         Dim KeyWOW As String = RegKey.Replace("SOFTWARE\", "SOFTWARE\Wow6432Node\")
 
         ' Opened writable so SetValue can succeed.
-        rkShortFilesKey = rkLocalMachine.OpenSubKey(KeyWOW, True)
+        rkWowKey = rkLocalMachine.OpenSubKey(KeyWOW, True)
 
-        If rkShortFilesKey Is Nothing Then
-            rkShortFilesKey = rkLocalMachine.CreateSubKey(KeyWOW)
+        If rkWowKey Is Nothing Then
+            rkWowKey = rkLocalMachine.CreateSubKey(KeyWOW)
         End If
 
         If ValName <> "" Then
-            rkShortFilesKey.SetValue("InstallLocation", subval)
+            rkWowKey.SetValue("InstallLocation", subval)
         End If
         Console.WriteLine(String.Format("WOW key {0} written", RegKey))
 
