@@ -782,7 +782,7 @@ Public Class Exporter
         Dim done As Boolean
         ' Set once any payment row is read, so DoRequest runs only when there is something to
         ' send. Each row is its own payment, with no grouping.
-        Dim previousId As Boolean = False
+        Dim paymentRead As Boolean = False
 
         Try
             dataReader = DataService.ExecuteReader(SQL)
@@ -790,12 +790,12 @@ Public Class Exporter
             While (dataReader.Read())
                 Dim record As New QuickbooksRecord(dataReader, textRecordType, VatFactor, UseCustomNumber)
                 record.AddPayment()
-                previousId = True
+                paymentRead = True
             End While
         Catch ex As Exception
             Throw
         Finally
-            If previousId AndAlso done = False Then DoRequest()
+            If paymentRead AndAlso done = False Then DoRequest()
             dataReader.Close()
             EndSession()
         End Try
