@@ -312,7 +312,7 @@ Public Class QuickbooksRecord
                 paymentFactor = CDec(Me.NextPercent)
             End If
 
-            Return RoundArithmetic(CDec(Math.Abs(CDbl(Me.FormattedVatInlcusivePrice)) * CDbl(paymentFactor) / CDbl(100)), 2).ToString
+            Return RoundArithmetic(CDec(Math.Abs(CDbl(Me.FormattedVatInlcusivePrice)) * CDbl(paymentFactor) / 100), 2).ToString
         End Get
     End Property
 
@@ -875,12 +875,12 @@ Public Class QuickbooksRecord
 
         Dim taxdr As SqlDataReader
 
-        Dim rowcount0 As Boolean
-        Dim rowcount1 As Integer
-        Dim rowcount2 As Integer
+        Dim noPositiveLink As Boolean
+        Dim positiveLinkCount As Integer
+        Dim linkCount As Integer
 
-        rowcount1 = 0
-        rowcount2 = 0
+        positiveLinkCount = 0
+        linkCount = 0
 
         ' With VAT per invoice item, Rows counts every area link of this VAT type, and the
         ' query returns the distinct links with a positive item value. Example: Rows 3 with
@@ -899,28 +899,28 @@ Public Class QuickbooksRecord
             If taxdr.Read Then
 
                 'rowcount exists
-                rowcount2 = CInt(taxdr("Rows"))
+                linkCount = CInt(taxdr("Rows"))
 
-                rowcount1 = 1
+                positiveLinkCount = 1
                 While taxdr.Read
-                    rowcount1 += 1
+                    positiveLinkCount += 1
                 End While
 
-                If rowcount2 <> rowcount1 Then
+                If linkCount <> positiveLinkCount Then
                     taxdr.Close()
                     Return -1
                 End If
 
             Else
 
-                rowcount0 = True
+                noPositiveLink = True
 
             End If
             taxdr.Close()
 
             ' With no positive item values at all, every link of the VAT type is used.
             ' Otherwise only links with a positive value are used.
-            If rowcount0 Then
+            If noPositiveLink Then
 
                 taxdr = CType(DataService.ExecuteReader("SELECT DISTINCT " + _
                                                         "CASE WHEN VatArea2VatType.Caption IS NOT NULL THEN VatArea2VatType.Caption WHEN Country.Caption IS NOT NULL THEN Country.Caption ELSE VatARea.Caption END AS [TaxName], " + _
