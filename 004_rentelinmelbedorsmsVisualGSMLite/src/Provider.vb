@@ -71,8 +71,7 @@ Implements rentelin.melbedor.sms.SMSProvider
         ' be reached.
         Try
 
-            Dim data = req.DownloadData(url.ToString)
-            Dim xmlText = System.Text.Encoding.ASCII.GetString(data)
+            req.DownloadData(url.ToString)
 
         Catch ex As Exception
         End Try
