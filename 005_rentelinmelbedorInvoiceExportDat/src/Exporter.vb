@@ -125,7 +125,7 @@ Public Class Exporter
         caption = dataReader("Caption").ToString()
         ' Any of these characters in the caption stops the whole export, and the first
         ' offending row ends the loop.
-        If caption.ToString().IndexOf("^") > -1 OrElse caption.ToString().IndexOf("°") > -1 OrElse caption.ToString().IndexOf("§") > -1 OrElse caption.ToString().IndexOf("²") > -1 OrElse caption.ToString().IndexOf("³") > -1 OrElse caption.ToString().IndexOf("{") > -1 OrElse caption.ToString().IndexOf("}") > -1 OrElse caption.ToString().IndexOf("[") > -1 OrElse caption.ToString().IndexOf("]") > -1 OrElse caption.ToString().IndexOf("\") > -1 OrElse caption.ToString().IndexOf("~") > -1 OrElse caption.ToString().IndexOf("|") > -1 OrElse caption.ToString().IndexOf("`") > -1 OrElse caption.ToString().IndexOf("´") > -1 Then
+        If caption.IndexOf("^") > -1 OrElse caption.IndexOf("°") > -1 OrElse caption.IndexOf("§") > -1 OrElse caption.IndexOf("²") > -1 OrElse caption.IndexOf("³") > -1 OrElse caption.IndexOf("{") > -1 OrElse caption.IndexOf("}") > -1 OrElse caption.IndexOf("[") > -1 OrElse caption.IndexOf("]") > -1 OrElse caption.IndexOf("\") > -1 OrElse caption.IndexOf("~") > -1 OrElse caption.IndexOf("|") > -1 OrElse caption.IndexOf("`") > -1 OrElse caption.IndexOf("´") > -1 Then
             Throw New ValidationException(ValidationException.e_ValidationError.InvalidCharacters)
         End If
     End Sub
@@ -178,7 +178,7 @@ Public Class Exporter
 
         Dim caption As String
         caption = dataReader("Caption").ToString()
-        If caption.ToString().IndexOf("^") > -1 OrElse caption.ToString().IndexOf("°") > -1 OrElse caption.ToString().IndexOf("§") > -1 OrElse caption.ToString().IndexOf("²") > -1 OrElse caption.ToString().IndexOf("³") > -1 OrElse caption.ToString().IndexOf("{") > -1 OrElse caption.ToString().IndexOf("}") > -1 OrElse caption.ToString().IndexOf("[") > -1 OrElse caption.ToString().IndexOf("]") > -1 OrElse caption.ToString().IndexOf("\") > -1 OrElse caption.ToString().IndexOf("~") > -1 OrElse caption.ToString().IndexOf("|") > -1 OrElse caption.ToString().IndexOf("`") > -1 OrElse caption.ToString().IndexOf("´") > -1 Then
+        If caption.IndexOf("^") > -1 OrElse caption.IndexOf("°") > -1 OrElse caption.IndexOf("§") > -1 OrElse caption.IndexOf("²") > -1 OrElse caption.IndexOf("³") > -1 OrElse caption.IndexOf("{") > -1 OrElse caption.IndexOf("}") > -1 OrElse caption.IndexOf("[") > -1 OrElse caption.IndexOf("]") > -1 OrElse caption.IndexOf("\") > -1 OrElse caption.IndexOf("~") > -1 OrElse caption.IndexOf("|") > -1 OrElse caption.IndexOf("`") > -1 OrElse caption.IndexOf("´") > -1 Then
             Throw New ValidationException(ValidationException.e_ValidationError.InvalidCharacters)
         End If
     End Sub
@@ -673,10 +673,10 @@ Public Class Exporter
         Dim strSQL As String = ""
         Dim strWhereCriteria1 As String = ""
         Dim strWhereCriteria2 As String = ""
-        ' MaxDate ends up holding the start (earliest) date and MinDate the end (latest) date.
+        ' datStart holds the start (earliest) date and datEnd the end (latest) date.
         ' They begin far in the future and far in the past, so any purchase invoice date
         ' replaces them when no sales range was read.
-        Dim MaxDate As New Date(2099, 1, 1), MinDate As New Date(1970, 1, 1)
+        Dim datStart As New Date(2099, 1, 1), datEnd As New Date(1970, 1, 1)
         strSQL = "SELECT MIN(InvoiceDate) as startdate, MAX(InvoiceDate) as enddate FROM invoice "
         If Not IdInvoices Is Nothing AndAlso IdInvoices.Length > 0 Then
             strWhereCriteria1 = " Idinvoice IN(" + CommaSeparatedString(IdInvoices) + ") "
@@ -695,11 +695,11 @@ Public Class Exporter
             Dim RdrDateRange As IDataReader
             RdrDateRange = Framework.Data.DataService.ExecuteReader(strSQL)
             If RdrDateRange.Read Then
-                ' The earliest invoice date goes into MaxDate and the latest into MinDate.
+                ' The earliest invoice date goes into datStart and the latest into datEnd.
                 ' Payments contribute their parent invoice's InvoiceDate, not the payment
                 ' date.
-                MaxDate = CType(RdrDateRange("startdate"), Date)
-                MinDate = CType(RdrDateRange("enddate"), Date)
+                datStart = CType(RdrDateRange("startdate"), Date)
+                datEnd = CType(RdrDateRange("enddate"), Date)
             End If
             RdrDateRange.Close()
         End If
@@ -711,18 +711,18 @@ Public Class Exporter
             If RdrDateRangePI.Read Then
                 ' Keeps the earlier of the two start dates and the later of the two end dates,
                 ' so the range covers both sales and purchase documents.
-                If CType(RdrDateRangePI("startdate"), Date).Subtract(MaxDate).TotalMinutes < 0 Then
-                    MaxDate = CType(RdrDateRangePI("startdate"), Date)
+                If CType(RdrDateRangePI("startdate"), Date).Subtract(datStart).TotalMinutes < 0 Then
+                    datStart = CType(RdrDateRangePI("startdate"), Date)
                 End If
-                If CType(RdrDateRangePI("enddate"), Date).Subtract(MinDate).TotalMinutes > 0 Then
-                    MinDate = CType(RdrDateRangePI("enddate"), Date)
+                If CType(RdrDateRangePI("enddate"), Date).Subtract(datEnd).TotalMinutes > 0 Then
+                    datEnd = CType(RdrDateRangePI("enddate"), Date)
                 End If
             End If
             RdrDateRangePI.Close()
         End If
 
-        strStartdate = MaxDate.ToString("ddMMyy")
-        strEnddate = MinDate.ToString("ddMMyy")
+        strStartdate = datStart.ToString("ddMMyy")
+        strEnddate = datEnd.ToString("ddMMyy")
     End Sub
 
     ''' <summary>
