@@ -94,7 +94,7 @@ Public Class DataService
                 ' assign parameters
                 parameter.Value = parameterValues(lParameterIndex)
             ElseIf parameter.ParameterName = "@ODBCVer" Then
-                parameter.Value = CInt(3)
+                parameter.Value = 3
             Else
                 parameter.Value = DBNull.Value
             End If
@@ -104,8 +104,7 @@ Public Class DataService
     Public Shared Function ExecuteDataSet(ByVal storedProcedure As String, ByVal ParamArray parameterValues() As Object) As System.Data.DataSet
         ' Parameter values are loaded into the list before it is passed by reference to the
         ' overload that runs the procedure.
-        Dim s As ArrayList = GetParameters(storedProcedure, parameterValues)
-        Return ExecuteDataSet(storedProcedure, s)
+        Return ExecuteDataSet(storedProcedure, GetParameters(storedProcedure, parameterValues))
     End Function
     Public Shared Function ExecuteReader(ByVal storedProcedure As String, ByVal ParamArray parameterValues() As Object) As IDataReader
         Dim datareader As IDataReader
@@ -228,13 +227,10 @@ Public Class DataService
         ' The actual value is being used to look up existing procedures.
         '
 
-        Dim tmpstr As String
-
         ' Names over 30 characters become their string hash, with '-' replaced by 'n'. A hash of
         ' -123 gives "n123". Lookups only match names hashed by the same runtime.
         If longName.Length > 30 Then
-            tmpstr = Replace(longName.GetHashCode.ToString, "-", "n")
-            Return tmpstr
+            Return Replace(longName.GetHashCode.ToString, "-", "n")
         Else
             Return longName
         End If
@@ -441,13 +437,11 @@ Public Class ConnectionSettings
         ' Encryption and decryption must use the same key and vector, or a saved file cannot be
         ' read back.
         Dim oRijndaelCrypto As New RijndaelCrypto("ENCRYPTION-KEY-PLACEHOLDER", "ENCRYPTION-IV-PLACEHOLDER")
-        Dim strReturn As String = oRijndaelCrypto.Encrypt(strValue)
-        Return strReturn
+        Return oRijndaelCrypto.Encrypt(strValue)
     End Function
     Private Function GetDecrypt(ByVal strValue As String) As String
         Dim oRijndaelCrypto As New RijndaelCrypto("ENCRYPTION-KEY-PLACEHOLDER", "ENCRYPTION-IV-PLACEHOLDER")
-        Dim strReturn As String = oRijndaelCrypto.Decrypt(strValue)
-        Return strReturn
+        Return oRijndaelCrypto.Decrypt(strValue)
     End Function
 End Class
 
