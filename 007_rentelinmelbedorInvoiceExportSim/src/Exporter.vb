@@ -91,21 +91,21 @@ Public Class Exporter
         If dataReader("VatAccount") Is DBNull.Value Then Throw New ValidationException(e_ValidationError.MissingAccount)
         ' For purchase invoices Caption is the document number, so these characters are rejected
         ' in document numbers. Sales invoice captions are not checked here.
-        Dim s As String = dataReader("Caption").ToString
-        If s.ToString.IndexOf("^") > -1 OrElse _
-            s.ToString.IndexOf("°") > -1 OrElse _
-            s.ToString.IndexOf("§") > -1 OrElse _
-            s.ToString.IndexOf("²") > -1 OrElse _
-            s.ToString.IndexOf("³") > -1 OrElse _
-            s.ToString.IndexOf("{") > -1 OrElse _
-            s.ToString.IndexOf("}") > -1 OrElse _
-            s.ToString.IndexOf("[") > -1 OrElse _
-            s.ToString.IndexOf("]") > -1 OrElse _
-            s.ToString.IndexOf("\") > -1 OrElse _
-            s.ToString.IndexOf("~") > -1 OrElse _
-            s.ToString.IndexOf("|") > -1 OrElse _
-            s.ToString.IndexOf("`") > -1 OrElse _
-            s.ToString.IndexOf("´") > -1 Then
+        Dim caption As String = dataReader("Caption").ToString
+        If caption.IndexOf("^") > -1 OrElse _
+            caption.IndexOf("°") > -1 OrElse _
+            caption.IndexOf("§") > -1 OrElse _
+            caption.IndexOf("²") > -1 OrElse _
+            caption.IndexOf("³") > -1 OrElse _
+            caption.IndexOf("{") > -1 OrElse _
+            caption.IndexOf("}") > -1 OrElse _
+            caption.IndexOf("[") > -1 OrElse _
+            caption.IndexOf("]") > -1 OrElse _
+            caption.IndexOf("\") > -1 OrElse _
+            caption.IndexOf("~") > -1 OrElse _
+            caption.IndexOf("|") > -1 OrElse _
+            caption.IndexOf("`") > -1 OrElse _
+            caption.IndexOf("´") > -1 Then
             Throw New ValidationException(e_ValidationError.MisplacedCharacter)
         End If
     End Sub
