@@ -738,9 +738,9 @@ Public Class Exporter
     ''' resolution.
     ''' </summary>
     Private Function GetOutputFileName() As String
-        Return CInt(Year(Date.Now)) & "_" & CInt(Month(Date.Now)) & _
-        "_" & CInt(Day(Date.Now)) & "_" & CInt(Hour(Date.Now)) & _
-        "_" & CInt(Minute(Date.Now)) & "_" & CInt(Second(Date.Now))
+        Return Year(Date.Now) & "_" & Month(Date.Now) & _
+        "_" & Day(Date.Now) & "_" & Hour(Date.Now) & _
+        "_" & Minute(Date.Now) & "_" & Second(Date.Now)
     End Function
 
     Private Function GetOutputFileName(ByVal outputPath As String) As String

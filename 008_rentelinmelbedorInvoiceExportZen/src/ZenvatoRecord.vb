@@ -166,13 +166,13 @@ Public Class ZenvatoRecord
     ''' </summary>
     Public ReadOnly Property FormattedDueDateValue() As String
         Get
-            Dim daysAdd As Date
+            Dim dueDate As Date
             If FirstDays >= NextDays Then
-                daysAdd = InvoiceDate.AddDays(FirstDays)
+                dueDate = InvoiceDate.AddDays(FirstDays)
             Else
-                daysAdd = InvoiceDate.AddDays(NextDays)
+                dueDate = InvoiceDate.AddDays(NextDays)
             End If
-            Return daysAdd.ToString("M/d/yy")
+            Return dueDate.ToString("M/d/yy")
         End Get
     End Property
 
@@ -199,9 +199,8 @@ Public Class ZenvatoRecord
     ''' gives 0.13 and -0.125 gives -0.12. Both callers here pass non-negative values.
     ''' </summary>
     Public Function RoundArithmetic(ByVal value As Double, ByVal DecimalPlaces As Integer) As Double
-        Dim powerOfTen As Double = CDbl(Math.Pow(10, DecimalPlaces))
-        Dim ret As Double = Int((value * powerOfTen) + 0.5) / powerOfTen
-        Return ret
+        Dim powerOfTen As Double = Math.Pow(10, DecimalPlaces)
+        Return Int((value * powerOfTen) + 0.5) / powerOfTen
     End Function
 
     ''' <summary>
