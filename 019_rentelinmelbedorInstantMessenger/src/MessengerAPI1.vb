@@ -1,5 +1,4 @@
 Imports System.ComponentModel.Design.ObjectSelectorEditor
-Imports bfgmessenger = MessengerAPI
 Imports System.Data.OleDb
 Imports System.Object
 Imports Microsoft.Win32.Registry
@@ -9,13 +8,13 @@ Imports System.Net.Mail
 Public Class MessengerAPI1 : Implements Messenger
 
     Private strConact As String
-    Dim oWinMesActiveContact As bfgmessenger.IMessengerContact
+    Dim oWinMesActiveContact As MessengerAPI.IMessengerContact
 
     ''' <summary>
     ''' WithEvents wires the messenger's status, sign-in and sign-out callbacks to the handlers
     ''' below; each instance creates its own COM object.
     ''' </summary>
-    Private WithEvents oWinMes As bfgmessenger.Messenger = New bfgmessenger.MessengerClass
+    Private WithEvents oWinMes As MessengerAPI.Messenger = New MessengerAPI.MessengerClass
 
     Public Event SignIn() Implements Messenger.SignIn
     Public Event SignOut() Implements Messenger.SignOut
@@ -30,35 +29,35 @@ Public Class MessengerAPI1 : Implements Messenger
         If strConact = "" Then Exit Sub
         Try
             ' Any failure of the lookup ends the constructor with no contact set.
-            oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), bfgmessenger.IMessengerContact)
+            oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), MessengerAPI.IMessengerContact)
         Catch ex As Exception
             Exit Sub
         End Try
         ' No StateChange here: nobody can have subscribed yet, GetOnlineState gives the starting state.
     End Sub
 
-    Private Function GetWinMesOnlineState(ByVal State As bfgmessenger.MISTATUS) As Messenger.ContactOnlineState
+    Private Function GetWinMesOnlineState(ByVal State As MessengerAPI.MISTATUS) As Messenger.ContactOnlineState
         Select Case State
-            Case bfgmessenger.MISTATUS.MISTATUS_AWAY
+            Case MessengerAPI.MISTATUS.MISTATUS_AWAY
                 Return Messenger.ContactOnlineState.Away
-            Case bfgmessenger.MISTATUS.MISTATUS_BE_RIGHT_BACK
+            Case MessengerAPI.MISTATUS.MISTATUS_BE_RIGHT_BACK
                 Return Messenger.ContactOnlineState.BeRightBack
-            Case bfgmessenger.MISTATUS.MISTATUS_BUSY
+            Case MessengerAPI.MISTATUS.MISTATUS_BUSY
                 Return Messenger.ContactOnlineState.Busy
-            Case bfgmessenger.MISTATUS.MISTATUS_IDLE
+            Case MessengerAPI.MISTATUS.MISTATUS_IDLE
                 Return Messenger.ContactOnlineState.Idle
             ' This branch is empty, so these states, like MISTATUS_UNKNOWN, fall out of the Select
             ' and the function returns the default, NoContact.
-            Case bfgmessenger.MISTATUS.MISTATUS_INVISIBLE, bfgmessenger.MISTATUS.MISTATUS_LOCAL_CONNECTING_TO_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_DISCONNECTING_FROM_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_FINDING_SERVER, bfgmessenger.MISTATUS.MISTATUS_LOCAL_SYNCHRONIZING_WITH_SERVER
-            Case bfgmessenger.MISTATUS.MISTATUS_OFFLINE
+            Case MessengerAPI.MISTATUS.MISTATUS_INVISIBLE, MessengerAPI.MISTATUS.MISTATUS_LOCAL_CONNECTING_TO_SERVER, MessengerAPI.MISTATUS.MISTATUS_LOCAL_DISCONNECTING_FROM_SERVER, MessengerAPI.MISTATUS.MISTATUS_LOCAL_FINDING_SERVER, MessengerAPI.MISTATUS.MISTATUS_LOCAL_SYNCHRONIZING_WITH_SERVER
+            Case MessengerAPI.MISTATUS.MISTATUS_OFFLINE
                 Return Messenger.ContactOnlineState.Offline
-            Case bfgmessenger.MISTATUS.MISTATUS_ON_THE_PHONE
+            Case MessengerAPI.MISTATUS.MISTATUS_ON_THE_PHONE
                 Return Messenger.ContactOnlineState.OnPhone
-            Case bfgmessenger.MISTATUS.MISTATUS_ONLINE
+            Case MessengerAPI.MISTATUS.MISTATUS_ONLINE
                 Return Messenger.ContactOnlineState.Online
-            Case bfgmessenger.MISTATUS.MISTATUS_OUT_TO_LUNCH
+            Case MessengerAPI.MISTATUS.MISTATUS_OUT_TO_LUNCH
                 Return Messenger.ContactOnlineState.Lunch
-            Case bfgmessenger.MISTATUS.MISTATUS_UNKNOWN
+            Case MessengerAPI.MISTATUS.MISTATUS_UNKNOWN
         End Select
 
     End Function
@@ -71,7 +70,7 @@ Public Class MessengerAPI1 : Implements Messenger
             strConact = Value
             If strConact = "" Then Exit Property
             Try
-                oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), bfgmessenger.IMessengerContact)
+                oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), MessengerAPI.IMessengerContact)
             Catch ex As Exception
             End Try
             If Not oWinMesActiveContact Is Nothing Then
@@ -93,7 +92,7 @@ Public Class MessengerAPI1 : Implements Messenger
     End Function
     Public Function GetOnlineState(ByVal Contact As String) As Messenger.ContactOnlineState Implements Messenger.GetOnlineState
         Try
-            Return GetWinMesOnlineState(CType(oWinMes.GetContact(Contact, ""), bfgmessenger.IMessengerContact).Status)
+            Return GetWinMesOnlineState(CType(oWinMes.GetContact(Contact, ""), MessengerAPI.IMessengerContact).Status)
         Catch ex As Exception
             Return Messenger.ContactOnlineState.NoContact
         End Try
@@ -113,7 +112,7 @@ Public Class MessengerAPI1 : Implements Messenger
     End Sub
 
     Public Event StateChange(ByVal State As Messenger.ContactOnlineState) Implements Messenger.StateChange
-    Private Sub oWinMes_OnContactStatusChange(ByVal pMContact As Object, ByVal mStatus As bfgmessenger.MISTATUS) Handles oWinMes.OnContactStatusChange
+    Private Sub oWinMes_OnContactStatusChange(ByVal pMContact As Object, ByVal mStatus As MessengerAPI.MISTATUS) Handles oWinMes.OnContactStatusChange
 
         ' Status changes arrive for every contact in the list; only the active one is reported,
         ' and none before a contact is set.
@@ -133,7 +132,7 @@ Public Class MessengerAPI1 : Implements Messenger
             ' Reading MySigninName is the sign-in test: any exception counts as signed out, and
             ' the value itself is discarded.
             Try
-                Dim bla As String = oWinMes.MySigninName
+                Dim strSigninName As String = oWinMes.MySigninName
                 Return True
             Catch ex As Exception
                 Return False
