@@ -7,7 +7,6 @@ Public Class Session
     ''' </summary>
     Public Function GetInstance(ByVal oFileInfo As System.IO.FileInfo, ByVal strNameSpace As String) As Statistics
         Dim oAssembly As System.Reflection.Assembly
-        Dim oInstance As Statistics
 
 
         oAssembly = System.Reflection.Assembly.LoadFrom(oFileInfo.FullName)
@@ -19,9 +18,7 @@ Public Class Session
         ' the file name.
         strClassName = oFileInfo.Name.Replace(oFileInfo.Extension, "").Replace(strNameSpace.ToLower, "")
 
-        oInstance = CType(oAssembly.CreateInstance(strNameSpace & strClassName & "." & strClassName), Statistics)
-
-        Return oInstance
+        Return CType(oAssembly.CreateInstance(strNameSpace & strClassName & "." & strClassName), Statistics)
 
     End Function
 
