@@ -59,7 +59,7 @@ Public Class Exporter
 			Throw New System.Exception("Output path does not exist.")
 		End If
 
-		Dim GDPDUText As StreamWriter
+		Dim writer As StreamWriter
 		Dim builder As StringBuilder
 
 		Dim fileName As String = GetOutputFileName(Path)
@@ -71,9 +71,9 @@ Public Class Exporter
 
 		' The Encoding property is ASCII, so non-ASCII characters, such as umlauts in a VAT id,
 		' are written as "?".
-		GDPDUText = New StreamWriter(Result.Open(FileMode.Create, FileAccess.Write, FileShare.None), Encoding)
-		GDPDUText.Write(builder)
-		GDPDUText.Close()
+		writer = New StreamWriter(Result.Open(FileMode.Create, FileAccess.Write, FileShare.None), Encoding)
+		writer.Write(builder)
+		writer.Close()
 	End Sub
 
 	''' <summary>
@@ -219,7 +219,6 @@ Public Class Exporter
 	''' </summary>
 	Public Overrides Function GetConfigXML() As XmlNode
 		Dim xmldoc As XmlDocument
-		Dim resultNode As XmlNode
 
 		Dim stringXML As New StringBuilder
 
@@ -273,9 +272,7 @@ Public Class Exporter
 		xmldoc = New XmlDocument
 		xmldoc.LoadXml(stringXML.ToString)
 
-		resultNode = xmldoc.DocumentElement
-
-		Return resultNode
+		Return xmldoc.DocumentElement
 
 	End Function
 
