@@ -32,8 +32,7 @@ Public Class displayline
 
     Public Sub RunCommand(ByVal strCommand As String)
         ' A command shorter than three characters makes Substring throw.
-        Dim strTemp As String = strCommand.Substring(0, 3)
-        Select Case strTemp
+        Select Case strCommand.Substring(0, 3)
             Case Is = "[2K"
                 PrintText(strCommand.Substring(3), False)
             Case Is = "[0m"
