@@ -155,13 +155,12 @@ Module mdlMain
     ''' </summary>
     Friend Function IsFWEnabled() As Boolean
         Dim fwMgr As Object
-        Dim fwPolicy2 As Object
         Dim currentProfile As Object
         fwMgr = CreateObject("HNetCfg.FwMgr")
 
-        fwPolicy2 = fwMgr.LocalPolicy.CurrentProfile
+        currentProfile = fwMgr.LocalPolicy.CurrentProfile
 
-        Return fwPolicy2.FirewallEnabled
+        Return currentProfile.FirewallEnabled
     End Function
 
     Sub Start()
@@ -169,14 +168,11 @@ Module mdlMain
         Dim ofwservice As Object
         Dim ofwOpenPort As Object
         Dim fwMgr As Object
-        Dim fwPolicy2 As Object
         Dim currentProfile As Object
         fwMgr = CreateObject("HNetCfg.FwMgr")
-        fwPolicy2 = fwMgr.LocalPolicy.CurrentProfile
-        ' Both names refer to the same profile object.
-        currentProfile = fwPolicy2
+        currentProfile = fwMgr.LocalPolicy.CurrentProfile
 
-        If fwPolicy2.ExceptionsNotAllowed Then
+        If currentProfile.ExceptionsNotAllowed Then
         End If
 
         'daten einlesen

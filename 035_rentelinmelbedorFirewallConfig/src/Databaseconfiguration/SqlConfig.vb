@@ -16,8 +16,7 @@ Public Class SqlConfig
     ''' Splits at every backslash, so "A\B\C" yields three parts and callers use only the first two.
     ''' </summary>
     Public Function GetSplitServerInstance(ByVal strServer As String) As String()
-        Dim str() As String = strServer.Split("\".ToCharArray)
-        Return str
+        Return strServer.Split("\".ToCharArray)
     End Function
     ''' <summary>
     ''' "SRV01\SQLEXPRESS" gives "SQLEXPRESS"; a name without backslash gives "", meaning the
@@ -72,8 +71,7 @@ Public Class SqlConfig
             Return ""
         Else
             'Port auslesen
-            Dim strPort As String = oReg.GetValue("TcpPort").ToString
-            Return strPort
+            Return oReg.GetValue("TcpPort").ToString
         End If
     End Function
 
