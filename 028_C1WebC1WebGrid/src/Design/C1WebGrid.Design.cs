@@ -6,7 +6,7 @@ namespace C1.Web.C1WebGrid.Design
     internal interface IPropertyBuilderEditor
     {
 		void Initialize(PropertyBuilderDialog dialog);
-        void Reset();
+        void Apply();
     }
 
     /// <summary>
@@ -16,10 +16,10 @@ namespace C1.Web.C1WebGrid.Design
     internal enum DesignFlags
     {
         None = 0x00,
-        First = 0x01,
-        Second = 0x02,
-        Third = 0x04,
-        Fourth = 0x08,
-        Fifth = 0x10
+        Bold = 0x01,
+        Italic = 0x02,
+        Overline = 0x04,
+        Strikeout = 0x08,
+        Underline = 0x10
     };
 }

@@ -277,9 +277,9 @@ namespace C1.Web.C1WebGrid.Design
 			_ppg.Site = _grid.Site;
 		}
 
-		void IPropertyBuilderEditor.Reset()
+		void IPropertyBuilderEditor.Apply()
 		{
-			// Reset rebuilds the grid's columns entirely from the tree, so the tree's node order
+			// Apply rebuilds the grid's columns entirely from the tree, so the tree's node order
 			// becomes the column order, including the nesting inside bands.
 			_grid.AutoGenerateColumns = _chkAutoColumns.Checked;
 			_grid.Columns.Clear();
@@ -343,8 +343,8 @@ namespace C1.Web.C1WebGrid.Design
 			// With schema fields available, the list offers "(All Fields)", whose tag is the whole
 			// collection, plus one entry per bound column. Otherwise it offers a single blank
 			// bound column.
-			IDataSourceFieldSchema[] dataNavigatorColumns = _dlg.designer.DataSourceSchemaFields;
-			if (dataNavigatorColumns != null	&& dataNavigatorColumns.Length > 0)
+			IDataSourceFieldSchema[] schemaFields = _dlg.designer.DataSourceSchemaFields;
+			if (schemaFields != null	&& schemaFields.Length > 0)
 			{
 				C1ColumnCollection columns = _dlg.designer.CurrentSchema;		
 				node = new TreeNode(LocalizationHelper.GetString("Data Fields"),1, 1);
@@ -401,7 +401,7 @@ namespace C1.Web.C1WebGrid.Design
 		private void UpdateColumnsListBox()
 		{
 			_lstColumns.Nodes.Clear();
-			// The tree is built from a clone, so edits stay out of the grid until Reset copies the
+			// The tree is built from a clone, so edits stay out of the grid until Apply copies the
 			// tree back. The clone's Owner is set to the grid so new columns can take m_columns as
 			// their owner.
 			m_columns = _grid.Columns.CloneCollection();
@@ -599,41 +599,36 @@ namespace C1.Web.C1WebGrid.Design
 				switch ((ColumnKind) o)
 				{             
 					case ColumnKind.Band:
-						C1Band aBand = new C1Band();
-						AddColumnToTree(aBand, targetNode, childOnly);
+						AddColumnToTree(new C1Band(), targetNode, childOnly);
 						return;
 					case ColumnKind.BoundColumn:
-						C1BoundColumn brCol = new C1BoundColumn();
-						AddColumnToTree(brCol, targetNode, childOnly);
+						AddColumnToTree(new C1BoundColumn(), targetNode, childOnly);
 						return;
 					case ColumnKind.ButtonColumn:
-						C1ButtonColumn b_Col = new C1ButtonColumn();
-						b_Col.Text = LocalizationHelper.GetString("Button");
-						AddColumnToTree(b_Col, targetNode, childOnly);
+						C1ButtonColumn buttonCol = new C1ButtonColumn();
+						buttonCol.Text = LocalizationHelper.GetString("Button");
+						AddColumnToTree(buttonCol, targetNode, childOnly);
 						return;
 					case ColumnKind.SelectCommand:
-						C1ButtonColumn bSCol = new C1ButtonColumn();
-						bSCol.Text = LocalizationHelper.GetString("Select");
-						bSCol.CommandName = "Select";
-						AddColumnToTree(bSCol, targetNode, childOnly);
+						C1ButtonColumn selectCol = new C1ButtonColumn();
+						selectCol.Text = LocalizationHelper.GetString("Select");
+						selectCol.CommandName = "Select";
+						AddColumnToTree(selectCol, targetNode, childOnly);
 						return;
 					case ColumnKind.EditCommand:
-						C1EditCommandColumn eCol = new C1EditCommandColumn();
-						AddColumnToTree(eCol, targetNode, childOnly);
+						AddColumnToTree(new C1EditCommandColumn(), targetNode, childOnly);
 						return;
 					case ColumnKind.DeleteCommand:
-						C1ButtonColumn bDCol = new C1ButtonColumn();
-						bDCol.Text = LocalizationHelper.GetString("Delete");
-						bDCol.CommandName = "Delete";
-						AddColumnToTree(bDCol, targetNode, childOnly);
+						C1ButtonColumn deleteCol = new C1ButtonColumn();
+						deleteCol.Text = LocalizationHelper.GetString("Delete");
+						deleteCol.CommandName = "Delete";
+						AddColumnToTree(deleteCol, targetNode, childOnly);
 						return;
 					case ColumnKind.HyperLinkColumn:
-						C1HyperLinkColumn linkCol = new C1HyperLinkColumn();
-						AddColumnToTree(linkCol, targetNode, childOnly);
+						AddColumnToTree(new C1HyperLinkColumn(), targetNode, childOnly);
 						return;
 					case ColumnKind.TemplateColumn:
-						C1TemplateColumn tempCol = new C1TemplateColumn();
-						AddColumnToTree(tempCol, targetNode, childOnly);
+						AddColumnToTree(new C1TemplateColumn(), targetNode, childOnly);
 						return;
 				}
 			}			

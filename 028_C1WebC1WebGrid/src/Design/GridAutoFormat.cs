@@ -50,7 +50,7 @@ namespace C1.Web.C1WebGrid.Design
 		private string SelectedItemForeColor;
 		private int SelectedItemFont;
 
-		public GridAutoFormat(DataRow row): base( LocalizationHelper.fp(row["SchemaName"].ToString()))
+		public GridAutoFormat(DataRow row): base( LocalizationHelper.GetString(row["SchemaName"].ToString()))
 		{
 			this.Load(row);
 			// The second assignment overrides the first, so the effective preview width is 240.
@@ -168,50 +168,48 @@ namespace C1.Web.C1WebGrid.Design
 		/// Parses with the invariant culture. DBNull gives the default, and non-numeric text throws
 		/// FormatException.
 		/// </summary>
-		private int ReadInt32(string value, DataRow row, int DefaultValue)
+		private int ReadInt32(string column, DataRow row, int DefaultValue)
 		{
-			object obj2 = row[value];
-			if ((obj2 != null) && (obj2 != DBNull.Value))
-				return int.Parse(obj2.ToString(), CultureInfo.InvariantCulture);
+			object value = row[column];
+			if ((value != null) && (value != DBNull.Value))
+				return int.Parse(value.ToString(), CultureInfo.InvariantCulture);
 
 			return DefaultValue;
 		}
 
-		private string ReadString(string value, DataRow row)
+		private string ReadString(string column, DataRow row)
 		{
-			object obj2 = row[value];
-			if ((obj2 == null) || (obj2 == DBNull.Value))
+			object value = row[column];
+			if ((value == null) || (value == DBNull.Value))
 				return string.Empty;
 
-			return obj2.ToString();
+			return value.ToString();
 		}
 
 		/// <summary>
-		/// The five flags map in order: First to Bold, Second to Italic, Third to Overline, Fourth
-		/// to Strikeout, Fifth to Underline. A property is assigned only when it differs from the
-		/// flag's value.
+		/// A property is assigned only when it differs from the flag's value.
 		/// </summary>
 		private void ApplyFontInfoValues(FontInfo fontInfo, DesignFlags fontInfoValues)
 		{
-			bool bold = TestFlag(fontInfoValues, DesignFlags.First);
-			if (fontInfo.Bold != bold)
-				fontInfo.Bold = bold;
+			bool isSet = TestFlag(fontInfoValues, DesignFlags.Bold);
+			if (fontInfo.Bold != isSet)
+				fontInfo.Bold = isSet;
 
-			bold = TestFlag(fontInfoValues, DesignFlags.Second);
-			if (fontInfo.Italic != bold)
-				fontInfo.Italic = bold;
+			isSet = TestFlag(fontInfoValues, DesignFlags.Italic);
+			if (fontInfo.Italic != isSet)
+				fontInfo.Italic = isSet;
 
-			bold = TestFlag(fontInfoValues, DesignFlags.Third);
-			if (fontInfo.Overline != bold)
-				fontInfo.Overline = bold;
+			isSet = TestFlag(fontInfoValues, DesignFlags.Overline);
+			if (fontInfo.Overline != isSet)
+				fontInfo.Overline = isSet;
 
-			bold = TestFlag(fontInfoValues, DesignFlags.Fourth);
-			if (fontInfo.Strikeout != bold)
-				fontInfo.Strikeout = bold;
+			isSet = TestFlag(fontInfoValues, DesignFlags.Strikeout);
+			if (fontInfo.Strikeout != isSet)
+				fontInfo.Strikeout = isSet;
 
-			bold = TestFlag(fontInfoValues, DesignFlags.Fifth);
-			if (fontInfo.Underline != bold)
-				fontInfo.Underline = bold;
+			isSet = TestFlag(fontInfoValues, DesignFlags.Underline);
+			if (fontInfo.Underline != isSet)
+				fontInfo.Underline = isSet;
 		}
     }
 }

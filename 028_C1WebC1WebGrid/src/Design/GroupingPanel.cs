@@ -150,7 +150,7 @@ namespace C1.Web.C1WebGrid.Design
 			_ppg.Site = _grid.Site;
 		}
 
-		void IPropertyBuilderEditor.Reset()
+		void IPropertyBuilderEditor.Apply()
 		{
 			UpdateGroupInfo( _tree.Nodes );
 		}

@@ -329,7 +329,7 @@ namespace C1.Web.C1WebGrid.Design
 			CheckStatus();
 		}
 
-		void IPropertyBuilderEditor.Reset()
+		void IPropertyBuilderEditor.Apply()
 		{
 			_grid.AllowPaging = _chkPaging.Checked;
 			_grid.AllowCustomPaging = _chkCustomPaging.Checked;

@@ -188,7 +188,7 @@ namespace C1.Web.C1WebGrid.Design
 			this.ShowInTaskbar = false;
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
 			this.Text = "C1WebGrid Properties";
-			this.Load += new System.EventHandler(this.StyleBuilderDialog_Load);
+			this.Load += new System.EventHandler(this.PropertyBuilderDialog_Load);
 			this.ResumeLayout(false);
 		}
 		#endregion
@@ -234,13 +234,13 @@ namespace C1.Web.C1WebGrid.Design
 		{
 			if (changedPages.Count > 0)
 			{
-				// Walks the menu rather than the dirty list, so pages are reset in menu order
+				// Walks the menu rather than the dirty list, so pages are applied in menu order
 				// whatever order they were edited in.
 				foreach (PropertyBuilderItem item in menuBox.Items)
 				{
 					if (changedPages.Contains(item.Page))
 					{
-						item.Page.Reset();
+						item.Page.Apply();
 					}
 				}
 				// Raised once per apply, not once per page, and only when at least one page was
@@ -253,7 +253,7 @@ namespace C1.Web.C1WebGrid.Design
 		}
 
 		// initialize list of pages
-		private void StyleBuilderDialog_Load(object sender, System.EventArgs e)
+		private void PropertyBuilderDialog_Load(object sender, System.EventArgs e)
 		{
 			// add pages
 			string s;
