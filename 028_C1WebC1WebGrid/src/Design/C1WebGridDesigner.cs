@@ -32,10 +32,10 @@ namespace C1.Web.C1WebGrid.Design
         /// template property name, and whether data binding is supported. They must keep the same
         /// length and order as the styles array built there.
         /// </summary>
-        string[] templates = new string[] { LocalizationHelper.fp("Header Template"), 
-                                              LocalizationHelper.fp("Item Template"), 
-                                              LocalizationHelper.fp("EditItem Template"), 
-                                              LocalizationHelper.fp("Footer Template")
+        string[] templates = new string[] { LocalizationHelper.GetString("Header Template"), 
+                                              LocalizationHelper.GetString("Item Template"), 
+                                              LocalizationHelper.GetString("EditItem Template"), 
+                                              LocalizationHelper.GetString("Footer Template")
                                             };
 
         string[] templateProperties = new string[] { 
@@ -228,18 +228,18 @@ namespace C1.Web.C1WebGrid.Design
                         if (!(column is C1TemplateColumn))
                             continue;
 
-                        string text = String.Format(LocalizationHelper.fp("Column[{0}]"), i);
+                        string text = String.Format(LocalizationHelper.GetString("Column[{0}]"), i);
                         if (column.HeaderText != String.Empty)
                             text += " - " + column.HeaderText;
 
                         TemplateGroup group = new TemplateGroup(text);
                         for (int j = 0; j < templates.Length; j++)
                         {
-                            string str2 = templates[j];
+                            string templateName = templates[j];
                             string propName = templateProperties[j];
-                            TemplateDefinition group2 = new TemplateDefinition(this, str2, columns[i], propName, styles[j]);
-                            group2.SupportsDataBinding = templateDataBinding[j];
-                            group.AddTemplateDefinition(group2);
+                            TemplateDefinition definition = new TemplateDefinition(this, templateName, columns[i], propName, styles[j]);
+                            definition.SupportsDataBinding = templateDataBinding[j];
+                            group.AddTemplateDefinition(definition);
                         }
                         collection.Add(group);
                     }
@@ -258,9 +258,10 @@ namespace C1.Web.C1WebGrid.Design
         }
 
         /// <summary>
-        /// Returns false when no builder dialog is open.
+        /// Marks the builder's current page changed, so the dialog applies it; returns false when
+        /// no builder dialog is open.
         /// </summary>
-        internal bool CloseBuilderDialog()
+        internal bool MarkBuilderPageChanged()
         {
             if (builderDialog != null)
             {
@@ -301,7 +302,6 @@ namespace C1.Web.C1WebGrid.Design
                     // the wrapper always overflows and its scrollbars appear.
                     if (IsExtenderPresent())
                     {
-                        string f = "overflow:scroll";
                         html = ReplaceStyleAttribute(html, "height:", 0, ref endPos, "101%");
                         html = ReplaceStyleAttribute(html, "width:", 0, ref endPos, "101%");
 
@@ -322,7 +322,7 @@ namespace C1.Web.C1WebGrid.Design
                         }
 
                         style = string.Format("height:{0};width:{1};{2};left:{3};top:{4};"
-                            , height, width, f
+                            , height, width, "overflow:scroll"
                             , g.Style["left"], g.Style["top"]
                             );
                     }
@@ -381,11 +381,11 @@ namespace C1.Web.C1WebGrid.Design
 
         internal void LoadLayoutFile()
         {
-            C1WebGrid w = this.C1WebGrid;
-            if (w != null)
+            C1WebGrid grid = this.C1WebGrid;
+            if (grid != null)
             {
                 OpenFileDialog fileDlg = new OpenFileDialog();
-                fileDlg.Filter = LocalizationHelper.fp("Layout XML files (*.xml)|*.xml|All files (*.*)|*.*");
+                fileDlg.Filter = LocalizationHelper.GetString("Layout XML files (*.xml)|*.xml|All files (*.*)|*.*");
                 fileDlg.RestoreDirectory = true;
                 fileDlg.ValidateNames = true;
                 fileDlg.CheckFileExists = true;
@@ -403,9 +403,9 @@ namespace C1.Web.C1WebGrid.Design
                         // selected parts, so the loaded columns replace them rather than add to
                         // them.
                         if ((LayoutType & LayoutTypeFlags.Columns) != 0)
-                            w.Columns.Clear();
+                            grid.Columns.Clear();
 
-                        w.LoadLayout(fileDlg.FileName, LayoutType);
+                        grid.LoadLayout(fileDlg.FileName, LayoutType);
                         RaiseColumnsChanged();
                     }
                 }
@@ -488,15 +488,15 @@ namespace C1.Web.C1WebGrid.Design
 
         internal void SaveLayoutFile()
         {
-            C1WebGrid w = this.C1WebGrid;
-            if (w != null)
+            C1WebGrid grid = this.C1WebGrid;
+            if (grid != null)
             {
                 SaveFileDialog fileDlg = new SaveFileDialog();
-                fileDlg.Filter = LocalizationHelper.fp("Layout XML files (*.xml)|*.xml|All files (*.*)|*.*");
+                fileDlg.Filter = LocalizationHelper.GetString("Layout XML files (*.xml)|*.xml|All files (*.*)|*.*");
                 fileDlg.RestoreDirectory = true;
 
                 if (fileDlg.ShowDialog() == DialogResult.OK)
-                    w.SaveLayout(fileDlg.FileName);
+                    grid.SaveLayout(fileDlg.FileName);
             }
         }
       
@@ -515,11 +515,11 @@ namespace C1.Web.C1WebGrid.Design
             if (currentSite == null)
                 return false;
 
-            IDesignerHost service = (IDesignerHost)currentSite.GetService(typeof(IDesignerHost));
-            if (service == null)
+            IDesignerHost host = (IDesignerHost)currentSite.GetService(typeof(IDesignerHost));
+            if (host == null)
                 return false;
 
-            IComponent rootComponent = service.RootComponent;
+            IComponent rootComponent = host.RootComponent;
             if (rootComponent == null)
                 return false;
 
@@ -527,13 +527,13 @@ namespace C1.Web.C1WebGrid.Design
             if (site == null)
                 return false;
 
-            IDictionaryService service2 = (IDictionaryService)site.GetService(typeof(IDictionaryService));
-            if (service2 == null)
+            IDictionaryService dictionary = (IDictionaryService)site.GetService(typeof(IDictionaryService));
+            if (dictionary == null)
                 return false;
 
-            object obj2 = service2.GetValue("ExtenderControlFeaturesPresent");
-            if (obj2 != null && obj2 is bool)
-                present = (bool)obj2;
+            object value = dictionary.GetValue("ExtenderControlFeaturesPresent");
+            if (value != null && value is bool)
+                present = (bool)value;
             return present;
         }
 
@@ -555,19 +555,19 @@ namespace C1.Web.C1WebGrid.Design
 			dataGrid.AutoGenerateColumns = false;
 			for (int i = 0; i < fields.Length; i++)
 			{
-				IDataSourceFieldSchema schema2 = fields[i];
+				IDataSourceFieldSchema field = fields[i];
 				C1BoundColumn column;
  				
 				column = new C1BoundColumn();
-				column.DataField = schema2.Name;
-				column.HeaderText = schema2.Name;
-				column.ReadOnly = schema2.IsReadOnly || schema2.PrimaryKey;
-				column.SortExpression = schema2.Name;
+				column.DataField = field.Name;
+				column.HeaderText = field.Name;
+				column.ReadOnly = field.IsReadOnly || field.PrimaryKey;
+				column.SortExpression = field.Name;
 
 				dataGrid.Columns.Add(column);
 
-				if (schema2.PrimaryKey && string.IsNullOrEmpty(dataGrid.DataKeyField))
-					dataGrid.DataKeyField = schema2.Name;
+				if (field.PrimaryKey && string.IsNullOrEmpty(dataGrid.DataKeyField))
+					dataGrid.DataKeyField = field.Name;
 			}
 		}
 
@@ -578,19 +578,19 @@ namespace C1.Web.C1WebGrid.Design
         /// </summary>
         private string ReplaceStyleAttribute(string html, string attrName, int i, ref int endPos, string newVal)
         {
-            int num = html.IndexOf(attrName, i, endPos, StringComparison.InvariantCultureIgnoreCase);
-            if (num >= 0)
+            int start = html.IndexOf(attrName, i, endPos, StringComparison.InvariantCultureIgnoreCase);
+            if (start >= 0)
             {
-                int num2 = html.IndexOfAny(new char[] { ';', '"' }, num + attrName.Length, endPos);
-                if (num2 >= 0)
+                int end = html.IndexOfAny(new char[] { ';', '"' }, start + attrName.Length, endPos);
+                if (end >= 0)
                 {
-                    html = html.Remove(num, num2 - num);
-                    endPos -= (num2 - num);
+                    html = html.Remove(start, end - start);
+                    endPos -= (end - start);
 
                     if (!string.IsNullOrEmpty(newVal))
                     {
                         string s = attrName + newVal;
-                        html = html.Insert(num, s);
+                        html = html.Insert(start, s);
                         endPos += s.Length;
                     }
                 }
@@ -658,15 +658,15 @@ namespace C1.Web.C1WebGrid.Design
         {
             IDataSourceViewSchema schema = DataSourceSchema;
 
-            C1WebGrid w = this.C1WebGrid;
+            C1WebGrid grid = this.C1WebGrid;
             if ((DataSourceID.Length > 0) && (schema != null))
             {
-                if (w.Columns.Count > 0)
+                if (grid.Columns.Count > 0)
                 {
-                    if (MessageBox.Show(String.Format("{0}: {1}", w.ID, LocalizationHelper.fp("would you like to recreate columns using the selected data source ?")), LocalizationHelper.fp("Warning"), MessageBoxButtons.YesNo) == DialogResult.Yes)
+                    if (MessageBox.Show(String.Format("{0}: {1}", grid.ID, LocalizationHelper.GetString("would you like to recreate columns using the selected data source ?")), LocalizationHelper.GetString("Warning"), MessageBoxButtons.YesNo) == DialogResult.Yes)
                     {
-                        w.DataKeyField = String.Empty;
-                        w.Columns.Clear();
+                        grid.DataKeyField = String.Empty;
+                        grid.Columns.Clear();
                         AddAllColumns(schema);
                     }
                 }
@@ -674,12 +674,12 @@ namespace C1.Web.C1WebGrid.Design
                     AddAllColumns(schema);
             }
 
-            else if (w.Columns.Count > 0)
+            else if (grid.Columns.Count > 0)
             {
-                if (MessageBox.Show(String.Format("{0}: {1}", w.ID, LocalizationHelper.fp("would you like to remove all columns ?")), LocalizationHelper.fp("Warning"), MessageBoxButtons.YesNo) == DialogResult.Yes)
+                if (MessageBox.Show(String.Format("{0}: {1}", grid.ID, LocalizationHelper.GetString("would you like to remove all columns ?")), LocalizationHelper.GetString("Warning"), MessageBoxButtons.YesNo) == DialogResult.Yes)
                 {
-                    w.DataKeyField = String.Empty;
-                    w.Columns.Clear();
+                    grid.DataKeyField = String.Empty;
+                    grid.Columns.Clear();
                 }
             }
 

@@ -39,22 +39,22 @@ namespace C1.Web.C1WebGrid.Design
             IDesignerHost host = (IDesignerHost)grid.Site.GetService(typeof(IDesignerHost));
             C1WebGridDesigner designer = (C1WebGridDesigner)host.GetDesigner(grid);
 
-            C1ColumnCollection list = designer.CurrentSchema;
+            C1ColumnCollection schema = designer.CurrentSchema;
             StringCollection names = new StringCollection();
 
-            if (list != null)
+            if (schema != null)
             {
                 // Field names come from the designer's current schema; an empty list when no
                 // schema exists.
-                foreach (C1BoundColumn column1 in list)
+                foreach (C1BoundColumn schemaColumn in schema)
                 {
-                    names.Add(column1.DataField);
+                    names.Add(schemaColumn.DataField);
                 }
             }
 
-            // Changes are reported only when the bindings dialog confirms and the builder dialog
-            // is not closed by this call.
-            if (BindingsEditorForm.EditBindings(typeof(GridUpdateBindingCollection), column.UpdateBindings, names, column.EditItemTemplate) && !designer.CloseBuilderDialog())
+            // Confirmed changes are reported here only when no builder dialog is open; inside the
+            // builder they mark its current page changed instead.
+            if (BindingsEditorForm.EditBindings(typeof(GridUpdateBindingCollection), column.UpdateBindings, names, column.EditItemTemplate) && !designer.MarkBuilderPageChanged())
             {
                 context.OnComponentChanged();
             }
