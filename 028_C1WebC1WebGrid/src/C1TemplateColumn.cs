@@ -185,22 +185,22 @@ namespace C1.Web.C1WebGrid
                 {
                     foreach (DictionaryEntry entry in template.ExtractValues(cell))
                     {
-                            object obj2 = entry.Value;
+                            object value = entry.Value;
                             // An empty string is stored as DBNull, so cleared inputs are written
                             // as nulls.
-                            if ((obj2 is string) && (((string) obj2).Length == 0))
+                            if ((value is string) && (((string) value).Length == 0))
                             {
-                                obj2 = DBNull.Value;
+                                value = DBNull.Value;
                             }
                             // Keys that are already present are overwritten, so a template value
                             // takes precedence over earlier columns' values.
                             if (values.Contains(entry.Key))
                             {
-                                ((IDictionary) values)[entry.Key] = obj2;
+                                ((IDictionary) values)[entry.Key] = value;
                             }
                             else
                             {
-                                values.Add(entry.Key, obj2);
+                                values.Add(entry.Key, value);
                             }
                     }
                 }
@@ -258,10 +258,10 @@ namespace C1.Web.C1WebGrid
         {
             // The bindings' state is stored under the "UpdateBindings" key before the base saves,
             // so it is included in the base state.
-            object obj2 = ((IStateManager) this.UpdateBindings).SaveViewState();
-            if (obj2 != null)
+            object bindingsState = ((IStateManager) this.UpdateBindings).SaveViewState();
+            if (bindingsState != null)
             {
-                base.ViewState["UpdateBindings"] = obj2;
+                base.ViewState["UpdateBindings"] = bindingsState;
             }
             return base.SaveViewState();
         }
@@ -269,10 +269,10 @@ namespace C1.Web.C1WebGrid
         protected override void LoadViewState(object savedState)
         {
             base.LoadViewState(savedState);
-            object obj2 = base.ViewState["UpdateBindings"];
-            if (obj2 != null)
+            object bindingsState = base.ViewState["UpdateBindings"];
+            if (bindingsState != null)
             {
-                ((IStateManager) this.UpdateBindings).LoadViewState(obj2);
+                ((IStateManager) this.UpdateBindings).LoadViewState(bindingsState);
             }
         }
 
@@ -282,7 +282,7 @@ namespace C1.Web.C1WebGrid
             {
                 return base.HeaderText;
             }
-            return LocalizationHelper.fp("Template Column");
+            return LocalizationHelper.GetString("Template Column");
         }
 
         protected override void TrackViewState()

@@ -30,10 +30,10 @@ namespace C1.Web.C1WebGrid.Design
 		public override DesignerActionItemCollection GetSortedActionItems()
 		{
             DesignerActionItemCollection items = new DesignerActionItemCollection();
-            items.Add(new DesignerActionMethodItem(this, "AboutBox", string.Format(LocalizationHelper.fp("About {0}"), ((AssemblyProductAttribute)Attribute.GetCustomAttribute(Assembly.GetExecutingAssembly(), typeof(AssemblyProductAttribute))).Product) + "...", true));
-            items.Add(new DesignerActionMethodItem(this, "LoadLayout", LocalizationHelper.fp("Load layout..."), "Behavior", String.Empty));
-            items.Add(new DesignerActionMethodItem(this, "SaveLayout", LocalizationHelper.fp("Save layout..."), "Behavior", String.Empty));
-            items.Add(new DesignerActionMethodItem(this, "PropertyBuilder", LocalizationHelper.fp("Property builder"), "Action", String.Empty));
+            items.Add(new DesignerActionMethodItem(this, "AboutBox", string.Format(LocalizationHelper.GetString("About {0}"), ((AssemblyProductAttribute)Attribute.GetCustomAttribute(Assembly.GetExecutingAssembly(), typeof(AssemblyProductAttribute))).Product) + "...", true));
+            items.Add(new DesignerActionMethodItem(this, "LoadLayout", LocalizationHelper.GetString("Load layout..."), "Behavior", String.Empty));
+            items.Add(new DesignerActionMethodItem(this, "SaveLayout", LocalizationHelper.GetString("Save layout..."), "Behavior", String.Empty));
+            items.Add(new DesignerActionMethodItem(this, "PropertyBuilder", LocalizationHelper.GetString("Property builder"), "Action", String.Empty));
             return items;
 		}
 

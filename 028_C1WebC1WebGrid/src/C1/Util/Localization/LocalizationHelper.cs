@@ -4,7 +4,7 @@ namespace C1.Util.Localization
 {
     /// <summary>
     /// Looks up display texts by their English key. No string tables ship, so every lookup gives
-    /// the key itself; fp and GetLocalizedString are other names for GetString, and Localize and
+    /// the key itself; GetLocalizedString is another name for GetString, and Localize and
     /// LocalizeControl other names for Translate.
     /// </summary>
     internal static class LocalizationHelper
@@ -12,11 +12,6 @@ namespace C1.Util.Localization
         public static string GetString(string key)
         {
             return key;
-        }
-
-        public static string fp(string key)
-        {
-            return GetString(key);
         }
 
         public static string GetLocalizedString(string key)
