@@ -253,9 +253,9 @@ namespace C1.Web.C1WebGrid
                 case C1ListItemType.Header:
                     if (owner.IsOpera)
                     {
-                        // The column's own AllowGroup setting is read from owner.origRowValues at
+                        // The column's own AllowGroup setting is read from owner.headerColumns at
                         // this index, so that list must cover every header column index.
-                        if (owner.AllowGrouping && owner.origRowValues[columnIndex].AllowGroup && !owner.AutoGenerateColumns)
+                        if (owner.AllowGrouping && owner.headerColumns[columnIndex].AllowGroup && !owner.AutoGenerateColumns)
                         {
                             this.RenderGroupImage(cell, columnIndex);
                         }
@@ -316,7 +316,7 @@ namespace C1.Web.C1WebGrid
             if (imageUrl == "c1grid_group.gif")
             {
                  if (GridOwner.Page != null)
-                     imageUrl = GridOwner.EmbeddedCss("c1grid_group.gif");
+                     imageUrl = GridOwner.GetResourceImageUrl("c1grid_group.gif");
                 else
                     imageUrl = String.Empty ;
             }
@@ -324,7 +324,7 @@ namespace C1.Web.C1WebGrid
                 imageUrl = GridOwner.ResolveClientUrl(GridOwner.ImageGroup);
             // The group icon reports the column's traverse index, while the ungroup icon below
             // reports the plain column index.
-            this.RenderCommonImage(cell, imageUrl, "c1g_group('" + GridOwner.ClientID + "',event)", GridOwner.origRowValues[columnIdx].TraverseIndex);
+            this.RenderCommonImage(cell, imageUrl, "c1g_group('" + GridOwner.ClientID + "',event)", GridOwner.headerColumns[columnIdx].TraverseIndex);
         }
 
         private void RenderUngroupImage(TableCell cell, int columnIdx)
@@ -332,7 +332,7 @@ namespace C1.Web.C1WebGrid
             string imageUrl = GridOwner.ImageUngroup;
             if (imageUrl == "c1grid_ungroup.gif")
                 if (GridOwner.Page != null)
-                    imageUrl = GridOwner.EmbeddedCss("c1grid_ungroup.gif");
+                    imageUrl = GridOwner.GetResourceImageUrl("c1grid_ungroup.gif");
                 else
                     imageUrl = String.Empty;
             else
@@ -341,26 +341,26 @@ namespace C1.Web.C1WebGrid
         }
         
         
-        private void RenderSortImage(TableCell cell, WebControl l)
+        private void RenderSortImage(TableCell cell, WebControl control)
         {
             // No arrow is drawn when the direction is NotSet or the column has no owner.
             if ((this.GridOwner != null) && (this.SortDirection != C1SortDirection.NotSet))
             {
-                string iUrl = String.Empty;
+                string arrowHtml = String.Empty;
                 if (this.SortDirection == C1SortDirection.Ascending)
-                    iUrl = "<img alt=\"\" src=\"" + GridOwner.ResolveClientUrl(GridOwner.GetImageAscending()) + "\" style=\"border:0\"/>";
+                    arrowHtml = "<img alt=\"\" src=\"" + GridOwner.ResolveClientUrl(GridOwner.GetImageAscending()) + "\" style=\"border:0\"/>";
                 else
-                  iUrl =  "<img alt=\"\" src=\"" + GridOwner.ResolveClientUrl(GridOwner.GetImageDescending()) + "\" style=\"border:0\"/>";
+                  arrowHtml =  "<img alt=\"\" src=\"" + GridOwner.ResolveClientUrl(GridOwner.GetImageDescending()) + "\" style=\"border:0\"/>";
 
                 // A postback link gets the arrow as trailing HTML inside itself; other controls
                 // get it as a separate literal after them in the cell.
-                if (l is PostBackLinkButton)
+                if (control is PostBackLinkButton)
                 {
                     
-                    ((PostBackLinkButton)l).SetTrailingHtml(iUrl);
+                    ((PostBackLinkButton)control).SetTrailingHtml(arrowHtml);
                 }
                 else
-                    cell.Controls.Add(new LiteralControl(iUrl));
+                    cell.Controls.Add(new LiteralControl(arrowHtml));
             }
         }
 

@@ -49,13 +49,13 @@ namespace C1.Web.C1WebGrid
 		private C1PagerStyle _pagerStyle;
 
 		internal List<C1BaseColumn> columnList = new List<C1BaseColumn>();
-		internal List<C1BaseColumn> lo;
+		internal List<C1BaseColumn> layoutColumns;
 		internal List<C1BaseColumn> fixedColDefinition;
-		internal List<C1BaseColumn> origRowValues;
+		internal List<C1BaseColumn> headerColumns;
 
 		public C1WebGrid()
 		{
-			lo = origRowValues = columnList;
+			layoutColumns = headerColumns = columnList;
 		}
 
 		#region events
@@ -484,9 +484,9 @@ namespace C1.Web.C1WebGrid
 		/// <summary>
 		/// True when the header rows are kept apart from the scrolling rows.
 		/// </summary>
-		internal bool av()
+		internal bool HasFixedRows()
 		{
-			ColumnGroupTable table = w() as ColumnGroupTable;
+			ColumnGroupTable table = GetRowTable() as ColumnGroupTable;
 			if (table != null)
 				foreach (C1GridItem item in table.Rows)
 					if (item.Fixed)
@@ -496,13 +496,13 @@ namespace C1.Web.C1WebGrid
 
 		internal bool IsCollapsed()
 		{
-			return av();
+			return HasFixedRows();
 		}
 
 		/// <summary>
 		/// The table the rows are built in.
 		/// </summary>
-		internal Control w()
+		internal Control GetRowTable()
 		{
 			return Controls.Count > 0 ? Controls[0] : null;
 		}
@@ -623,11 +623,6 @@ namespace C1.Web.C1WebGrid
 		internal string GetResourceImageUrl(string name)
 		{
 			return Page.ClientScript.GetWebResourceUrl(typeof(C1WebGrid), ResourcePrefix + name);
-		}
-
-		internal string EmbeddedCss(string name)
-		{
-			return GetResourceImageUrl(name);
 		}
 
 		internal bool IsDesignMode
@@ -851,11 +846,11 @@ namespace C1.Web.C1WebGrid
 					column.InitializeCell(cell, c, C1ListItemType.Header);
 					cell.MergeStyle(column.HeaderStyle);
 					cell.MergeStyle(column.ResolveBandStyle(C1BaseColumn.StyleKindHeader));
-					int rows = generated ? levels : cells[level, c].ColSpan;
+					int rows = generated ? levels : cells[level, c].RowSpan;
 					if (rows > 1)
 						cell.RowSpan = rows;
-					if (!generated && cells[level, c].RowSpan > 1)
-						cell.ColumnSpan = cells[level, c].RowSpan;
+					if (!generated && cells[level, c].ColSpan > 1)
+						cell.ColumnSpan = cells[level, c].ColSpan;
 					cell.Visible = column.ParentalVisibility;
 					header.Cells.Add(cell);
 				}

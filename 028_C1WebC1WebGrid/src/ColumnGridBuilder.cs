@@ -13,27 +13,23 @@ namespace C1.Web.C1WebGrid
         public struct GridCell
         {
             public C1BaseColumn Column;
-            public int RowSpan;
             public int ColSpan;
-            /// <summary>
-            /// The cs argument goes to RowSpan and rs to ColSpan. The builder relies on this
-            /// swapped mapping when it writes spans, so leave both in step.
-            /// </summary>
+            public int RowSpan;
             public GridCell(C1BaseColumn c, int cs, int rs)
             {
                 Column = c;
-                RowSpan = cs;
-                ColSpan = rs;
+                ColSpan = cs;
+                RowSpan = rs;
             }
         }
 
         #region ** fields
 
         GridCell[,] _virtTable;
-        int _baseRow;
+        int _placedLeaves;
         int _depthSkipIfHidden;
         int _rowsInVirtTable;
-        int _depth;
+        int _columnsInVirtTable;
         Dictionary<C1BaseColumn, int> _actualColumnIndexTable;
 
         #endregion
@@ -41,26 +37,27 @@ namespace C1.Web.C1WebGrid
         #region ** Public method
 
         /// <summary>
-        /// CalReuslt must run first. It sets ParentalVisibility and IsLeaf, which CollectColumns
-        /// filtering and GenerateTable both read. leafCol is appended to, not cleared.
+        /// ComputeDepth must run first. It sets ParentalVisibility and IsLeaf, which
+        /// CollectColumns filtering and GenerateTable both read. leafCol is appended to, not
+        /// cleared.
         /// </summary>
-        public GridCell[,] BuildGrid(object root, List<C1BaseColumn> leafCol, bool v)
+        public GridCell[,] BuildGrid(object root, List<C1BaseColumn> leafCol, bool visible)
         {
-            _rowsInVirtTable = CalReuslt(root, v);
+            _rowsInVirtTable = ComputeDepth(root, visible);
 
             List<C1BaseColumn> leafColumnList = C1Band.BandTraversal.CollectColumns(root);
-            int Count = leafColumnList.Count;
-            for (int index = 0; index < Count; index++)
+            int count = leafColumnList.Count;
+            for (int index = 0; index < count; index++)
             {
                 if (leafColumnList[index].IsLeaf)
                     leafCol.Add(leafColumnList[index]);
             }
             // Table width is the number of leaves, so a band with two leaves and one extra level
             // gives a 2 by 2 table.
-            _depth = leafCol.Count;
+            _columnsInVirtTable = leafCol.Count;
 
-            _virtTable = new GridCell[_rowsInVirtTable, _depth];
-            _baseRow = 0;
+            _virtTable = new GridCell[_rowsInVirtTable, _columnsInVirtTable];
+            _placedLeaves = 0;
             _depthSkipIfHidden = 0;
             _actualColumnIndexTable = new Dictionary<C1BaseColumn, int>();
 
@@ -88,9 +85,9 @@ namespace C1.Web.C1WebGrid
             {
                 C1BaseColumn column = (C1BaseColumn)obj;
 
-                // _baseRow counts the leaf columns placed so far, so baseCol is the next free
-                // table column for this subtree.
-                int baseCol = hOffset + _baseRow;
+                // _placedLeaves counts the leaf columns placed so far, so baseCol is the next
+                // free table column for this subtree.
+                int baseCol = hOffset + _placedLeaves;
                 if (column.ParentalVisibility)
                 {
                     // Actual column exists
@@ -110,19 +107,18 @@ namespace C1.Web.C1WebGrid
 
                 if (column.ParentalVisibility)
                 {
-                    // When no leaf was placed under this column it is a leaf. Its ColSpan field,
-                    // which holds the row span, then reaches the bottom row, for example 3 minus 1
-                    // gives 2 rows at depth 1.
-                    if (_baseRow - baseCol == 0)
+                    // When no leaf was placed under this column it is a leaf. Its RowSpan then
+                    // reaches the bottom row, for example 3 minus 1 gives 2 rows at depth 1.
+                    if (_placedLeaves - baseCol == 0)
                     {
-                        _virtTable[vOffset, _actualColumnIndexTable[column]].ColSpan = _rowsInVirtTable - vOffset;
-                        ++_baseRow;
+                        _virtTable[vOffset, _actualColumnIndexTable[column]].RowSpan = _rowsInVirtTable - vOffset;
+                        ++_placedLeaves;
                     }
                     else
                     {
-                        // A band covers the leaves placed since it began, for example _baseRow 5
-                        // and baseCol 2 give a span of 3 columns.
-                        _virtTable[vOffset, _actualColumnIndexTable[column]].RowSpan = _baseRow - baseCol;
+                        // A band covers the leaves placed since it began, for example
+                        // _placedLeaves 5 and baseCol 2 give a span of 3 columns.
+                        _virtTable[vOffset, _actualColumnIndexTable[column]].ColSpan = _placedLeaves - baseCol;
                     }
                 }
                 else
@@ -132,21 +128,21 @@ namespace C1.Web.C1WebGrid
                         // Actual column doesn't exist. We have to skip column having column._Visible == true on the above line
 
                         C1Band parentalBand = C1Band.BandTraversal.FindParentBand(column);
-                        bool b = parentalBand != null ? parentalBand.IsLeaf : false;
-                        if (b)
+                        bool parentIsLeaf = parentalBand != null ? parentalBand.IsLeaf : false;
+                        if (parentIsLeaf)
                             ++_depthSkipIfHidden;
                         // Hidden columns nested deeper than the visible depth are clamped to the
                         // last row.
                         if (vOffset >= _rowsInVirtTable)
                             vOffset = _rowsInVirtTable - 1;
-                        _virtTable[vOffset, hOffset + _baseRow + _depthSkipIfHidden].Column = column;
-                        if (!b)
+                        _virtTable[vOffset, hOffset + _placedLeaves + _depthSkipIfHidden].Column = column;
+                        if (!parentIsLeaf)
                         {
                             // When the hidden cell lands on its parent band's slot, earlier rows
                             // shift right to make room, and their index entries move with them.
-                            if (parentalBand != null && _actualColumnIndexTable.ContainsKey(parentalBand) && (_actualColumnIndexTable[parentalBand] == hOffset + _baseRow + _depthSkipIfHidden))
+                            if (parentalBand != null && _actualColumnIndexTable.ContainsKey(parentalBand) && (_actualColumnIndexTable[parentalBand] == hOffset + _placedLeaves + _depthSkipIfHidden))
                             {
-                                this.ShiftRight(hOffset + _baseRow + _depthSkipIfHidden, vOffset);
+                                this.ShiftRight(hOffset + _placedLeaves + _depthSkipIfHidden, vOffset);
                             }
                             ++_depthSkipIfHidden;
                         }
@@ -166,8 +162,8 @@ namespace C1.Web.C1WebGrid
             {
                 _virtTable[rowSeq, nCol + 1] = _virtTable[rowSeq, nCol];
                 _virtTable[rowSeq, nCol].Column = null;
-                _virtTable[rowSeq, nCol].RowSpan = 0;
                 _virtTable[rowSeq, nCol].ColSpan = 0;
+                _virtTable[rowSeq, nCol].RowSpan = 0;
 
                 if (_virtTable[rowSeq, nCol + 1].Column != null)
                     ++_actualColumnIndexTable[_virtTable[rowSeq, nCol + 1].Column];
@@ -176,10 +172,10 @@ namespace C1.Web.C1WebGrid
 
 
         /// <summary>
-        /// Returns the header depth of the subtree, 0 for hidden parts, and pushes visibility v
+        /// Returns the header depth of the subtree, 0 for hidden parts, and pushes visibility
         /// down to every descendant.
         /// </summary>
-        int CalReuslt(object root, bool v)
+        int ComputeDepth(object root, bool visible)
         {
             int width = 0;
             C1ColumnCollection c = root as C1ColumnCollection;
@@ -189,8 +185,8 @@ namespace C1.Web.C1WebGrid
                 for (int index = 0; index < count; index++)
                 {
                     C1BaseColumn subCol = c[index];
-                    subCol.ParentalVisibility = v;
-                    int depth = CalReuslt(subCol, subCol.ParentalVisibility);
+                    subCol.ParentalVisibility = visible;
+                    int depth = ComputeDepth(subCol, subCol.ParentalVisibility);
                     width = Math.Max(width, depth);
                 }
             }
@@ -203,8 +199,8 @@ namespace C1.Web.C1WebGrid
                     for (int index = 0; index < count; index++)
                     {
                         C1BaseColumn subCol = band.Columns[index];
-                        subCol.ParentalVisibility = v;
-                        int depth = CalReuslt(subCol, subCol.ParentalVisibility);
+                        subCol.ParentalVisibility = visible;
+                        int depth = ComputeDepth(subCol, subCol.ParentalVisibility);
                         width = Math.Max(width, depth);
                     }
                     // Hidden bands return without setting IsLeaf or adding their own level.
@@ -219,7 +215,7 @@ namespace C1.Web.C1WebGrid
                 {
                     C1BaseColumn leafColumn = (C1BaseColumn)root;
                     leafColumn.IsLeaf = true;
-                    leafColumn.ParentalVisibility = v;
+                    leafColumn.ParentalVisibility = visible;
 
                     if (leafColumn.ParentalVisibility)
                         width = 1;

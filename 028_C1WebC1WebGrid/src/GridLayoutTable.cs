@@ -44,7 +44,7 @@ namespace C1.Web.C1WebGrid
             {
                 throw new ArgumentException();
             }
-            this.sourceTable = grid.w() as ColumnGroupTable;
+            this.sourceTable = grid.GetRowTable() as ColumnGroupTable;
             if (this.sourceTable == null)
             {
                 throw new ArgumentException();
@@ -54,7 +54,7 @@ namespace C1.Web.C1WebGrid
             this.fixedColumns = fixedColumns;
             this.ID = id;
             this.firstColumn = this.fixedColumns ? 0 : (splitColumn + 1);
-            this.lastColumn = this.fixedColumns ? splitColumn : (this.grid.lo.Count - 1);
+            this.lastColumn = this.fixedColumns ? splitColumn : (this.grid.layoutColumns.Count - 1);
             this.lastFixedColumn = lastFixedColumn;
             this.copyAllCells = copyAllCells;
             // Styles and rows must be copied before merging, because MergeRowSpans works on this
@@ -65,8 +65,7 @@ namespace C1.Web.C1WebGrid
 
         private bool IsDataItemType(C1ListItemType type)
         {
-            C1ListItemType itemType = type;
-            switch (itemType)
+            switch (type)
             {
                 case C1ListItemType.Item:
                 case C1ListItemType.AlternatingItem:
@@ -86,9 +85,9 @@ namespace C1.Web.C1WebGrid
             int col = 0;
             for (int colIndex = this.firstColumn; colIndex <= this.lastColumn; colIndex++)
             {
-                if (this.grid.lo[colIndex].ParentalVisibility)
+                if (this.grid.layoutColumns[colIndex].ParentalVisibility)
                 {
-                    C1Column column = this.grid.lo[colIndex] as C1Column;
+                    C1Column column = this.grid.layoutColumns[colIndex] as C1Column;
                     if ((column != null) && (column.RowMerge != RowMergeEnum.None))
                     {
                         this.MergeColumnCells(col, column);
@@ -111,8 +110,8 @@ namespace C1.Web.C1WebGrid
                 CellSpan span = this.GetMergeSpan(row, columnIndex, column);
                 if (span.EndRow != span.StartRow)
                 {
-                    int num3 = (span.EndRow - span.StartRow) + 1;
-                    rows[span.StartRow].Cells[columnIndex].RowSpan = num3;
+                    int rowSpan = (span.EndRow - span.StartRow) + 1;
+                    rows[span.StartRow].Cells[columnIndex].RowSpan = rowSpan;
                     for (int j = span.StartRow + 1; j <= span.EndRow; j++)
                     {
                         rows[j].Cells[columnIndex].Visible = false;
@@ -136,7 +135,7 @@ namespace C1.Web.C1WebGrid
             base.Style.Add(HtmlTextWriterStyle.Width, "100%");
             // Internet Explorer with positive cell spacing gets a negative margin of that spacing
             // on the non-frozen sides. This pulls the adjacent tables together.
-            int num = (this.grid.IsExplorer && (base.CellSpacing > 0)) ? -base.CellSpacing : 0;
+            int margin = (this.grid.IsExplorer && (base.CellSpacing > 0)) ? -base.CellSpacing : 0;
             if (this.fixedColumns && this.fixedRows)
             {
                 // A lastFixedColumn of -1 means no columns are frozen, so the fixed part draws no
@@ -152,7 +151,7 @@ namespace C1.Web.C1WebGrid
                 }
                 if ((this.grid.GridLines == GridLines.Both) || (this.grid.GridLines == GridLines.Horizontal))
                 {
-                    base.Style.Add("border-bottom-style", "solid");
+                    base.Style.Add(BorderBottomStyle, "solid");
                     base.Style.Add(BorderBottomWidth, "1px");
                     if (this.grid.AllowGrouping)
                     {
@@ -163,9 +162,9 @@ namespace C1.Web.C1WebGrid
             }
             if (this.fixedRows && !this.fixedColumns)
             {
-                if (num != 0)
+                if (margin != 0)
                 {
-                    base.Style.Add(HtmlTextWriterStyle.MarginLeft, num + "px");
+                    base.Style.Add(HtmlTextWriterStyle.MarginLeft, margin + "px");
                 }
                 if (this.lastFixedColumn >= 0)
                 {
@@ -173,7 +172,7 @@ namespace C1.Web.C1WebGrid
                 }
                 if ((this.grid.GridLines == GridLines.Both) || (this.grid.GridLines == GridLines.Horizontal))
                 {
-                    base.Style.Add("border-bottom-style", "solid");
+                    base.Style.Add(BorderBottomStyle, "solid");
                     base.Style.Add(BorderBottomWidth, "1px");
                     if (this.grid.AllowGrouping)
                     {
@@ -184,9 +183,9 @@ namespace C1.Web.C1WebGrid
             }
             if (!this.fixedRows && this.fixedColumns)
             {
-                if (num != 0)
+                if (margin != 0)
                 {
-                    base.Style.Add(HtmlTextWriterStyle.MarginTop, num + "px");
+                    base.Style.Add(HtmlTextWriterStyle.MarginTop, margin + "px");
                 }
                 if (this.lastFixedColumn == -1)
                 {
@@ -201,10 +200,10 @@ namespace C1.Web.C1WebGrid
             }
             if (!this.fixedRows && !this.fixedColumns)
             {
-                if (num != 0)
+                if (margin != 0)
                 {
-                    base.Style.Add(HtmlTextWriterStyle.MarginLeft, num + "px");
-                    base.Style.Add(HtmlTextWriterStyle.MarginTop, num + "px");
+                    base.Style.Add(HtmlTextWriterStyle.MarginLeft, margin + "px");
+                    base.Style.Add(HtmlTextWriterStyle.MarginTop, margin + "px");
                 }
                 base.Style.Add(BorderTopStyle, "none");
                 if (this.lastFixedColumn >= 0)
@@ -215,26 +214,26 @@ namespace C1.Web.C1WebGrid
             // The z-index orders the quadrants: 3 for fixed rows and columns, 2 for fixed rows
             // only, 1 for fixed columns only, and 0 for scrolling. The grid's own z-index is added
             // to this as a base.
-            int num2 = 3 - (((this.fixedRows ? 0 : 1) * 2) + (this.fixedColumns ? 0 : 1));
+            int zIndex = 3 - (((this.fixedRows ? 0 : 1) * 2) + (this.fixedColumns ? 0 : 1));
             if (this.grid.Style["z-index"] != null)
             {
                 // int.Parse throws if the grid's z-index style is not an integer, such as "auto".
-                num2 += int.Parse(this.grid.Style["z-index"]);
+                zIndex += int.Parse(this.grid.Style["z-index"]);
             }
-            base.Style.Add(HtmlTextWriterStyle.ZIndex, num2.ToString());
+            base.Style.Add(HtmlTextWriterStyle.ZIndex, zIndex.ToString());
             this.Width = Unit.Empty;
             this.Height = Unit.Empty;
             // No rows are built when this quadrant would be empty. That happens for a fixed-rows
-            // table when grid.av() is false, for a fixed-columns table with no frozen columns, and
-            // for a scrolling table when every column is frozen.
-            if ((this.fixedRows && !this.grid.av()) || ((this.fixedColumns && (this.lastFixedColumn < 0)) || (!this.fixedColumns && ((this.lastFixedColumn + 1) == this.grid.lo.Count))))
+            // table when the grid has no fixed rows, for a fixed-columns table with no frozen
+            // columns, and for a scrolling table when every column is frozen.
+            if ((this.fixedRows && !this.grid.HasFixedRows()) || ((this.fixedColumns && (this.lastFixedColumn < 0)) || (!this.fixedColumns && ((this.lastFixedColumn + 1) == this.grid.layoutColumns.Count))))
             {
                 this.renderColumnGroup = false;
             }
             else
             {
-                int num3 = this.sourceTable.Rows.Count;
-                for (int i = 0; i < num3; i++)
+                int rowCount = this.sourceTable.Rows.Count;
+                for (int i = 0; i < rowCount; i++)
                 {
                     C1GridItem item = (C1GridItem)this.sourceTable.Rows[i];
                     C1GridItem gridItem = new C1GridItem(item);
@@ -299,15 +298,15 @@ namespace C1.Web.C1WebGrid
                 }
                 // The column span counts only visible columns. For example, range 2 to 5 with
                 // column 3 hidden gives a span of 3.
-                int num = (endColumn - startColumn) + 1;
+                int columnSpan = (endColumn - startColumn) + 1;
                 for (int i = startColumn; i <= endColumn; i++)
                 {
-                    if (!this.grid.lo[i].ParentalVisibility)
+                    if (!this.grid.layoutColumns[i].ParentalVisibility)
                     {
-                        num--;
+                        columnSpan--;
                     }
                 }
-                cell.ColumnSpan = num;
+                cell.ColumnSpan = columnSpan;
                 target.Cells.Add(cell);
             }
             else
@@ -316,10 +315,10 @@ namespace C1.Web.C1WebGrid
                 {
                     if (source.Cells[j].Visible)
                     {
-                        string str = RowMergeHelper.GetCellText(this.grid.lo[j], source.Cells[j]);
-                        TableCell cell2 = this.CloneCell(source.ItemType, source.Cells[j]);
-                        cell2.Text = str;
-                        target.Cells.Add(cell2);
+                        string text = RowMergeHelper.GetCellText(this.grid.layoutColumns[j], source.Cells[j]);
+                        TableCell copy = this.CloneCell(source.ItemType, source.Cells[j]);
+                        copy.Text = text;
+                        target.Cells.Add(copy);
                     }
                 }
             }
@@ -338,12 +337,12 @@ namespace C1.Web.C1WebGrid
             {
                 return span;
             }
-            string str = RowMergeHelper.GetCellText(column, rows[rowIndex].Cells[columnIndex]);
+            string text = RowMergeHelper.GetCellText(column, rows[rowIndex].Cells[columnIndex]);
             span.EndRow = rowIndex;
             while (span.EndRow < (rows.Count - 1))
             {
                 item = (C1GridItem) rows[span.EndRow + 1];
-                if (!this.IsDataItemType(item.ItemType) || (RowMergeHelper.GetCellText(column, rows[span.EndRow + 1].Cells[columnIndex]) != str))
+                if (!this.IsDataItemType(item.ItemType) || (RowMergeHelper.GetCellText(column, rows[span.EndRow + 1].Cells[columnIndex]) != text))
                 {
                     break;
                 }
@@ -354,13 +353,13 @@ namespace C1.Web.C1WebGrid
             // column.
             if ((columnIndex > 0) && (column.RowMerge == RowMergeEnum.Restricted))
             {
-                int index = this.grid.lo.IndexOf(column);
+                int index = this.grid.layoutColumns.IndexOf(column);
                 if (index > 0)
                 {
                     C1Column previousColumn = null;
                     while (index > 0)
                     {
-                        previousColumn = this.grid.lo[--index] as C1Column;
+                        previousColumn = this.grid.layoutColumns[--index] as C1Column;
                         if ((previousColumn != null) && previousColumn.ParentalVisibility)
                         {
                             break;
@@ -396,12 +395,12 @@ namespace C1.Web.C1WebGrid
                 }
                 else
                 {
-                    cell = new HeaderCell((C1BaseColumn) null);
+                    cell = new HeaderCell(null);
                 }
             }
             else
             {
-                cell = new ColumnCell((C1BaseColumn) null);
+                cell = new ColumnCell(null);
             }
             cell.CopyBaseAttributes(source);
             cell.ApplyStyle(source.ControlStyle);
@@ -465,10 +464,10 @@ namespace C1.Web.C1WebGrid
                 writer.RenderBeginTag(HtmlTextWriterTag.Colgroup);
                 for (int i = this.firstColumn; i <= this.lastColumn; i++)
                 {
-                    if (this.grid.lo[i].ParentalVisibility)
+                    if (this.grid.layoutColumns[i].ParentalVisibility)
                     {
                         writer.AddAttribute(HtmlTextWriterAttribute.Style, "background-image:none");
-                        writer.AddAttribute("width", this.grid.lo[i].Width.ToString());
+                        writer.AddAttribute("width", this.grid.layoutColumns[i].Width.ToString());
                         writer.RenderBeginTag(HtmlTextWriterTag.Col);
                         writer.RenderEndTag();
                         writer.WriteLine();
