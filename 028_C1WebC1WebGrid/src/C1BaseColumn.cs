@@ -325,16 +325,16 @@ namespace C1.Web.C1WebGrid
 				var properties = ClientInitiatorValues;
 				if (properties != null)
 				{
-					var i = properties.Keys.GetEnumerator();
-					// Despite its name, this flag becomes true after the first value and puts
-					// commas only between values; with no values the result is "new c1g_c()".
-					bool isFirst = false;
-					while (i.MoveNext())
+					var keys = properties.Keys.GetEnumerator();
+					// The flag becomes true after the first value and puts commas only between
+					// values; with no values the result is "new c1g_c()".
+					bool afterFirst = false;
+					while (keys.MoveNext())
 					{
-						if (isFirst) sb.Append(",");
-						var val = properties[i.Current];
+						if (afterFirst) sb.Append(",");
+						var val = properties[keys.Current];
 						sb.Append(val.ToString());
-						isFirst = true;
+						afterFirst = true;
 					}
 				}
 				sb.Append(")");
@@ -352,11 +352,11 @@ namespace C1.Web.C1WebGrid
 			{
 				var properties = new Dictionary<string, object>(8);
 				properties.Add("AllowAutoSize", AllowAutoSize ? 1 : 0);
-				// Group, move and sizing are sent as 1 only when ColumnState is First; any other
-				// state sends 0 whatever the property says.
-				properties.Add("AllowGroup", ColumnState != GridOptionSet.First ? 0 : AllowGroup ? 1 : 0);
-				properties.Add("AllowMove", ColumnState != GridOptionSet.First ? 0 : AllowMove ? 1 : 0);
-				properties.Add("AllowSizing", ColumnState != GridOptionSet.First ? 0 : AllowSizing ? 1 : 0);
+				// Group, move and sizing are sent as 1 only when ColumnState is Declared; a
+				// generated column sends 0 whatever the property says.
+				properties.Add("AllowGroup", ColumnState != GridOptionSet.Declared ? 0 : AllowGroup ? 1 : 0);
+				properties.Add("AllowMove", ColumnState != GridOptionSet.Declared ? 0 : AllowMove ? 1 : 0);
+				properties.Add("AllowSizing", ColumnState != GridOptionSet.Declared ? 0 : AllowSizing ? 1 : 0);
 				properties.Add("TraverseIndex", TraverseIndex);
 				properties.Add("Type", -1);
 				properties.Add("X", _positionX);

@@ -339,9 +339,8 @@ namespace C1.Web.C1WebGrid
 
 		void IDataBindable.Bind( DataItemProperty columnInfo )
 		{
-			// Columns built from data properties get GridOptionSet.Second as their state.
 			C1BoundColumn col = new C1BoundColumn( columnInfo );
-			col.ColumnState = GridOptionSet.Second;
+			col.ColumnState = GridOptionSet.Generated;
 			this.Add( col );
 		}
 

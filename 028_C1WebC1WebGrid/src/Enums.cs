@@ -138,7 +138,7 @@ namespace C1.Web.C1WebGrid
 
     internal enum GridOptionSet
     {
-        First = 0,
-        Second = 1
+        Declared = 0,
+        Generated = 1
     }
 }

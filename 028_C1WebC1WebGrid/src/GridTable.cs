@@ -128,7 +128,7 @@ namespace C1.Web.C1WebGrid
 				C1BaseColumn col = grid.columnList[i];
 
 				// Stops at the first generated column; later columns get no col element.
-				if (col.ColumnState != GridOptionSet.First)
+				if (col.ColumnState != GridOptionSet.Declared)
 				{
 					break;
 				}
@@ -256,27 +256,27 @@ namespace C1.Web.C1WebGrid
 			trRemainder.Style.Add(HtmlTextWriterStyle.VerticalAlign, "top");
 
 			// Four panes: top-left, top-right, bottom-left and bottom-right around the fixed
-			// column index and the split row position, named grid00 to grid11.
+			// column index and the split column, named grid00 to grid11.
 			GridDivPanel lt = new GridDivPanel("grid00div");
 			int fixColIndex = owner.FixedColIndex;
-			int splitRowIndex = owner.VSplitPos;
+			int splitColumn = owner.VSplitPos;
 			bool isGrouping = this.owner.IsGroupingMode;
-			GridLayoutTable workingTable = new GridLayoutTable(this.owner, "grid00", true, true, fixColIndex, splitRowIndex, isGrouping);
+			GridLayoutTable workingTable = new GridLayoutTable(this.owner, "grid00", true, true, fixColIndex, splitColumn, isGrouping);
 			lt.Controls.Add(workingTable);
 			Rows[0].Cells[0].Controls.Add(lt);
 
 			GridDivPanel rt = new GridDivPanel("grid01div");
-			GridLayoutTable workingTable2 = new GridLayoutTable(this.owner, "grid01", true, false, fixColIndex, splitRowIndex, isGrouping);
+			GridLayoutTable workingTable2 = new GridLayoutTable(this.owner, "grid01", true, false, fixColIndex, splitColumn, isGrouping);
 			rt.Controls.Add(workingTable2);
 			Rows[0].Cells[1].Controls.Add(rt);
 
 			GridDivPanel lb = new GridDivPanel("grid10div");
-			GridLayoutTable workingTable3 = new GridLayoutTable(this.owner, "grid10", false, true, fixColIndex, splitRowIndex, isGrouping);
+			GridLayoutTable workingTable3 = new GridLayoutTable(this.owner, "grid10", false, true, fixColIndex, splitColumn, isGrouping);
 			lb.Controls.Add(workingTable3);
 			Rows[1].Cells[0].Controls.Add(lb);
 
 			GridDivPanel rb = new GridDivPanel("grid11div");
-			GridLayoutTable workingTable4 = new GridLayoutTable(this.owner, "grid11", false, false, fixColIndex, splitRowIndex, isGrouping);
+			GridLayoutTable workingTable4 = new GridLayoutTable(this.owner, "grid11", false, false, fixColIndex, splitColumn, isGrouping);
 			rb.Controls.Add(workingTable4);
 			Rows[1].Cells[1].Controls.Add(rb);
 		}
