@@ -12,7 +12,7 @@ namespace C1.Web.C1WebGrid
 	internal class GroupRowBuilder
 	{
         C1WebGrid grid;
-        ColumnGroupTable gtb;
+        ColumnGroupTable table;
         List<C1BaseColumn> columns;
 		int headerNumber;
 		int footerNumber;
@@ -23,17 +23,17 @@ namespace C1.Web.C1WebGrid
         /// <summary>
 		/// Creates and initializes the instance of GroupRowBuilder class.
 		/// </summary>
-        internal GroupRowBuilder(C1WebGrid grid, ColumnGroupTable gtb)
+        internal GroupRowBuilder(C1WebGrid grid, ColumnGroupTable table)
 		{
             this.grid = grid;
-            this.gtb = gtb;
+            this.table = table;
             this.columns = grid.columnList;
 		}
 		
-        internal GroupRowBuilder(C1WebGrid grid, ColumnGroupTable gtb, bool isCallbackExpanding)
+        internal GroupRowBuilder(C1WebGrid grid, ColumnGroupTable table, bool isCallbackExpanding)
 		{
             this.grid = grid;
-            this.gtb = gtb;
+            this.table = table;
             this.columns = grid.columnList;
 			this.isCallbackExpanding = isCallbackExpanding;
 		}
@@ -47,11 +47,11 @@ namespace C1.Web.C1WebGrid
             {
                 for (int n = 0; n < grid.GroupedColumns.Count; n++)
                 {
-                    GroupInfo go = grid.GroupedColumns[n].GroupInfo;
-                    GroupSlot cgo = new GroupSlot(go);
+                    GroupInfo groupInfo = grid.GroupedColumns[n].GroupInfo;
+                    GroupSlot slot = new GroupSlot(groupInfo);
                     // A slot is added even when DoGrouping returns early for a missing column, so
                     // merges[grNum - 1] always matches the level number.
-                    merges.Add(cgo);
+                    merges.Add(slot);
 
                     DoGrouping(columns.IndexOf(grid.GroupedColumns[n]), grNum++);
                 }
@@ -65,8 +65,8 @@ namespace C1.Web.C1WebGrid
                 if (column != null && (column.GroupInfoData != null) &&
                     (!column.Grouped) && (column.GroupInfoData.Position != GroupPositionEnum.None))
                 {
-                    GroupSlot cgo = new GroupSlot(column.GroupInfoData);
-                    merges.Add(cgo);
+                    GroupSlot slot = new GroupSlot(column.GroupInfoData);
+                    merges.Add(slot);
                     DoGrouping(p, grNum++);
                 }
             }
@@ -82,12 +82,12 @@ namespace C1.Web.C1WebGrid
 
             for (int n = 0; n < grid.GroupedColumns.Count; n++)
             {
-                GroupInfo go = grid.GroupedColumns[n].GroupInfo;
+                GroupInfo groupInfo = grid.GroupedColumns[n].GroupInfo;
                 // A column that already has expand entries is left out of this pass.
-                if (go.ExpandInfo.Count == 0) // not expand/collapse
+                if (groupInfo.ExpandInfo.Count == 0) // not expand/collapse
                 {
-                    GroupSlot cgo = new GroupSlot(go);
-                    merges.Add(cgo);
+                    GroupSlot slot = new GroupSlot(groupInfo);
+                    merges.Add(slot);
                     DoGrouping(columns.IndexOf(grid.GroupedColumns[n]), grNum++);
                 }
             }
@@ -101,13 +101,13 @@ namespace C1.Web.C1WebGrid
         /// The indent grows linearly with the level: a GroupIndent of 10px at level 3 gives padding
         /// of 30px, on the right in right-to-left layout.
         /// </summary>
-        private void SetIndent(TableCell HeaderCell, int actGroup)
+        private void SetIndent(TableCell cell, int actGroup)
         {
             if ((actGroup > 0) && (grid.GroupIndent != Unit.Empty))
             {
                 double d = grid.GroupIndent.Value*actGroup;
                 Unit result = new Unit(d, grid.GroupIndent.Type);
-                HeaderCell.Style.Add(grid.isRTL ? "padding-right" : "padding-left", result.ToString());
+                cell.Style.Add(grid.isRTL ? "padding-right" : "padding-left", result.ToString());
             }
         }
 
@@ -115,7 +115,7 @@ namespace C1.Web.C1WebGrid
         /// The indent goes into the first visible column that is not itself grouped; with no
         /// visible candidate, column 0 is used.
         /// </summary>
-        private int GetIdentColumnIndex()
+        private int GetIndentColumnIndex()
         {
             int count = columns.Count;
             if (grid.GroupedColumns.Count > 0)
@@ -168,8 +168,8 @@ namespace C1.Web.C1WebGrid
             GroupInfo groupInfo = ((C1Column)columns[columnIndex]).GroupInfo;
             if ((groupInfo == null) || (groupInfo.Position == GroupPositionEnum.None)) return;
 
-            TableRowCollection rows = gtb.Rows;
-            for (int i = 0; i < gtb.Rows.Count; i++)
+            TableRowCollection rows = table.Rows;
+            for (int i = 0; i < table.Rows.Count; i++)
             {
                 C1GridItem row = (C1GridItem)rows[i];
 
@@ -203,14 +203,14 @@ namespace C1.Web.C1WebGrid
                         }
                     }
 
-                    /* Ident */
+                    /* Indent */
                     if ((! isCallbackExpanding) && (grNum > 0) && (grid.GroupIndent != Unit.Empty))
                     {
-                        int iden = GetIdentColumnIndex();
+                        int indentColumn = GetIndentColumnIndex();
                         for (int pos = actualPos.StartRow; pos <= actualPos.EndRow; pos++)
                         {
-                            TableCell HeaderCell = rows[pos].Cells[iden];
-                            SetIndent(HeaderCell, grNum);
+                            TableCell cell = rows[pos].Cells[indentColumn];
+                            SetIndent(cell, grNum);
                         }
                     }
 
@@ -242,8 +242,8 @@ namespace C1.Web.C1WebGrid
 							else
 							{
 								string groupHeaderId = C1GridItem.FormatItemId(headerNumber, C1ListItemType.GroupHeader, grNum);
-								GroupExpandInfo cgr = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupHeaderId, actualPos, GroupPositionEnum.Header);
-								GroupExpandHelper.ShiftExpandInfo(columns, cgr, grNum);
+								GroupExpandInfo expandInfo = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupHeaderId, actualPos, GroupPositionEnum.Header);
+								GroupExpandHelper.ShiftExpandInfo(columns, expandInfo, grNum);
 
 								if (groupInfo.ExpandInfo.ContainsKey(groupHeaderId))
 								{
@@ -284,8 +284,8 @@ namespace C1.Web.C1WebGrid
 							if (!isCallbackExpanding)
 							{
 								string groupFooterId = C1GridItem.FormatItemId(footerNumber, C1ListItemType.GroupFooter, grNum);
-								GroupExpandInfo cgr = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupFooterId, actualPos, GroupPositionEnum.Footer);
-								GroupExpandHelper.ShiftExpandInfo(columns, cgr, grNum);
+								GroupExpandInfo expandInfo = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupFooterId, actualPos, GroupPositionEnum.Footer);
+								GroupExpandHelper.ShiftExpandInfo(columns, expandInfo, grNum);
 
 								C1GridItem newFooterRow = NewRow(groupInfo, actualPos,
 																 false, grNum, false, false, groupFooterId);
@@ -321,8 +321,8 @@ namespace C1.Web.C1WebGrid
 							else
 							{
 								string groupHeaderId = C1GridItem.FormatItemId(headerNumber, C1ListItemType.GroupHeader, grNum);
-								GroupExpandInfo cgr = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupHeaderId, actualPos, GroupPositionEnum.HeaderAndFooter);
-								GroupExpandHelper.ShiftExpandInfo(columns, cgr, grNum);
+								GroupExpandInfo expandInfo = GroupExpandHelper.GetOrAddExpandInfo(groupInfo, groupHeaderId, actualPos, GroupPositionEnum.HeaderAndFooter);
+								GroupExpandHelper.ShiftExpandInfo(columns, expandInfo, grNum);
 
 								if (groupInfo.ExpandInfo.ContainsKey(groupHeaderId))
 								{
@@ -390,17 +390,17 @@ namespace C1.Web.C1WebGrid
                     return false;
                 }
 
-                GroupSlot cgr = (GroupSlot)merges[subHeaderNum];
+                GroupSlot slot = (GroupSlot)merges[subHeaderNum];
 
-                foreach (DictionaryEntry kv in cgr.rowRanges)
+                foreach (DictionaryEntry kv in slot.rowRanges)
                 {
                     CellSpan childGroup = (CellSpan)kv.Value;
                     if (pos.StartRow >= childGroup.StartRow && pos.StartRow <= childGroup.EndRow)
                     {
                         string childGroupId = (string)kv.Key;
-                        if (cgr.group.ExpandInfo.ContainsKey(childGroupId))
+                        if (slot.group.ExpandInfo.ContainsKey(childGroupId))
                         {
-                            bool isexpanded = cgr.group.ExpandInfo[childGroupId].Expanded;
+                            bool isexpanded = slot.group.ExpandInfo[childGroupId].Expanded;
                             return isexpanded ? IsExpandingCollapsing(pos, subHeaderNum) : true;
                         }
                     }
@@ -412,7 +412,7 @@ namespace C1.Web.C1WebGrid
                 // a smaller slotIndex is taken as the parent.
                 for (int p = pos.StartRow; p >= 0; p--)
                 {
-                    C1GridItem item = (C1GridItem)gtb.Rows[p];
+                    C1GridItem item = (C1GridItem)table.Rows[p];
                     if (!IsItemType(item.ItemType) && item.slotIndex < subHeaderNum)
                     {
                         string parentId = item.ID;
@@ -430,28 +430,28 @@ namespace C1.Web.C1WebGrid
         }
   
         // set flag is expanded&collapsed
-		void DetermineExpanded(GroupInfo go, CellSpan pos, int subHeaderNum, bool expanded)
+		void DetermineExpanded(GroupInfo groupInfo, CellSpan pos, int subHeaderNum, bool expanded)
         {
             // The level is turned into a zero-based slot index; the ID below adds one back so it
             // matches the IDs built in DoGrouping.
             subHeaderNum--;
             
             int idNum = this.headerNumber++;
-            string GroupHeaderId = C1GridItem.FormatItemId(idNum, C1ListItemType.GroupHeader, subHeaderNum + 1);
+            string groupHeaderId = C1GridItem.FormatItemId(idNum, C1ListItemType.GroupHeader, subHeaderNum + 1);
 
-            if (!go.ExpandInfo.ContainsKey(GroupHeaderId))
+            if (!groupInfo.ExpandInfo.ContainsKey(groupHeaderId))
             {
-                go.ExpandInfo.Add(GroupHeaderId, new GroupExpandInfo(expanded));
+                groupInfo.ExpandInfo.Add(groupHeaderId, new GroupExpandInfo(expanded));
             }
             else
             {
-                go.ExpandInfo[GroupHeaderId].Expanded = expanded;    
+                groupInfo.ExpandInfo[groupHeaderId].Expanded = expanded;    
             }
 
-            GroupSlot cgr = (GroupSlot)merges[subHeaderNum];
+            GroupSlot slot = (GroupSlot)merges[subHeaderNum];
             // Hashtable.Add throws on a duplicate key, so each header ID may be recorded only once
             // per builder.
-            cgr.rowRanges.Add(GroupHeaderId, pos); 
+            slot.rowRanges.Add(groupHeaderId, pos); 
         }
 
         /// <summary>
@@ -466,9 +466,9 @@ namespace C1.Web.C1WebGrid
                 return null;
             }
 
-            GroupSlot cgr = (GroupSlot)merges[subHeaderNum];
+            GroupSlot slot = (GroupSlot)merges[subHeaderNum];
 
-            foreach (DictionaryEntry kv in cgr.rowRanges)
+            foreach (DictionaryEntry kv in slot.rowRanges)
             {
                 CellSpan child = (CellSpan)kv.Value;
                 if (rowNum >= child.StartRow && rowNum <= child.EndRow)
@@ -488,7 +488,7 @@ namespace C1.Web.C1WebGrid
         {
 			CellSpan parentGroup  = this.GetParentGroup(beginRow, subHeaderNum);
 
-			TableRowCollection rows = gtb.Rows;
+			TableRowCollection rows = table.Rows;
 			CellSpan result = new CellSpan(beginRow, columnIndex);
             C1GridItem row = (C1GridItem)rows[beginRow];
 
@@ -517,7 +517,7 @@ namespace C1.Web.C1WebGrid
             return result;
         }
 
-        private string GetGroupValue(C1BaseColumn column, C1Column col, int columnIndex, C1ListItemType ItemType, string groupValue, CellSpan actualPos, 
+        private string GetGroupValue(C1BaseColumn column, C1Column col, int columnIndex, C1ListItemType itemType, string groupValue, CellSpan actualPos, 
 			TableRowCollection rows, string groupId)
         {
             string text = string.Empty;
@@ -525,10 +525,10 @@ namespace C1.Web.C1WebGrid
             {
                 C1GridItem firstItem = (C1GridItem) rows[actualPos.StartRow];
                 C1GridItem lastItem = (C1GridItem) rows[actualPos.EndRow];
-                C1GroupTextEventArgs e1 = new C1GroupTextEventArgs((C1Column) column, col, ItemType, groupValue,
+                C1GroupTextEventArgs args = new C1GroupTextEventArgs((C1Column) column, col, itemType, groupValue,
                                                                    "&nbsp;", firstItem.ItemIndex, lastItem.ItemIndex);
-                grid.OnGroupAggregate(e1);
-                text = e1.Text;
+                grid.OnGroupAggregate(args);
+                text = args.Text;
             }
             else
             {
@@ -537,9 +537,9 @@ namespace C1.Web.C1WebGrid
             return text;
         }
 
-        private C1GridItem NewRow(GroupInfo go, CellSpan group, bool isHeader, int subHeaderNum, bool expanded, bool collapsing, string groupId)
+        private C1GridItem NewRow(GroupInfo groupInfo, CellSpan group, bool isHeader, int subHeaderNum, bool expanded, bool collapsing, string groupId)
         {
-            TableRowCollection rows = gtb.Rows;
+            TableRowCollection rows = table.Rows;
 
             bool expand = true;
             // {0} in the group text is the group value and {1} the column header; a header with no
@@ -547,10 +547,10 @@ namespace C1.Web.C1WebGrid
             string groupValue = (group.StartColumn > -1) 
 			    ? RowMergeHelper.GetCellText(columns[group.StartColumn], rows[group.StartRow].Cells[group.StartColumn]) 
                 : "";
-            string text = (isHeader) ? go.HeaderText : go.FooterText;
-            if (isHeader && (text.Length == 0) && (go.Owner != null))
+            string text = (isHeader) ? groupInfo.HeaderText : groupInfo.FooterText;
+            if (isHeader && (text.Length == 0) && (groupInfo.Owner != null))
             {
-                text = go.Owner.HeaderText + ": {0}";
+                text = groupInfo.Owner.HeaderText + ": {0}";
             }
 
             C1ListItemType groupType = (isHeader) ? C1ListItemType.GroupHeader : C1ListItemType.GroupFooter;
@@ -561,16 +561,16 @@ namespace C1.Web.C1WebGrid
                 C1GridItem firstItem = (C1GridItem)rows[group.StartRow];
                 C1GridItem lastItem = (C1GridItem)rows[group.EndRow];
                 C1Column groupColumn = (C1Column) columns[group.StartColumn];
-                C1GroupTextEventArgs e2 = new C1GroupTextEventArgs(groupColumn, go.Owner, groupType, groupValue, "&nbsp;", firstItem.ItemIndex, lastItem.ItemIndex);
-                grid.OnGroupText(e2);
-                text = e2.Text;
+                C1GroupTextEventArgs args = new C1GroupTextEventArgs(groupColumn, groupInfo.Owner, groupType, groupValue, "&nbsp;", firstItem.ItemIndex, lastItem.ItemIndex);
+                grid.OnGroupText(args);
+                text = args.Text;
             }
             else if (text != null && text.IndexOf("{0}") > -1)
             {
                 text = string.Format(text, groupValue, columns[group.StartColumn].HeaderText, "{2}");
             }
                      
-            TableItemStyle style = (isHeader) ? go.headerItemStyle : go.footerItemStyle;
+            TableItemStyle style = (isHeader) ? groupInfo.headerItemStyle : groupInfo.footerItemStyle;
 
 
             C1GridItem result;
@@ -629,15 +629,15 @@ namespace C1.Web.C1WebGrid
 				cell.HorizontalAlign = grid.isRTL ? HorizontalAlign.Right : HorizontalAlign.Left;
 			}
 
-            bool addImage = (isHeader && (go.OutlineMode == OutlineModeEnum.StartExpanded || go.OutlineMode == OutlineModeEnum.StartCollapsed));
+            bool addImage = (isHeader && (groupInfo.OutlineMode == OutlineModeEnum.StartExpanded || groupInfo.OutlineMode == OutlineModeEnum.StartCollapsed));
 
             if (addImage)
             {
                 Image img = new Image();
-                img.ImageUrl = (!expanded || collapsing) ? GetWrongImage(grid, go) : GetRightImage(grid, go);
+                img.ImageUrl = (!expanded || collapsing) ? GetCollapsedImage(grid, groupInfo) : GetExpandedImage(grid, groupInfo);
 
-                string collapsedImage = GetWrongImage(grid, go);
-                string expandedImage = GetRightImage(grid, go);
+                string collapsedImage = GetCollapsedImage(grid, groupInfo);
+                string expandedImage = GetExpandedImage(grid, groupInfo);
                 img.GenerateEmptyAlternateText = true;
 
                 if (grid.Enabled)
@@ -667,17 +667,17 @@ namespace C1.Web.C1WebGrid
             col = (group.StartColumn > -1) ? (C1Column)columns[group.StartColumn] : null;
             if ((col != null) && (col.Aggregate != AggregateEnum.None))
             {
-                string text2 = GetGroupValue(col, go.Owner, group.StartColumn, groupType, groupValue, group, rows, groupId);
+                string aggregateText = GetGroupValue(col, groupInfo.Owner, group.StartColumn, groupType, groupValue, group, rows, groupId);
                 aggColSpan = 1;
                 // With {2} in the text, the aggregate replaces it and {0}, {1} become empty;
                 // otherwise the aggregate is appended after a space.
                 if ((text != null) && (text.IndexOf("{2}") > -1))
                 {
-                    text = string.Format(text, "", "", text2);
+                    text = string.Format(text, "", "", aggregateText);
                 }
                 else
                 {
-                    text = text + " " + text2;
+                    text = text + " " + aggregateText;
                 }
             }
             label.Text = text;
@@ -734,7 +734,7 @@ namespace C1.Web.C1WebGrid
                 if (columns[i].ParentalVisibility)
                 {
                     cell = new TableCell();
-                    cell.Text = GetGroupValue(columns[i], go.Owner, i, groupType, groupValue, group, rows, groupId);
+                    cell.Text = GetGroupValue(columns[i], groupInfo.Owner, i, groupType, groupValue, group, rows, groupId);
                     result.Cells.Add(cell);
                 }
                 i++;
@@ -790,7 +790,7 @@ namespace C1.Web.C1WebGrid
 
             C1BoundColumn boundCol = col as C1BoundColumn;
 
-            TableRowCollection rows = gtb.Rows;
+            TableRowCollection rows = table.Rows;
             for (int i = actualPos.StartRow; i <= actualPos.EndRow; i++)
             {
                 C1GridItem item = rows[i] as C1GridItem;
@@ -871,12 +871,12 @@ namespace C1.Web.C1WebGrid
             return result;
         }
 
-        private string GetWrongImage(C1WebGrid grid, GroupInfo go)
+        private string GetCollapsedImage(C1WebGrid grid, GroupInfo groupInfo)
         {
-            string image = go.ImageCollapsed;
+            string image = groupInfo.ImageCollapsed;
             // The built-in default name is mapped to the embedded resource; without a page, for
             // example at design time, no URL is produced.
-            if (go.ImageCollapsed == "plus.gif")
+            if (groupInfo.ImageCollapsed == "plus.gif")
             {
                 if (grid.Page != null)
 			    {
@@ -889,10 +889,10 @@ namespace C1.Web.C1WebGrid
             return grid.ResolveClientUrl(image);
         }
 
-        private string GetRightImage(C1WebGrid grid, GroupInfo go)
+        private string GetExpandedImage(C1WebGrid grid, GroupInfo groupInfo)
         {
-            string image = go.ImageExpanded;
-            if (go.ImageExpanded == "minus.gif")
+            string image = groupInfo.ImageExpanded;
+            if (groupInfo.ImageExpanded == "minus.gif")
             {
                 // If a page can be accessed, resolve the appropriate URL. Otherwise, just
                 // return an empty string. This is used to retrieve links in the designer.
@@ -905,7 +905,7 @@ namespace C1.Web.C1WebGrid
                     image = string.Empty;
                 }
             }
-            return ((IUrlResolutionService)grid).ResolveClientUrl(image);
+            return grid.ResolveClientUrl(image);
         }
         
         #endregion
