@@ -10,15 +10,15 @@ namespace C1.Web.C1WebGrid
     /// </summary>
     internal class RowMergeHelper
     {
-        private C1WebGrid _c1Owner;
-        private ColumnGroupTable _mItemCollection;
+        private C1WebGrid _grid;
+        private ColumnGroupTable _table;
         private List<C1BaseColumn> _cols;
 
-        internal RowMergeHelper(C1WebGrid owner, ColumnGroupTable items)
+        internal RowMergeHelper(C1WebGrid owner, ColumnGroupTable table)
         {
-            _c1Owner = owner;
-            _mItemCollection = items;
-            _cols = _c1Owner.columnList;
+            _grid = owner;
+            _table = table;
+            _cols = _grid.columnList;
         }
 
         //optimizes the rowSpans of the C1WebGrid
@@ -37,21 +37,21 @@ namespace C1.Web.C1WebGrid
         private void OptRowSpanInCol(int colIndx)
         {
             //iterate in rows of the column
-            TableRowCollection rows = _mItemCollection.Rows;
-            for (int i = 0; i < _mItemCollection.Rows.Count; i++)
+            TableRowCollection rows = _table.Rows;
+            for (int i = 0; i < _table.Rows.Count; i++)
             {
-                CellSpan cb = GetSpanBoundsInCol(i, colIndx);
-                if (cb.EndRow != cb.StartRow)
+                CellSpan span = GetSpanBoundsInCol(i, colIndx);
+                if (span.EndRow != span.StartRow)
                 {
-                    int rSpan = cb.EndRow - cb.StartRow + 1;
-                    rows[cb.StartRow].Cells[colIndx].RowSpan = rSpan;
+                    int rSpan = span.EndRow - span.StartRow + 1;
+                    rows[span.StartRow].Cells[colIndx].RowSpan = rSpan;
                     //hide the rest
-                    for (int j = cb.StartRow + 1; j <= cb.EndRow; j++)
+                    for (int j = span.StartRow + 1; j <= span.EndRow; j++)
                     {
                         rows[j].Cells[colIndx].Visible = false;
                     }
                     // Skips the rows just merged so that a hidden cell never starts a new span.
-                    i = cb.EndRow; //reset the counter :: will be incremented in the next iteration. 
+                    i = span.EndRow; //reset the counter :: will be incremented in the next iteration. 
                 }
             }
         }
@@ -115,40 +115,40 @@ namespace C1.Web.C1WebGrid
 
 
         //returns the bounds of the spanned cell
-        private CellSpan GetSpanBoundsInCol(int ini, int colIndx)
+        private CellSpan GetSpanBoundsInCol(int startRow, int colIndx)
         {
-            TableRowCollection trc = _mItemCollection.Rows;
-            CellSpan cb = new CellSpan(ini, colIndx);
-            C1GridItem item = (C1GridItem)trc[ini];
+            TableRowCollection rows = _table.Rows;
+            CellSpan span = new CellSpan(startRow, colIndx);
+            C1GridItem item = (C1GridItem)rows[startRow];
 
             // A non-data row never merges, and a data row never merges across one.
-            if (!IsVisibleRow(item.ItemType))
-                return cb;
-            String value = GetCellText(_cols[colIndx], trc[ini].Cells[colIndx]);
+            if (!IsDataItemType(item.ItemType))
+                return span;
+            String value = GetCellText(_cols[colIndx], rows[startRow].Cells[colIndx]);
 
-            cb.EndRow = ini;
-            while (cb.EndRow < trc.Count - 1)
+            span.EndRow = startRow;
+            while (span.EndRow < rows.Count - 1)
             {
-                item = (C1GridItem)trc[cb.EndRow + 1];
-                if (!IsVisibleRow(item.ItemType) || GetCellText(_cols[colIndx], trc[cb.EndRow + 1].Cells[colIndx]) != value)
+                item = (C1GridItem)rows[span.EndRow + 1];
+                if (!IsDataItemType(item.ItemType) || GetCellText(_cols[colIndx], rows[span.EndRow + 1].Cells[colIndx]) != value)
                     break;
                 else
-                    cb.EndRow++;
+                    span.EndRow++;
             }
 
             // Restricted merging limits the span to the span of the column on its left, so a merge
             // never crosses a boundary in the previous column; this recurses leftward.
             if (colIndx > 0 && ((C1Column)_cols[colIndx]).RowMerge == RowMergeEnum.Restricted)
             {
-                CellSpan cb2 = GetSpanBoundsInCol(ini, colIndx - 1);
-                cb.EndRow = Math.Min(cb.EndRow, cb2.EndRow);
-                cb.StartRow = Math.Max(cb.StartRow, cb2.StartRow);
+                CellSpan leftSpan = GetSpanBoundsInCol(startRow, colIndx - 1);
+                span.EndRow = Math.Min(span.EndRow, leftSpan.EndRow);
+                span.StartRow = Math.Max(span.StartRow, leftSpan.StartRow);
             }
 
-            return cb;
+            return span;
         }
 
-        private bool IsVisibleRow(C1ListItemType type)
+        private bool IsDataItemType(C1ListItemType type)
         {
             switch (type)
             {
