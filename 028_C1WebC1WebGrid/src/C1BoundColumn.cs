@@ -132,7 +132,7 @@ namespace C1.Web.C1WebGrid
             {
                 // A column built from a data property reads through it; this path writes nothing
                 // to RawValues.
-                v = ColumnInfo.GetValue2(item.DataItem).ToString();
+                v = ColumnInfo.GetValue(item.DataItem).ToString();
             }
             else if (this.DataField.Length != 0)
             {
@@ -164,13 +164,13 @@ namespace C1.Web.C1WebGrid
 
 
 
-                object d = item.DataItem;
+                object dataItem = item.DataItem;
 
                 // With no DataField the whole data item is shown. Only the first value for each
                 // item index is kept.
                 if (!DesignMode && !RawValues.ContainsKey(item.ItemIndex))
-                    RawValues.Add(item.ItemIndex, (d != null) ? d.ToString() : null);
-                v = this.FormatDataValue(d);
+                    RawValues.Add(item.ItemIndex, (dataItem != null) ? dataItem.ToString() : null);
+                v = this.FormatDataValue(dataItem);
 
 
             }
@@ -178,10 +178,10 @@ namespace C1.Web.C1WebGrid
             // ValueList maps formatted text to display text; text with no entry is kept as it is.
             if (this.ValueList != null)
             {
-                object a = ValueList[v];
+                object mapped = ValueList[v];
 
-                if (a != null)
-                    v = a.ToString();
+                if (mapped != null)
+                    v = mapped.ToString();
 
             }
             if (sender is TableCell)

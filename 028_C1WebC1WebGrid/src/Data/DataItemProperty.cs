@@ -27,7 +27,7 @@ namespace C1.Web.C1WebGrid.Data
         /// <summary>
         /// Never null: a missing value reads as an empty string.
         /// </summary>
-        public object GetValue2(object item)
+        public object GetValue(object item)
         {
             return _descriptor.GetValue(item) ?? string.Empty;
         }
