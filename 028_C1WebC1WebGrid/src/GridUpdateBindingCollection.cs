@@ -22,8 +22,7 @@ namespace C1.Web.C1WebGrid
             this.Clear();
             foreach (UpdateBinding binding in other)
             {
-                GridUpdateBinding binding2 = new GridUpdateBinding(binding);
-                this.Add(binding2);
+                this.Add(new GridUpdateBinding(binding));
             }
         }
 

@@ -92,8 +92,8 @@ namespace C1.Web.C1WebGrid
 		{
 			get
 			{
-				object obj1 = this.ViewState["Position"];
-				return (obj1 == null) ? GroupPositionEnum.None : (GroupPositionEnum)obj1;
+				object value = this.ViewState["Position"];
+				return (value == null) ? GroupPositionEnum.None : (GroupPositionEnum)value;
 			}
 			set
 			{
@@ -114,8 +114,8 @@ namespace C1.Web.C1WebGrid
 		{
 			get
 			{
-				object obj1 = this.ViewState["OutlineMode"];
-				return (obj1 == null) ? OutlineModeEnum.StartExpanded : (OutlineModeEnum)obj1;
+				object value = this.ViewState["OutlineMode"];
+				return (value == null) ? OutlineModeEnum.StartExpanded : (OutlineModeEnum)value;
 			}
 			set
 			{
@@ -365,21 +365,19 @@ namespace C1.Web.C1WebGrid
             }
 
 
-			Triplet arg1 = null;
-
-			arg1 = new Triplet();
-			arg1.First = base.SaveViewState();
-			arg1.Second = (this.footerItemStyle != null) ? ((IStateManager)this.footerItemStyle).SaveViewState() : null;
-			arg1.Third = (this.headerItemStyle != null) ? ((IStateManager)this.headerItemStyle).SaveViewState() : null;
+			Triplet state = new Triplet();
+			state.First = base.SaveViewState();
+			state.Second = (this.footerItemStyle != null) ? ((IStateManager)this.footerItemStyle).SaveViewState() : null;
+			state.Third = (this.headerItemStyle != null) ? ((IStateManager)this.headerItemStyle).SaveViewState() : null;
 			// Returning null when all three parts are empty lets the owner skip this object
 			// entirely in the page's view state.
-			if ((arg1.First == null) && arg1.Second == null && arg1.Third == null)
+			if ((state.First == null) && state.Second == null && state.Third == null)
 			{
 				return null;
 			}
 			else
 			{
-				return arg1;
+				return state;
 			}
 	
 		}

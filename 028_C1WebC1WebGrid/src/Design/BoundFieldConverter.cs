@@ -47,24 +47,24 @@ namespace C1.Web.C1WebGrid.Design{
             IDesignerHost host = (IDesignerHost)grid.Site.GetService(typeof(IDesignerHost));
             C1WebGridDesigner designer = (C1WebGridDesigner)host.GetDesigner(grid);
 
-            C1ColumnCollection list = designer.CurrentSchema;
-            ArrayList list1 = new ArrayList();
+            C1ColumnCollection schema = designer.CurrentSchema;
+            ArrayList fields = new ArrayList();
         
-            if (list != null)
+            if (schema != null)
             {
-                foreach (C1BoundColumn column in list)
+                foreach (C1BoundColumn column in schema)
                 {
-                    list1.Add(column.DataField);
+                    fields.Add(column.DataField);
                 }
             }
 
             // Names keep schema order; equality below is order-sensitive.
-            string[] un = (string[])list1.ToArray(typeof(string));
+            string[] names = (string[])fields.ToArray(typeof(string));
 
             // check to see if we should create a new StandardValuesCollection
-            if (!ArraysEqual(_names,un))
+            if (!ArraysEqual(_names,names))
             {
-                _names = un;
+                _names = names;
                 _values = new StandardValuesCollection(_names);
             }
             return _values;
