@@ -137,19 +137,19 @@ namespace C1.Web.C1WebGrid
                     }
                     // Finds the row whose key fields match this item's data key; the key field
                     // string may name several fields.
-                    Data.DataSourceRowUpdater cvIndex = new Data.DataSourceRowUpdater(ds);
-                    if (!cvIndex.FindRow(Data.DataFieldHelper.SplitFieldNames(this.grid.DataKeyField), this.grid.DataKeys[this.itemIndex]))
+                    Data.DataSourceRowUpdater rowFinder = new Data.DataSourceRowUpdater(ds);
+                    if (!rowFinder.FindRow(Data.DataFieldHelper.SplitFieldNames(this.grid.DataKeyField), this.grid.DataKeys[this.itemIndex]))
                     {
                         return null;
                     }
 
                     // Guards against a found index outside the list before indexing into it.
-                    if ((cvIndex.GetRowIndex() < 0) || (cvIndex.GetRowIndex() >= ds.Count))
+                    if ((rowFinder.GetRowIndex() < 0) || (rowFinder.GetRowIndex() >= ds.Count))
                     {
                         return null;
                       }
 
-                    return ds[cvIndex.GetRowIndex()];
+                    return ds[rowFinder.GetRowIndex()];
                 }
                 catch
                 {

@@ -16,8 +16,8 @@ namespace C1.Web.C1WebGrid
     internal class GridCallbackButton : System.Web.UI.WebControls.Button
     {
         private C1WebGrid owner;
-        private IPostBackContainer iContainer;
-        private bool needmyClientPostBack = false;
+        private IPostBackContainer container;
+        private bool usesCallback = false;
         private string clientString = String.Empty;
         private string callbackFunc = String.Empty, beforeFunc = String.Empty;
 
@@ -25,7 +25,7 @@ namespace C1.Web.C1WebGrid
         {
             this.owner = c1WebGrid;
 
-            this.iContainer = container;
+            this.container = container;
 
         }
         public override bool UseSubmitBehavior
@@ -43,7 +43,7 @@ namespace C1.Web.C1WebGrid
             this.clientString = clientString;
             this.callbackFunc = after;
             this.beforeFunc = before;
-            this.needmyClientPostBack = true;
+            this.usesCallback = true;
         }
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
@@ -64,15 +64,15 @@ namespace C1.Web.C1WebGrid
         protected override PostBackOptions GetPostBackOptions()
         {
             // Callback buttons use empty options that request no validation and no client submit.
-            if (this.needmyClientPostBack)
+            if (this.usesCallback)
             {
                 return new PostBackOptions(this, String.Empty,
                     String.Empty, false, false, false, false, false, String.Empty);
 
             }
-            else if (this.iContainer != null)
+            else if (this.container != null)
             {
-                return this.iContainer.GetPostBackOptions(this);
+                return this.container.GetPostBackOptions(this);
 
             }
             else

@@ -14,7 +14,7 @@ namespace C1.Web.C1WebGrid
 	{
 		private IPostBackContainer container;
 		private C1WebGrid owner;
-		private string childrenData = string.Empty;
+		private string trailingHtml = string.Empty;
 
 		/// <summary>
 		/// Initialzie the link button.
@@ -32,7 +32,7 @@ namespace C1.Web.C1WebGrid
 		/// </summary>
 		internal string GetTrailingHtml()
 		{
-			return childrenData;
+			return trailingHtml;
 		}
 
 		/// <summary>
@@ -40,7 +40,7 @@ namespace C1.Web.C1WebGrid
 		/// </summary>
 		internal void SetTrailingHtml(string value)
 		{
-			childrenData = value;
+			trailingHtml = value;
 		}
 
 		/// <summary>
@@ -69,9 +69,9 @@ namespace C1.Web.C1WebGrid
 			base.Render(writer);
 
 			// Trailing HTML is written as-is straight after the link.
-			if (childrenData != string.Empty)
+			if (trailingHtml != string.Empty)
 			{
-				writer.Write(childrenData);
+				writer.Write(trailingHtml);
 			}
 		}
 
