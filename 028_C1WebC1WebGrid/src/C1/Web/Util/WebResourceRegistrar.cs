@@ -66,17 +66,17 @@ namespace C1.Web.Util
                         stream.ReadByte();
                         stream.ReadByte();
                         stream.ReadByte();
-                        int nMajorV1 = stream.ReadByte();
+                        int nMajor = stream.ReadByte();
                         int nDot = stream.ReadByte();
-                        int nMajorV2 = stream.ReadByte();
-                        int nMinor = stream.ReadByte();
+                        int nMinorTens = stream.ReadByte();
+                        int nMinorUnits = stream.ReadByte();
                         // Resources without a '.' at the fifth byte leave Major at 0, so
                         // FindResource treats them as not found.
-                        bool b = (Convert.ToChar(nDot) == '.');
-                        if (b)
+                        bool hasDot = (Convert.ToChar(nDot) == '.');
+                        if (hasDot)
                         {
-                            ret.Major = Int16.Parse(Convert.ToChar(nMajorV1).ToString());
-                            ret.Minor = Int32.Parse(Convert.ToChar(nMajorV2).ToString() + Convert.ToChar(nMinor).ToString());
+                            ret.Major = Int16.Parse(Convert.ToChar(nMajor).ToString());
+                            ret.Minor = Int32.Parse(Convert.ToChar(nMinorTens).ToString() + Convert.ToChar(nMinorUnits).ToString());
                             ret.Name = name;
                             // RegisterClientScriptResource needs a type from the owning assembly;
                             // the first type is enough for that.
@@ -92,22 +92,22 @@ namespace C1.Web.Util
         {
             AppDomain d = AppDomain.CurrentDomain;
             Assembly[] assemblyarr = d.GetAssemblies();
-            ResourceMatch befit = new ResourceMatch();
+            ResourceMatch best = new ResourceMatch();
             foreach (Assembly i in assemblyarr)
             {
                 ResourceMatch ret = FindResource(i, resourceName);
                 // Strictly greater, so on a version tie the assembly enumerated first keeps the
                 // match.
-                if (ret.Major > befit.Major || (ret.Major == befit.Major && ret.Minor > befit.Minor))
-                    befit = ret;
+                if (ret.Major > best.Major || (ret.Major == best.Major && ret.Minor > best.Minor))
+                    best = ret;
             }
             // Major 0 means that no assembly had a readable versioned match.
-            if (befit.Major == 0)
+            if (best.Major == 0)
             {
                 throw new Exception(string.Format("Can not find resource {0}", resourceName));
             }
-            resourceType = befit.ContainingType;
-            return befit.Name;
+            resourceType = best.ContainingType;
+            return best.Name;
         }
     }
 }
