@@ -9,38 +9,38 @@ namespace C1.Web.C1WebGrid
   /// </summary>
   internal class ClassIdAllocator
   {
-    private const Int16 _minImpInt = short.MaxValue;
-    private const Int16 _minIndxInt = 100;
-    private const Int16 _indInt = 2041;
+    private const Int16 _maxId = short.MaxValue;
+    private const Int16 _firstId = 100;
+    private const Int16 _blockSize = 2041;
 
-    private Dictionary<string, IdSequence> _indexTupleMap;
-    private Int16 _actTupNum = 1;
+    private Dictionary<string, IdSequence> _sequences;
+    private Int16 _nextBlock = 1;
     public ClassIdAllocator()
     {
-      _indexTupleMap = new Dictionary<string, IdSequence>();
+      _sequences = new Dictionary<string, IdSequence>();
     }
 
     public void Register(string key)
     {
-      if (_indexTupleMap.ContainsKey(key))
+      if (_sequences.ContainsKey(key))
       {
-        IdSequence tup = _indexTupleMap[key];
+        IdSequence sequence = _sequences[key];
         // Registering a key again restarts its ids from the start of its block.
-        tup.Reset();
+        sequence.Reset();
       }
-      else if (_actTupNum * _indInt + _minIndxInt <= _minImpInt)
+      else if (_nextBlock * _blockSize + _firstId <= _maxId)
       {
-        _indexTupleMap.Add(key, new IdSequence((Int16)(_minIndxInt + (_actTupNum - 1) * (_indInt))));
-        _actTupNum++;
+        _sequences.Add(key, new IdSequence((Int16)(_firstId + (_nextBlock - 1) * (_blockSize))));
+        _nextBlock++;
       }
     }
 
     public Int16 GetId(string key)
     {
-      if (_indexTupleMap.ContainsKey(key))
+      if (_sequences.ContainsKey(key))
       {
-        IdSequence tup = _indexTupleMap[key];
-        return tup.Next;
+        IdSequence sequence = _sequences[key];
+        return sequence.Next;
       }
       // -1 means the key is unregistered; Next also returns -1 once a block is used up.
       return -1;
@@ -48,27 +48,27 @@ namespace C1.Web.C1WebGrid
 
     private class IdSequence
     {
-      private Int16 _childIndx;
-      private Int16 _childNr;
-      public IdSequence(Int16 childIndx)
+      private Int16 _start;
+      private Int16 _used;
+      public IdSequence(Int16 start)
       {
-        _childIndx = childIndx;
+        _start = start;
         Reset();
       }
       public Int16 Next
       {
         get
         {
-          if (_childNr >= _indInt)
+          if (_used >= _blockSize)
           {
             return -1;
           }
-          return (Int16)(_childIndx + _childNr++);
+          return (Int16)(_start + _used++);
         }
       }
       public void Reset()
       {
-        _childNr = 0;
+        _used = 0;
       }
     }
 
