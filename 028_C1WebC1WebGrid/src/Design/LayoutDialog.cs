@@ -215,7 +215,7 @@ namespace C1.Web.C1WebGrid.Design
         }
 		#endregion
 
-        private void set_RadioOption(bool value, LayoutTypeFlags flag)
+        private void SetLayoutFlag(bool value, LayoutTypeFlags flag)
 		{
 			if ( value )
 				_designer.LayoutType |= flag;
@@ -228,13 +228,13 @@ namespace C1.Web.C1WebGrid.Design
 			CheckBox chk = sender as CheckBox;
 			if ( chk == null )
 				return;
-			set_RadioOption( chk.Checked, (LayoutTypeFlags) chk.Tag );
+			SetLayoutFlag( chk.Checked, (LayoutTypeFlags) chk.Tag );
 		}
 
-		private void set_LayoutType( bool isCustom )
+		private void SetLayoutType( bool isCustom )
 		{
 			panel1.Enabled = isCustom;
-			set_RadioOption( true, LayoutTypeFlags.All );
+			SetLayoutFlag( true, LayoutTypeFlags.All );
 			_chkStyles.Checked = true;
 			_chkColumns.Checked = true;
 			_chkAppearance.Checked = true;
@@ -244,12 +244,12 @@ namespace C1.Web.C1WebGrid.Design
 
 		private void OnRbtnAllClicked(object sender, System.EventArgs e)
 		{
-			set_LayoutType( !rbtnAll.Checked );
+			SetLayoutType( !rbtnAll.Checked );
 		}
 
 		private void OnRbtnCustomClicked(object sender, System.EventArgs e)
 		{
-			set_LayoutType( rbtnCustom.Checked );
+			SetLayoutType( rbtnCustom.Checked );
 		}
     }
 }
