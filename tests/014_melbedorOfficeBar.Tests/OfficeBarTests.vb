@@ -278,7 +278,7 @@ Public Class OfficeBarTests
 
     <Fact>
     Public Sub ToolbarStartsTheMainProgramFromTheInstallFolder()
-        File.WriteAllText(strInstall & "melbedor.exe", "#!/bin/sh" & vbLf & "pwd > started.txt" & vbLf)
+        File.WriteAllText(strInstall & "melbedor.exe", "#!/bin/sh" & vbLf & "pwd > started.tmp && mv started.tmp started.txt" & vbLf)
         Process.Start("chmod", "+x " & strInstall & "melbedor.exe").WaitForExit()
         Dim app As HostApplication = StartHost("Word")
         Click(app, "melbedor")
