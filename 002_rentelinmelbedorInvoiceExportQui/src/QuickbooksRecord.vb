@@ -764,11 +764,14 @@ Public Class QuickbooksRecord
             strCaption = strCaption.Substring(0, 31)
         End If
 
-        For i As Integer = 0 To termsRetList.Count - 1
-            If CStr(termsRetList.GetAt(i).StandardTermsRet.Name.GetValue).Equals(strCaption) Then
-                Return False
-            End If
-        Next
+        If Not termsRetList Is Nothing Then
+            For i As Integer = 0 To termsRetList.Count - 1
+                If Not termsRetList.GetAt(i).StandardTermsRet Is Nothing AndAlso _
+                   CStr(termsRetList.GetAt(i).StandardTermsRet.Name.GetValue).Equals(strCaption) Then
+                    Return False
+                End If
+            Next
+        End If
 
         Throw New ValidationException(String.Format("The 'Payment Condition' {0} does not exists in Quickbooks as a 'Term'. Please add the 'Term' manually.", strCaption))
 
@@ -786,13 +789,18 @@ Public Class QuickbooksRecord
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim termsRetList As IORTermsRetList = response.Detail
 
-        For i As Integer = 0 To termsRetList.Count - 1
-            If termsRetList.GetAt(i).StandardTermsRet.DiscountPct.GetValue = FirstPercent AndAlso _
-               termsRetList.GetAt(i).StandardTermsRet.StdDiscountDays.GetValue = FirstDays AndAlso _
-               termsRetList.GetAt(i).StandardTermsRet.StdDueDays.GetValue = NextDays Then
-                Return False
-            End If
-        Next
+        If Not termsRetList Is Nothing Then
+            For i As Integer = 0 To termsRetList.Count - 1
+                If Not termsRetList.GetAt(i).StandardTermsRet Is Nothing AndAlso _
+                   Not termsRetList.GetAt(i).StandardTermsRet.DiscountPct Is Nothing AndAlso _
+                   Not termsRetList.GetAt(i).StandardTermsRet.StdDiscountDays Is Nothing AndAlso _
+                   termsRetList.GetAt(i).StandardTermsRet.DiscountPct.GetValue = FirstPercent AndAlso _
+                   termsRetList.GetAt(i).StandardTermsRet.StdDiscountDays.GetValue = FirstDays AndAlso _
+                   termsRetList.GetAt(i).StandardTermsRet.StdDueDays.GetValue = NextDays Then
+                    Return False
+                End If
+            Next
+        End If
 
         Throw New ValidationException(String.Format("A 'Payment Condition' with 'Discount Percentage' {0}, 'Discount Days' {1} and 'Net days' {2} does not exists in Quickbooks as a 'Term'. Please add the 'Term' manually.", FirstPercent, FirstDays, NextDays))
 
@@ -811,7 +819,10 @@ Public Class QuickbooksRecord
         Dim termsRetList As IORTermsRetList = response.Detail
 
         For i As Integer = 0 To termsRetList.Count - 1
-            If termsRetList.GetAt(i).StandardTermsRet.DiscountPct.GetValue = FirstPercent AndAlso _
+            If Not termsRetList.GetAt(i).StandardTermsRet Is Nothing AndAlso _
+               Not termsRetList.GetAt(i).StandardTermsRet.DiscountPct Is Nothing AndAlso _
+               Not termsRetList.GetAt(i).StandardTermsRet.StdDiscountDays Is Nothing AndAlso _
+               termsRetList.GetAt(i).StandardTermsRet.DiscountPct.GetValue = FirstPercent AndAlso _
                termsRetList.GetAt(i).StandardTermsRet.StdDiscountDays.GetValue = FirstDays AndAlso _
                termsRetList.GetAt(i).StandardTermsRet.StdDueDays.GetValue = NextDays Then
                 Return termsRetList.GetAt(i).StandardTermsRet.Name.GetValue
@@ -1008,7 +1019,8 @@ Public Class QuickbooksRecord
             For i As Integer = 0 To customerRetList.Count - 1
                 ' Equals(Object) on a string is True only for a String of equal value, so
                 ' AddressAccount must come back from the reader as a string for a match.
-                If customerRetList.GetAt(i).AccountNumber.GetValue.Equals(objDataReader("AddressAccount")) Then
+                If Not customerRetList.GetAt(i).AccountNumber Is Nothing AndAlso _
+                   customerRetList.GetAt(i).AccountNumber.GetValue.Equals(objDataReader("AddressAccount")) Then
                     Return False
                 End If
             Next
@@ -1111,7 +1123,8 @@ Public Class QuickbooksRecord
         If Not vendorRetList Is Nothing Then
             For i As Integer = 0 To vendorRetList.Count - 1
                 ' As in CheckCustomer, AddressAccount must be a string for the match to hold.
-                If vendorRetList.GetAt(i).AccountNumber.GetValue.Equals(objDataReader("AddressAccount")) Then
+                If Not vendorRetList.GetAt(i).AccountNumber Is Nothing AndAlso _
+                   vendorRetList.GetAt(i).AccountNumber.GetValue.Equals(objDataReader("AddressAccount")) Then
                     Return False
                 End If
             Next
@@ -1193,16 +1206,18 @@ Public Class QuickbooksRecord
     End Function
 
     ''' <summary>
-    ''' Sends the shared set and checks only the first response. A nonzero status raises
+    ''' Sends the shared set and checks every response. A nonzero status raises
     ''' ValidationException with QuickBooks' message.
     ''' </summary>
     Public Shared Sub DoRequest()
 
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
-        If responseMsgSet.ResponseList.GetAt(0).StatusCode = 0 Then
-        Else
-            Throw New ValidationException(responseMsgSet.ResponseList.GetAt(0).StatusMessage)
-        End If
+        For i As Integer = 0 To responseMsgSet.ResponseList.Count - 1
+            If responseMsgSet.ResponseList.GetAt(i).StatusCode = 0 Then
+            Else
+                Throw New ValidationException(responseMsgSet.ResponseList.GetAt(i).StatusMessage)
+            End If
+        Next
 
     End Sub
 

@@ -113,6 +113,7 @@ namespace Interop.QBFC5
     {
         readonly List<IResponse> items = new List<IResponse>();
         internal void Add(IResponse response) { items.Add(response); }
+        public int Count { get { return items.Count; } }
         public IResponse GetAt(int index) { return items[index]; }
     }
 

@@ -33,7 +33,7 @@ Public Class QuickbooksExportTests
 
     <Fact>
     Public Sub ExportCreatesTheMissingListEntriesThenSendsInvoicePaymentAndBill()
-        Dim file As String = Company(Terms, <SalesTaxCode Name="Tax"/>, <ItemSalesTaxGroup Name="Tax"/>)
+        Dim file As String = Company(<Terms Name="30 Tage netto" StdDueDays="30"/>, Terms, <SalesTaxCode Name="Tax"/>, <ItemSalesTaxGroup Name="Tax"/>)
 
         Assert.Equal(0, Export("--invoices", "1", "--payments", "1", "--purchaseinvoices", "1"))
 
@@ -75,6 +75,17 @@ Public Class QuickbooksExportTests
 
         Assert.Contains("There is an invalid reference to QuickBooks SalesTaxCode ""Tax"" in the Invoice.", output.ToString())
         Assert.Empty(XElement.Load(file).<Invoice>)
+    End Sub
+
+    <Fact>
+    Public Sub ALaterInvoiceTheCompanyRefusesIsReported()
+        DataService.ExecuteNonQuery("UPDATE Invoice SET Name1 = 'Verleih', AddressAccount = '10001' WHERE IdInvoice = 2; UPDATE InvoiceItem SET TaxFactor = 0 WHERE IdInvoice = 2;")
+        Dim file As String = Company(Terms, <SalesTaxCode Name="Tax"/>, <ItemSalesTaxGroup Name="Tax"/>)
+
+        Assert.Equal(2, Export("--invoices", "1,2"))
+
+        Assert.Contains("There is an invalid reference to QuickBooks SalesTaxCode ""Non"" in the Invoice.", output.ToString())
+        Assert.Equal("BV-001", XElement.Load(file).<Invoice>.Single().@RefNumber)
     End Sub
 
     <Fact>
