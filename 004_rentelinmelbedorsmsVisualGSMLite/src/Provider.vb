@@ -67,13 +67,16 @@ Implements rentelin.melbedor.sms.SMSProvider
         ' not already contain a query string.
         Dim url As New UriBuilder(pExecPath & param)
         Dim req As Net.WebClient = New Net.WebClient
-        ' A failed request is caught below, so Send returns normally even when the gateway cannot
+        ' A failed request is passed on to the caller, so Send throws when the gateway cannot
         ' be reached.
         Try
 
             req.DownloadData(url.ToString)
 
         Catch ex As Exception
+            Throw
+        Finally
+            req.Dispose()
         End Try
     End Sub
 
