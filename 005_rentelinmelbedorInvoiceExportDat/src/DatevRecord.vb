@@ -48,6 +48,8 @@ Public Class DatevRecord
             If Len(strCustomNumber) = 6 Then
                 ' Dashes become zeros so the length stays 6: "RE----" becomes "RE0000".
                 Me.Number = Replace(strCustomNumber, "-", "0")
+            Else
+                Me.Number = "RE----"
             End If
         Else
             ' Dashes are dropped here, which shortens the number.
