@@ -430,6 +430,7 @@ Public Class ConnectionSettings
         Me._Database = xmlNode.SelectSingleNode("Database").InnerText
         Me._User = xmlNode.SelectSingleNode("User").InnerText
         Me._Password = GetDecrypt(xmlNode.SelectSingleNode("EncryptedPassword").InnerText)
+        If Me._TimeOut = 0 Then Me._TimeOut = New SqlConnectionStringBuilder().ConnectTimeout
 
 
     End Sub
