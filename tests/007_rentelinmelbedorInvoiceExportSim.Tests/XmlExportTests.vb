@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Xml
+Imports rentelin.Framework.Data
 Imports rentelin.melbedor.InvoiceExport
 Imports rentelin.melbedor.InvoiceExport.SimpleXML
 Imports Xunit
@@ -9,6 +10,7 @@ Public Class XmlExportTests
     <Fact>
     Public Sub ExportWritesInvoicesPaymentsAndPurchaseInvoicesWithTheirAccounts()
         Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("UPDATE Invoice SET Caption = 'Bühne & Licht' WHERE IdInvoice = 1")
 
         Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--payments", "1", "--purchaseinvoices", "1"))
 
@@ -20,6 +22,7 @@ Public Class XmlExportTests
         Assert.Equal("+|59500|1000", Row(rows(1)))
         Assert.Equal("+|5950|1576", Row(rows(2)))
         Assert.Equal("L-4711", rows(2).SelectSingleNode("Rechnungsnummer").InnerText)
+        Assert.Equal("Bühne & Licht", rows(0).SelectSingleNode("Bezeichnung").InnerText)
     End Sub
 
     Private Function Row(ByVal node As XmlNode) As String
