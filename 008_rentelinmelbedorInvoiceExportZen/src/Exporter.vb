@@ -41,7 +41,7 @@ Public Class Exporter
             strSQL &= vbTab & "ISNULL(Invoice.IdAddress, 0) as IdAddress, Address.Debtornumber, Invoice.IdInvoice, VatType2InvoiceAccount2InvoiceItemType.VatAccount, InvoicePayment.CashAccount, " & Environment.NewLine
             strSQL &= vbTab & "InvoiceSum," & Environment.NewLine
             strSQL &= vbTab & "AddressAccount," & Environment.NewLine
-            strSQL &= vbTab & "(SELECT COUNT(IdInvoiceItem) FROM InvoiceItem ii WHERE ii.IdInvoice=IdInvoice) AS InvoiceItemCount," & Environment.NewLine
+            strSQL &= vbTab & "(SELECT COUNT(IdInvoiceItem) FROM InvoiceItem ii WHERE ii.IdInvoice=Invoice.IdInvoice) AS InvoiceItemCount," & Environment.NewLine
             strSQL &= vbTab & "Invoice.CustomNumber," & Environment.NewLine
             strSQL &= vbTab & "(SELECT 'True' WHERE EXISTS (SELECT IdInvoiceItem FROM InvoiceItem ii WHERE ii.IdInvoice=Invoice.IdInvoice AND (ii.IdInvoiceAccount=0 OR ii.IdInvoiceAccount IS NULL))) AS MissingInvoiceAccount, [User].Surname AS SalesMan, VatType.Caption AS VatCaption " & Environment.NewLine
             strSQL &= " FROM " & Environment.NewLine
@@ -66,7 +66,7 @@ Public Class Exporter
             strSQL &= vbTab & "ISNULL(Invoice.IdAddress, 0) as IdAddress, Address.Debtornumber, Invoice.IdInvoice, VatType2InvoiceAccount.VatAccount, InvoicePayment.CashAccount, " & Environment.NewLine
             strSQL &= vbTab & "InvoiceSum," & Environment.NewLine
             strSQL &= vbTab & "AddressAccount," & Environment.NewLine
-            strSQL &= vbTab & "(SELECT COUNT(IdInvoiceItem) FROM InvoiceItem ii WHERE ii.IdInvoice=IdInvoice) AS InvoiceItemCount," & Environment.NewLine
+            strSQL &= vbTab & "(SELECT COUNT(IdInvoiceItem) FROM InvoiceItem ii WHERE ii.IdInvoice=Invoice.IdInvoice) AS InvoiceItemCount," & Environment.NewLine
             strSQL &= vbTab & "Invoice.CustomNumber," & Environment.NewLine
             strSQL &= vbTab & "(SELECT 'True' WHERE EXISTS (SELECT IdInvoiceItem FROM InvoiceItem ii WHERE ii.IdInvoice=Invoice.IdInvoice AND (ii.IdInvoiceAccount=0 OR ii.IdInvoiceAccount IS NULL))) AS MissingInvoiceAccount, [User].Surname AS SalesMan, VatType.Caption AS VatCaption " & Environment.NewLine
             strSQL &= " FROM " & Environment.NewLine
@@ -136,6 +136,7 @@ Public Class Exporter
             blnNewAddresss = False
             strAddresssXML &= "</PAW_Customers>"
             ImportAddresss()
+            strAddresssXML = ""
         End If
 
     End Sub
@@ -535,6 +536,7 @@ Public Class Exporter
         eExporter.Export()
 
         Dim oAccounts() As String = GetArrayFromTextFile(strFileName)
+        If oAccounts Is Nothing Then Exit Sub
         Dim strItem As String
 
         For Each strItem In oAccounts
@@ -639,12 +641,14 @@ Public Class Exporter
         Dim oConfigNode As XmlNode = oConfigDocument.CreateElement("XMLConfig")
 
         oConfigNode.InnerXml = Session.GetGlobalProperty("InvoiceExport.XMLConfig")
+        ' With no Zenvato options stored, the defaults of GetConfigXML apply.
+        If oConfigNode.SelectSingleNode(".//Config[Caption='Company']") Is Nothing Then oConfigNode = GetConfigXML()
 
         Dim strCompany As String, strPassword As String
 
         Try
-            strCompany = "Sample Company Inc"
-            strPassword = "YOUR_ZENVATO_KEY"
+            strCompany = oConfigNode.SelectSingleNode(".//Config[Caption='Company']/Value").InnerText
+            strPassword = oConfigNode.SelectSingleNode(".//Config[Caption='Password']/Value").InnerText
             Application = CType(eLogin.GetApplication(strCompany, strPassword), VellaVan.Application)
         Catch e As Exception
             Throw New ValidationException("Zenvato konnte nicht gestartet werden. Bitte überprüfen Sie die Einstellungen in Extras -> Optionen.")
@@ -687,7 +691,7 @@ Public Class Exporter
             ' not stop the rest.
             For Each oInvoice As XmlNode In oXML.DocumentElement.ChildNodes
 
-                strFileName = GetOutputFileName(Path)
+                strFileName = Path & "\" & GetOutputFileName() & "_" & Guid.NewGuid.ToString & ".xml"
 
                 Dim sWriter As New StreamWriter(strFileName, False, Encoding)
                 sWriter.Write("<PAW_Invoices xmlns:paw=""urn:schemas-zenvato-com/paw8.02-datatypes"" xmlns:xsi=""http://www.w3.org/2000/10/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2000/10/XMLSchema-datatypes"">")
@@ -782,10 +786,9 @@ Public Class Exporter
         ' Export calls this only when IdInvoicePayments has entries.
         If IdInvoicePayments Is Nothing Then Exit Sub
 
-        ' Amounts are negated. The WHERE clause picks whole invoices, so every payment of an
-        ' invoice that has a selected payment is written, not only the selected ones. The INNER
-        ' JOIN to PaymentCondition leaves out invoices without a payment condition.
-        Dim strSql As String = "SELECT IdInvoicePayment, invoice.VatFactor, invoice.Idinvoice AS Idinvoice, PaymentCondition.FirstDays, PaymentCondition.FirstPercent, PaymentCondition.NextDays, PaymentCondition.NextPercent, invoice.addressAccount, invoice.IdInvoiceType AS IdInvoiceType, invoice.VatId AS VatId, invoice.addressAccount AS addressAccount, invoice.Number AS Number, InvoicePayment.AmountDate AS InvoiceDate, ISNULL(InvoicePayment.Amount, 0) * -1 AS Price, VatType.Caption AS VatCaption, invoice.Caption AS Caption, invoice.CustomNumber AS CustomNumber, InvoicePayment.IdInvoicePayment, InvoicePayment.CashAccount AS CashAccount, [User].Surname AS SalesMan FROM invoice INNER JOIN PaymentCondition ON invoice.IdPaymentCondition = PaymentCondition.IdPaymentCondition INNER JOIN InvoicePayment ON invoice.Idinvoice = InvoicePayment.Idinvoice LEFT OUTER JOIN VatType ON Invoice.IdVatType = VatType.IdVatType LEFT OUTER JOIN [User] ON Invoice.IdUser = [User].IdUser WHERE (invoice.Idinvoice IN (SELECT Idinvoice FROM InvoicePayment WHERE IdInvoicePayment IN (" & CommaSeparatedString(IdInvoicePayments) & ")))"
+        ' Amounts are negated. Only the selected payments are written. The INNER JOIN to
+        ' PaymentCondition leaves out invoices without a payment condition.
+        Dim strSql As String = "SELECT IdInvoicePayment, invoice.VatFactor, invoice.Idinvoice AS Idinvoice, PaymentCondition.FirstDays, PaymentCondition.FirstPercent, PaymentCondition.NextDays, PaymentCondition.NextPercent, invoice.addressAccount, invoice.IdInvoiceType AS IdInvoiceType, invoice.VatId AS VatId, invoice.addressAccount AS addressAccount, invoice.Number AS Number, InvoicePayment.AmountDate AS InvoiceDate, ISNULL(InvoicePayment.Amount, 0) * -1 AS Price, VatType.Caption AS VatCaption, invoice.Caption AS Caption, invoice.CustomNumber AS CustomNumber, InvoicePayment.IdInvoicePayment, InvoicePayment.CashAccount AS CashAccount, [User].Surname AS SalesMan FROM invoice INNER JOIN PaymentCondition ON invoice.IdPaymentCondition = PaymentCondition.IdPaymentCondition INNER JOIN InvoicePayment ON invoice.Idinvoice = InvoicePayment.Idinvoice LEFT OUTER JOIN VatType ON Invoice.IdVatType = VatType.IdVatType LEFT OUTER JOIN [User] ON Invoice.IdUser = [User].IdUser WHERE (invoice.Idinvoice IN (SELECT Idinvoice FROM InvoicePayment WHERE IdInvoicePayment IN (" & CommaSeparatedString(IdInvoicePayments) & "))) AND InvoicePayment.IdInvoicePayment IN (" & CommaSeparatedString(IdInvoicePayments) & ")"
 
         If Not UseCustomNumber Then
             strSql &= " ORDER BY invoice.Number"
@@ -901,8 +904,9 @@ Public Class Exporter
     End Property
 
     ''' <summary>
-    ''' Describes two string settings, Company and Password, both with empty default values. The
-    ''' string is parsed so that the caller gets an XmlNode.
+    ''' Describes two string settings, Company and Password, the login to Zenvato; their default
+    ''' values are the sample company and its key. The string is parsed so that the caller gets
+    ''' an XmlNode.
     ''' </summary>
     Public Overrides Function GetConfigXML() As System.Xml.XmlNode
         Dim oConfigSB As New System.Text.StringBuilder
@@ -925,7 +929,7 @@ Public Class Exporter
         oConfigSB.Append(Environment.NewLine)
 
         oConfigSB.Append("<Value>")
-        oConfigSB.Append("")
+        oConfigSB.Append("Sample Company Inc")
         oConfigSB.Append("</Value>")
         oConfigSB.Append(Environment.NewLine)
         oConfigSB.Append("</Config>")
@@ -945,7 +949,7 @@ Public Class Exporter
         oConfigSB.Append(Environment.NewLine)
 
         oConfigSB.Append("<Value>")
-        oConfigSB.Append("")
+        oConfigSB.Append("YOUR_ZENVATO_KEY")
         oConfigSB.Append("</Value>")
         oConfigSB.Append(Environment.NewLine)
         oConfigSB.Append("</Config>")

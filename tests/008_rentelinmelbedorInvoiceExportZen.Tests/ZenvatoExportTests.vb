@@ -34,7 +34,8 @@ Public Class ZenvatoExportTests
     Public Sub ExportImportsTheMissingCustomerThenEachInvoiceAndThePayment()
         Dim folder As String = ExportDatabase.Create()
         DataService.ExecuteNonQuery("INSERT INTO Invoice (IdInvoice, Number, CustomNumber, Caption, IdInvoiceType, InvoiceDate, InvoiceSum, VatFactor, IdVatType, IdPaymentCondition, IdAddress, AddressAccount, IdUser) VALUES (3, 'BV-003', 'RE0003', 'Fest', 1, '2024-06-07 00:00:00', 200, 19, 1, 1, 1, '10001', 1);" &
-            "INSERT INTO InvoiceItem VALUES (3, 3, 'Traverse', 1, 1, 0.19, 200, 1, 1, 1, 1, 0, 1)")
+            "INSERT INTO InvoiceItem VALUES (3, 3, 'Traverse', 1, 1, 0.19, 200, 1, 1, 1, 1, 0, 1);" &
+            "INSERT INTO InvoicePayment VALUES (2, 1, '1000', '2024-06-20 00:00:00', 100)")
         Dim companyFolder As String = Company("1000", "10200", "1776")
 
         Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1,3", "--payments", "1"))
@@ -45,6 +46,7 @@ Public Class ZenvatoExportTests
         Assert.Equal(2, invoices.Count)
         Assert.Equal("BV-001|10200|1776|-500", invoices(0)("Invoice_Number").InnerText & "|" & invoices(0)("Accounts_Receivable_Account").InnerText & "|" & invoices(0).SelectSingleNode("SalesLines/SalesLine/GL_Account").InnerText & "|" & invoices(0).SelectSingleNode("SalesLines/SalesLine/Amount").InnerText)
         Assert.Equal("BV-003", invoices(1)("Invoice_Number").InnerText)
+        Assert.Equal(1, Records(companyFolder, "PAW_Receipts").Count)
         Dim receipt As XmlNode = Records(companyFolder, "PAW_Receipts").Item(0)
         Assert.Equal("10001|1000|BV-001", receipt("Customer_ID").InnerText & "|" & receipt("Cash_Account").InnerText & "|" & receipt.SelectSingleNode("Distributions/Distribution/InvoicePaid").InnerText)
     End Sub
@@ -85,6 +87,43 @@ Public Class ZenvatoExportTests
         Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
 
         Assert.Contains("Zenvato konnte nicht gestartet werden.", output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub LoginGoesToTheCompanyOfTheSettings()
+        Dim folder As String = ExportDatabase.Create()
+        Dim sampleFolder As String = Company("1000", "10200", "1776")
+        Dim companyFolder As String = Path.Combine(Path.GetDirectoryName(sampleFolder), "Halle Nord")
+        Directory.Move(sampleFolder, companyFolder)
+
+        Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--set", "Company=Halle Nord"))
+
+        Assert.Equal(1, Records(companyFolder, "PAW_Invoices").Count)
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWithoutItemsEndsInItsMessage()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("DELETE FROM InvoiceItem WHERE IdInvoice = 1")
+        Company("1000", "10200", "1776")
+        Dim output As New StringWriter()
+        Console.SetOut(output)
+
+        Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+
+        Assert.Contains("An invoice has no invoice items.", output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub EmptyChartOfAccountsEndsInTheMissingReceivablesMessage()
+        Dim folder As String = ExportDatabase.Create()
+        Company()
+        Dim output As New StringWriter()
+        Console.SetOut(output)
+
+        Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+
+        Assert.Contains("No 'Accounts Receivable Account' found in Zenvato.", output.ToString())
     End Sub
 
     <Fact>
