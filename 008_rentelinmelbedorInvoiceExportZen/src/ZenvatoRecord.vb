@@ -34,6 +34,7 @@ Public Class ZenvatoRecord
 
     Public Sub New(ByVal datareader As IDataReader, ByVal type As RecordType, ByVal vatFactor As Decimal, ByVal useCustomNumber As Boolean, ByVal pstrZenvatoAccountReceivable As String)
         mVatFactor = CType(datareader("VatFactor"), Decimal)
+        mType = type
 
         InvoiceType = CType(datareader("IdInvoiceType"), InvoiceType)
         ' Sign rule: credit notes keep the stored sign and every other invoice type is
@@ -154,9 +155,9 @@ Public Class ZenvatoRecord
 
     Public ReadOnly Property FormattedDateValue() As String
         Get
-            ' In a custom format "/" is replaced by the current culture's date separator, so
-            ' the text matches M/d/yy only under a culture that uses "/".
-            Return InvoiceDate.ToString("M/d/yy")
+            ' The invariant culture keeps "/" as the date separator, so the text matches
+            ' M/d/yy whatever the current culture is.
+            Return InvoiceDate.ToString("M/d/yy", System.Globalization.CultureInfo.InvariantCulture)
         End Get
     End Property
 
@@ -172,7 +173,7 @@ Public Class ZenvatoRecord
             Else
                 dueDate = InvoiceDate.AddDays(NextDays)
             End If
-            Return dueDate.ToString("M/d/yy")
+            Return dueDate.ToString("M/d/yy", System.Globalization.CultureInfo.InvariantCulture)
         End Get
     End Property
 
@@ -340,7 +341,7 @@ Public Class ZenvatoRecord
         stringBuilder.Append("<Discount_Date xsi:type=""paw:date"">")
         ' The discount date always uses FirstDays, while Date_Due and Discount_Amount take the
         ' larger term and the larger percentage.
-        stringBuilder.Append(InvoiceDate.AddDays(FirstDays).ToString("M/d/yy"))
+        stringBuilder.Append(InvoiceDate.AddDays(FirstDays).ToString("M/d/yy", System.Globalization.CultureInfo.InvariantCulture))
         stringBuilder.Append("</Discount_Date>")
         stringBuilder.Append(Environment.NewLine)
         stringBuilder.Append("<Displayed_Terms><![CDATA[")

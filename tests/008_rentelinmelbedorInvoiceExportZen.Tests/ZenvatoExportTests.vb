@@ -102,6 +102,22 @@ Public Class ZenvatoExportTests
     End Sub
 
     <Fact>
+    Public Sub DatesAreMonthDayYearWhateverTheCulture()
+        Dim folder As String = ExportDatabase.Create()
+        Dim companyFolder As String = Company("1000", "10200", "1776")
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+
+        Dim invoice As XmlNode = Records(companyFolder, "PAW_Invoices").Item(0)
+        Assert.Equal("6/5/24|7/5/24|6/19/24", invoice("Date").InnerText & "|" & invoice("Date_Due").InnerText & "|" & invoice("Discount_Date").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub InvoiceWithoutItemsEndsInItsMessage()
         Dim folder As String = ExportDatabase.Create()
         DataService.ExecuteNonQuery("DELETE FROM InvoiceItem WHERE IdInvoice = 1")
