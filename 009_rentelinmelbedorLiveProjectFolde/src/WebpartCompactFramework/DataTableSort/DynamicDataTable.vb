@@ -53,7 +53,7 @@ Public Class DynamicDataTable
             index = 0
             oDataTable.Rows.Add(row)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
