@@ -81,6 +81,26 @@ Public Class PortalTests
     End Sub
 
     <Fact>
+    Public Sub ProjectNumberPrefixOpensItsOwnFileWithBarsOnTheirDays()
+        Dim project As XElement = XElement.Load(Path.Combine(Portal.Site, "App_Data/Projects/500,IdProject=5.xml"))
+        project.Element("Number").Value = "50"
+        project.Element("Caption").Value = "Zelt"
+        Dim job As XElement = project.Element("Jobs").Element("Job")
+        job.Descendants("ResourceFunction").First().Value = "Ton\Licht"
+        Dim longer As New XElement(job)
+        longer.Element("Number").Value = "J-02"
+        longer.Element("StartDate").Value = "2019-12-30T00:00:00"
+        longer.Element("EndDate").Value = "2020-01-05T00:00:00"
+        job.AddAfterSelf(longer)
+        Portal.Write("Projects/50,IdProject=9.xml", project)
+        Dim page As String = Portal.Client("anna@test", "pw1").Get("/Project.aspx?project=50")
+        Assert.Contains("Projekt 50 - Zelt", page)
+        ' J-01 starts on the chart's third day, so two blank day columns come before its bar.
+        Assert.Contains("\u003ctd colspan=\""2\""\u003e\u003c\/td\u003e\u003ctd colspan=\""3\""", page)
+        Assert.Contains("Ton\\Licht", page)
+    End Sub
+
+    <Fact>
     Public Sub ProjectWithoutViewRightShowsTheError()
         Dim b As Browser = Portal.Client("bert@test", "pw2")
         Assert.Equal("An Error occured reading project data." & vbCrLf, b.Get("/Project.aspx?project=501"))

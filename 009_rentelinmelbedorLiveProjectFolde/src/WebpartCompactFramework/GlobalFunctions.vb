@@ -113,7 +113,12 @@ Module GlobalFunctions
         Dim downloadStream As System.IO.FileStream
 
 
-        For Each att As WebXml.Projects.Attachment In GetProjectFileObject(GetProjectSession).Attachments
+        Dim prjObject As WebXml.Projects.Project = GetProjectFileObject(GetProjectSession)
+        If prjObject Is Nothing Then
+            Return False
+        End If
+
+        For Each att As WebXml.Projects.Attachment In prjObject.Attachments
             For Each acl As WebXml.ACL In att.ACLs
                 If acl.IdAddress = GetCurrentUserIdAddress() And att.Filename = File Then
                     FileExists = acl.View
@@ -244,10 +249,9 @@ Module GlobalFunctions
         PathProjects = System.IO.Directory.GetFiles(System.Web.HttpRuntime.AppDomainAppPath & PathFolder, ProjectNumber & "*")
 
         For Each file As String In PathProjects
-            If file.Contains(ProjectNumber) Then
+            If System.IO.Path.GetFileNameWithoutExtension(file).Split(","c)(0) = ProjectNumber Then
                 ProjectFile = file
-            Else
-                Return ""
+                Exit For
             End If
         Next
         Return ProjectFile
