@@ -169,7 +169,7 @@ Partial Class wpJobs
                 If CurrentJob.StartDate > _scaleStartDate Or (CurrentJob.StartDate = _minJobStartDate And _scaleStartDate = _scalePeriodStartDate) Then
 
                     ' get empty column span with correct days
-                    i = CInt(GetDaysByDates(_scaleStartDate.AddDays(1), CurrentJob.StartDate.AddDays(-1)))
+                    i = CInt(GetDaysByDates(If(NewRow.Cells.Count = 0, _scaleStartDate, _scaleStartDate.AddDays(1)), CurrentJob.StartDate.AddDays(-1)))
                     ' For an Integer, Nothing is 0, so only a positive gap adds a blank cell.
                     If i > Nothing Then
                         SetSpanColumn(i, NewRow)
