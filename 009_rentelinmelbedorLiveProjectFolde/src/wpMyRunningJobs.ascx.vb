@@ -60,10 +60,10 @@ Partial Class wpMyRunningJobs
         Dim row As DataRow, job As WebXml.Logins.Job
 
         For Each job In GetLoginXmlObject.MyJobs
-            ' A job is kept only if it starts before midnight tonight and ends at midnight tonight
-            ' or later. For today D, a job from D-3 to D+1 09:00 is kept, while one ending D 18:00
-            ' or starting D+1 00:00 is skipped.
-            If job.EndDate < Today.AddDays(1) Or job.StartDate >= Today.AddDays(1) Then Continue For
+            ' A job is kept only if it starts before midnight tonight and has not ended yet at the
+            ' time of the request. For today D, a job from D-3 to D+1 09:00 is kept, as is one
+            ' ending D 18:00 when requested before then, while one starting D+1 00:00 is skipped.
+            If job.EndDate < Now Or job.StartDate >= Today.AddDays(1) Then Continue For
 
             row = data.NewRow
             row.Item("Number") = System.Web.HttpUtility.HtmlEncode(job.Number)

@@ -59,9 +59,9 @@ Partial Class wpMyRunningProjects
         Dim row As DataRow, project As WebXml.Logins.Project
 
         For Each project In GetLoginXmlObject.MyProjects
-            ' Same window as the jobs panel: start before midnight tonight and end at midnight
-            ' tonight or later. For today D, a project from D-1 to D 20:00 is skipped.
-            If project.EndDate < Today.AddDays(1) Or project.StartDate >= Today.AddDays(1) Then Continue For
+            ' Same window as the jobs panel: start before midnight tonight and not ended yet at
+            ' the time of the request. For today D, a project from D-1 to D 20:00 is kept before then.
+            If project.EndDate < Now Or project.StartDate >= Today.AddDays(1) Then Continue For
 
             row = data.NewRow
             row.Item("Number") = System.Web.HttpUtility.HtmlEncode(project.Number)

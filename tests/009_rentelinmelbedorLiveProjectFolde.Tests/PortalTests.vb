@@ -101,6 +101,21 @@ Public Class PortalTests
     End Sub
 
     <Fact>
+    Public Sub RunningPartsKeepEntriesEndingLaterToday()
+        Dim login As XElement = XElement.Load(Path.Combine(Portal.Site, "App_Data/Logins/bert@test,IdAddress=2.xml"))
+        login.Element("Address").Element("IdAddress").Value = "4"
+        login.Element("Address").Element("Loginname").Value = "dora@test"
+        For Each ends As XElement In login.Element("MyProjects").Descendants("EndDate").Concat(login.Element("MyJobs").Descendants("EndDate"))
+            ends.Value = Today.AddDays(1).AddSeconds(-1).ToString("s")
+        Next
+        Portal.Write("Logins/dora@test,IdAddress=4.xml", login)
+        Dim running As String = Portal.Client("dora@test", "pw2").Get("/MyOverview.aspx")
+        running = running.Substring(running.IndexOf("wpMyRunningProjects1_GridView1"))
+        Assert.Contains(">Halle ", running)
+        Assert.Contains(">Job 1 ", running)
+    End Sub
+
+    <Fact>
     Public Sub ProjectWithoutViewRightShowsTheError()
         Dim b As Browser = Portal.Client("bert@test", "pw2")
         Assert.Equal("An Error occured reading project data." & vbCrLf, b.Get("/Project.aspx?project=501"))
