@@ -112,7 +112,9 @@ Public Class Application
         frmV.CharTable = pActiveSMSProvider.CharTable
         frmV.ShowDialog()
 
-        Return frmV.Message
+        Dim strMessage As String = frmV.Message
+        frmV.Dispose()
+        Return strMessage
     End Function
 
     Private Sub Test()
@@ -129,6 +131,9 @@ Public Class Application
             Return ""
         End If
         Dim strNr As String = GetNumberWithoutSpecChar(strNumber)
+        If strIntPrefix Is Nothing Then
+            Return strNr
+        End If
 
         If strNr.Substring(0, 3) = strIntPrefix Then
             Return GetCleanUpPrefix(strNr, strIntPrefix)

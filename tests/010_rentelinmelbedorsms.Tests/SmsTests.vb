@@ -95,6 +95,14 @@ Public Class SmsTests
     End Sub
 
     <Fact>
+    Public Sub Send_OutsideTheGermanLocales_KeepsTheWholeNumber()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        melbedor.SmsCommand.Run({"VisualGSMLite", "0170 1234567", "x"})
+
+        Assert.Equal("01701234567", Assert.Single(_gateway.Messages).Key)
+    End Sub
+
+    <Fact>
     Public Sub Send_MissingProviderDll_SendsNothing()
         Assert.Equal(0, melbedor.SmsCommand.Run({"NoSuchProvider", "0171 7654321", "x"}))
 
