@@ -195,11 +195,11 @@ Public Class ShopOrderMessage
 
         For Each ShopOrderItem As ShopOrderItem In ShopOrderItems
             MessageString.AppendLine("                    <Item>")
-            ' Qty and Price go through Visual Basic string conversion, which follows the
-            ' current culture, so their decimal separator depends on the thread culture.
+            ' Qty and Price are written with the invariant culture, so their decimal separator
+            ' is a point whatever the thread culture.
             MessageString.AppendLine("                          <IdStockType>" & ShopOrderItem.IdStockType & "</IdStockType>")
-            MessageString.AppendLine("                          <Factor>" & ShopOrderItem.Qty & "</Factor>")
-            MessageString.AppendLine("                          <Price>" & ShopOrderItem.Price & "</Price>")
+            MessageString.AppendLine("                          <Factor>" & ShopOrderItem.Qty.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</Factor>")
+            MessageString.AppendLine("                          <Price>" & ShopOrderItem.Price.ToString(System.Globalization.CultureInfo.InvariantCulture) & "</Price>")
 
             MessageString.AppendLine("                    </Item>")
         Next

@@ -38,7 +38,7 @@ Public Class WebShopDatabaseTests
         Assert.True(Guid.TryParse(order.Element("Header").Element("OrderId").Value, Nothing))
         Dim item = order.Element("Body").Element("Items").Element("Item")
         Assert.Equal("101", item.Element("IdStockType").Value)
-        Assert.Equal("2,5", item.Element("Factor").Value)
+        Assert.Equal("2.5", item.Element("Factor").Value)
         Assert.Equal("35", item.Element("Price").Value)
     End Sub
 
