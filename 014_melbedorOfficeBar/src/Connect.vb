@@ -113,48 +113,51 @@ Partial Public Class Connect
 
                 Dim strParamValue As String = ConvertData(applicationObject.Range(oParamNode.SelectSingleNode("Location").InnerText).Value, oParamNode.SelectSingleNode("DataType").InnerText)
 
-                strSQL = strSQL.Replace("%" & i, strParamValue)
+                strSQL = System.Text.RegularExpressions.Regex.Replace(strSQL, "%" & i & "(?!\d)", ("" & strParamValue).Replace("$", "$$"))
                 i += 1
             Next
 
             Dim reader As IDataReader = DataService.ExecuteReader(strSQL)
+            Try
 
-            oWait.intmaxValue = 0
-            oWait.blnCancelButton = True
-            oWait.Show()
+                oWait.intmaxValue = 0
+                oWait.blnCancelButton = True
+                oWait.Show()
 
-            Do While reader.Read
-                For j As Integer = 0 To reader.FieldCount - 1
-                    Select Case reader(j).GetType.FullName.ToLower
-                        Case "system.int32", "system.int16"
-                            oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = GetSQLNumeric(reader(j).ToString)
-                        Case "system.string"
-                            oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = "'" & reader(j).ToString
-                        Case "system.datetime", "system.smalldatetime"
+                Do While reader.Read
+                    For j As Integer = 0 To reader.FieldCount - 1
+                        Select Case reader(j).GetType.FullName.ToLower
+                            Case "system.int32", "system.int16"
+                                oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = GetSQLNumeric(reader(j).ToString)
+                            Case "system.string"
+                                oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = "'" & reader(j).ToString
+                            Case "system.datetime", "system.smalldatetime"
 
-                            oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = CDate(reader(j))
-                        Case Else
-                            oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = GetSQLNumeric(reader(j).ToString)
-                    End Select
+                                oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = CDate(reader(j))
+                            Case Else
+                                oSheet.cells(intActualRow, CInt(oXmlColumnMapping.SelectSingleNode("Index" & j).InnerText)) = GetSQLNumeric(reader(j).ToString)
+                        End Select
 
-                Next
-                intActualRow += 1
-                If intActualRow <> 0 Then
-                    oWait.RefreshValue(0)
-                End If
-                If intActualRow Mod 10 <> 0 Then
-                    System.Windows.Forms.Application.DoEvents()
-                End If
-                If oWait.blnCanceled Then
-                    Exit Do
-                End If
-            Loop
+                    Next
+                    intActualRow += 1
+                    If intActualRow <> 0 Then
+                        oWait.RefreshValue(0)
+                    End If
+                    If intActualRow Mod 10 <> 0 Then
+                        System.Windows.Forms.Application.DoEvents()
+                    End If
+                    If oWait.blnCanceled Then
+                        Exit Do
+                    End If
+                Loop
 
-            reader.Close()
-            reader.Dispose()
-            oSheet.Columns.AutoFit()
-            oWait.Close()
-            oWait.Dispose()
+                oSheet.Columns.AutoFit()
+            Finally
+                reader.Close()
+                reader.Dispose()
+                oWait.Close()
+                oWait.Dispose()
+            End Try
         Catch ex As Exception
             WriteLog(ex.Message)
         End Try
@@ -374,8 +377,8 @@ Partial Public Class Connect
                 sbBuilder.Append(strSalutation)
                 sbBuilder.Append(ControlChars.Tab)
                 sbBuilder.Append(oAddress.FirstName)
+                sbBuilder.Append(ControlChars.Tab)
                 If oAddress.MiddleName.Length > 0 Then
-                    sbBuilder.Append(ControlChars.Tab)
                     sbBuilder.Append(oAddress.MiddleName)
                 End If
                 sbBuilder.Append(ControlChars.Tab)
@@ -593,6 +596,7 @@ Partial Public Class Connect
         Try
             Dim intID As Integer
             If applicationObject.ActiveDocument.path = "" Then applicationObject.ActiveDocument.save()
+            If applicationObject.ActiveDocument.path = "" Then Exit Sub
             Select Case e_Type
                 Case e_ShortCutObjectType.Address
                     Dim oItem As rentelin.melbedor.ObjectModel.Address = Me.GetAddress
@@ -628,7 +632,8 @@ Partial Public Class Connect
         Try
             Dim intID As Integer
             If applicationObject.ActiveWorkbook.Path = "" Then
-                Dim strFileName As String = applicationObject.GetSaveAsFilename(, "(*.xls), *.xls")
+                Dim strFileName As Object = applicationObject.GetSaveAsFilename(, "(*.xls), *.xls")
+                If TypeOf strFileName Is Boolean Then Exit Sub
                 applicationObject.ActiveWorkbook.saveas(strFileName)
             End If
             Select Case e_Type

@@ -143,8 +143,9 @@ Public Class OfficeBarTests
     <Fact>
     Public Sub WordAddressLineIsTabSeparated()
         Dim app As HostApplication = StartHost("Word")
-        Click(app, "Adresszeile einfügen", Pick(2))
-        Assert.Equal(String.Join(vbTab, New String() {"A-2", "", "Smith Ltd", "", "John", "Paul", "Smith", "1 High St", "London", "Greater London", "SW1A 1AA", "England"}.Concat(Enumerable.Repeat("", 14))) & vbCr, SavedText(app))
+        Click(app, "Adresszeile einfügen", Pick(2, 3))
+        Assert.Equal(String.Join(vbTab, New String() {"A-3", "", "Acme Inc", "", "Jane", "", "Doe", "5th Ave", "New York", "NY", "10001", "USA"}.Concat(Enumerable.Repeat("", 14))) & vbCr &
+                     String.Join(vbTab, New String() {"A-2", "", "Smith Ltd", "", "John", "Paul", "Smith", "1 High St", "London", "Greater London", "SW1A 1AA", "England"}.Concat(Enumerable.Repeat("", 14))) & vbCr, SavedText(app))
         app.Shutdown()
     End Sub
 
@@ -199,11 +200,13 @@ Public Class OfficeBarTests
     <Fact>
     Public Sub DocumentsAreLinkedToTheChosenRecords()
         Dim app As HostApplication = StartHost("Word")
+        Click(app, "Dokument mit Adresse verknüpfen", Sub(frm) frm.Close())   ' cancels saving the new document
         app.ActiveDocument.SaveAs(Path.GetTempFileName() & ".docx")
         Click(app, "Dokument mit Adresse verknüpfen", Pick(2))
         Click(app, "Dokument mit Service verknüpfen", Pick(7))
         app.Shutdown()
         app = StartHost("Excel")
+        Click(app, "Mappe mit Projekt verknüpfen", Sub(frm) frm.Close())
         app.ActiveWorkbook.SaveAs(Path.GetTempFileName() & ".xlsx")
         Click(app, "Mappe mit Projekt verknüpfen", Pick(1))
         app.Shutdown()
@@ -254,11 +257,12 @@ Public Class OfficeBarTests
     Public Sub CustomButtonFillsCellsFromItsSql()
         Directory.CreateDirectory(strInstall & "settings")
         File.WriteAllText(strInstall & "settings/melbedorOfficeBar.xml", "<melbedorOfficeBar><Excel><Material><Caption>Material</Caption>" &
-            "<SQL>SELECT StockType.Number, StockType2Job.Factor FROM StockType2Job INNER JOIN StockType ON StockType.IdStockType = StockType2Job.IdStockType WHERE StockType2Job.IdJob = %1</SQL>" &
-            "<StartRow>3</StartRow><Parameter><P1><Location>B1</Location><DataType>Numeric</DataType></P1></Parameter>" &
+            "<SQL>SELECT StockType.Number, StockType2Job.Factor FROM StockType2Job INNER JOIN StockType ON StockType.IdStockType = StockType2Job.IdStockType WHERE StockType2Job.IdJob = %1 AND StockType2Job.Factor = %10</SQL>" &
+            "<StartRow>3</StartRow><Parameter>" & String.Concat(Enumerable.Range(1, 10).Select(Function(i) String.Format("<P{0}><Location>B{1}</Location><DataType>Numeric</DataType></P{0}>", i, If(i = 10, 2, 1)))) & "</Parameter>" &
             "<Column_Mapping><Index0>1</Index0><Index1>3</Index1></Column_Mapping></Material></Excel></melbedorOfficeBar>")
         Dim app As HostApplication = StartHost("Excel")
         app.Range("B1").Value = 5
+        app.Range("B2").Value = 6
         Click(app, "Material")
         Assert.Equal(New Object() {"ST-10", 6.0}, {app.Range("A3").Value, app.Range("C3").Value})
         app.Shutdown()
