@@ -137,11 +137,14 @@ Public Class frmMailMergeWizard
             pstrSelect = pstrSelect & " WHERE " & strWhere
         End If
 
-        fgdPreview.DataSource = DataService.ExecuteDataSet(pstrSelect).Tables(0)
+        Try
+            fgdPreview.DataSource = DataService.ExecuteDataSet(pstrSelect).Tables(0)
 
-        fgdPreview.AutoSizeCols()
-        fgdPreview.Redraw = True
-        Cursor.Current = Cursors.Default
+            fgdPreview.AutoSizeCols()
+        Finally
+            fgdPreview.Redraw = True
+            Cursor.Current = Cursors.Default
+        End Try
 
     End Sub
 
