@@ -423,6 +423,7 @@ Public Class frmStockTypeServiceManSel2
         oForm.ShowDialog()
 
         stockType = oForm.SelectedStockType
+        oForm.Dispose()
 
         If stockType Is Nothing Then
             Exit Sub
