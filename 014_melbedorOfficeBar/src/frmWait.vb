@@ -123,12 +123,12 @@ Public Class frmWait
             pgbWait.Value = intValue
         End If
 
-        ' With 0 the counter runs 1, 2, … 100 and then wraps back to 1, so the bar keeps moving
-        ' without a known total.
+        ' With 0 the counter runs 1, 2, … up to the bar maximum and then wraps back to 1, so the
+        ' bar keeps moving without a known total.
         If intValue = 0 Then
             pgbWait.Value = intthisValue
             intthisValue += 1
-            If intthisValue > 100 Then
+            If intthisValue > pgbWait.Maximum Then
                 intthisValue = 1
             End If
         End If
