@@ -66,7 +66,9 @@ Public Module mdlMain
         If regKey Is Nothing Then
             Return ""
         Else
-            Return regKey.GetValue("InstallLocation").ToString
+            Dim objValue As Object = regKey.GetValue("InstallLocation", "")
+            regKey.Close()
+            Return objValue.ToString
         End If
     End Function
 

@@ -284,6 +284,8 @@ Public Class OfficeBarTests
     Public Sub ToolbarStartsTheMainProgramFromTheInstallFolder()
         File.WriteAllText(strInstall & "melbedor.exe", "#!/bin/sh" & vbLf & "pwd > started.tmp && mv started.tmp started.txt" & vbLf)
         Process.Start("chmod", "+x " & strInstall & "melbedor.exe").WaitForExit()
+        ' an installer key without InstallLocation leaves the search to the uninstall key
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Installer\UserData\S-1-5-18\Products\71180C6F9A8ED104FBF1F7996D4BD895\InstallProperties").Close()
         Dim app As HostApplication = StartHost("Word")
         Click(app, "melbedor")
         Dim intWait As Integer = 0
