@@ -1296,6 +1296,9 @@ Public NotInheritable Class TriggerCollection : Inherits ReadOnlyCollectionBase 
 	''' </summary>
 	'''--------------------------------------------------------------------------------
 	Public Sub Refresh()
+		For Each oldTrigger As Trigger In InnerList
+			oldTrigger.Dispose()
+		Next
 		InnerList.Clear()
 		Dim idx As Short
 		Dim tempTaskObj As ITask = m_Task.ITaskObj
@@ -1313,8 +1316,11 @@ Public NotInheritable Class TriggerCollection : Inherits ReadOnlyCollectionBase 
 
 #Region "IDisposable"
 	Public Sub Dispose() Implements IDisposable.Dispose
-		' This only empties the list; the Trigger objects themselves are not disposed here.
+		' Disposes each Trigger object, then empties the list.
 		If InnerList.Count > 0 Then
+			For Each oldTrigger As Trigger In InnerList
+				oldTrigger.Dispose()
+			Next
 			InnerList.Clear()
 		End If
 		GC.SuppressFinalize(Me)

@@ -43,6 +43,9 @@ Public Class TaskSchedulerTests
                 Assert.Equal(#8:30:00 AM#, triggers(0).StartTime)
                 Assert.Equal(Trigger.Days.Monday Or Trigger.Days.Friday, triggers(1).DayOfTheWeek)
                 Assert.True(task.NextRunTime > Now)
+                triggers.Remove(0)
+                task.Save()
+                Assert.Equal(Trigger.Days.Monday Or Trigger.Days.Friday, task.Triggers(0).DayOfTheWeek)
             End Using
         End Using
     End Sub
