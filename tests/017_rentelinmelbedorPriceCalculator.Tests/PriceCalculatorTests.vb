@@ -240,5 +240,7 @@ Public Class PriceCalculatorTests
         Assert.Equal(7.8, oCalc.GetRounded(7.777))
         oCalc.intRoundType = 1
         Assert.Equal(7.75, oCalc.GetRounded(7.71))
+        oCalc.intRound10 = 0
+        Assert.Equal(5, oCalc.GetRounded(3.2))
     End Sub
 End Class
