@@ -34,6 +34,7 @@ Public Class ctlType
         If Me.optMasterData.Checked Then
             oPriceCalc.intType = 0 'Stammdaten
         Else
+            If Me.cboPriceList.SelectedItem Is Nothing Then Exit Sub
             oPriceCalc.intType = 1 'Preisliste
             oPriceCalc.idPriceList = CType(Me.cboPriceList.SelectedItem, melbedor.ObjectModel.PriceList).ID
         End If

@@ -179,6 +179,23 @@ Public Class PriceCalculatorTests
     End Sub
 
     <Fact>
+    Public Sub WithoutPriceLists_NextOnThePriceListOptionStaysOnTheStep()
+        DataService.ExecuteNonQuery("DELETE FROM PriceList")
+        Run(New String() {"/iduser", "1"},
+            Sub(f) Press(f, "cmdNext"),
+            Sub(f)
+                StepOf(Of ctlType)(f).optPriceList.Checked = True
+                Press(f, "cmdNext")
+                StepOf(Of ctlType)(f).optMasterData.Checked = True
+                Press(f, "cmdNext")
+            End Sub,
+            Sub(f)
+                StepOf(Of ctlPrice)(f)
+                Press(f, "cmdCancel")
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub WithoutUserOrRight_TheProgramStopsBeforeTheWizard()
         Dim strForms As String = ""
         Dim close As Action(Of Form) =
