@@ -114,9 +114,9 @@ Public Class Session
         If Not blnMultimode Then
 
             oFrmMain = New frmMain()
-            System.Windows.Forms.Application.Run(oFrmMain)
             oFrmMain.oSession = Me
             oColScanners.Add(oFrmMain)
+            System.Windows.Forms.Application.Run(oFrmMain)
 
         Else
 
