@@ -116,6 +116,7 @@ Public Class frmMain
         If strActiveBarcode <> "1000000.00-00" Then
             Scann(strActiveBarcode)
         End If
+        strActiveBarcode = Nothing
 
         picBarcodeJob.Image = picBarcodeBlack.Image
         picBarcodeStockItem.Image = picBarcodeBlack.Image

@@ -80,6 +80,14 @@ Public Class ScannerApplicationTests
         Assert.Same(OnUi(Function() _scanner.picBarcodeGreen.Image), green)
         Assert.Equal("4000002         ", Line(1))
         Assert.True(OnUi(Function() _scanner.Display1.picLedGreen.Visible))
+
+        ' A second release that touched no barcode scans nothing.
+        OnUi(Function()
+                 _scanner.oSession.ProcessData("001" & Chr(254) & ESC & "[2J")
+                 Raise(_scanner.lblScan, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 0, 0, 0, 0))
+                 Return 0
+             End Function)
+        Assert.Equal(New String(" "c, 16), Line(1))
     End Sub
 
     <Fact>
