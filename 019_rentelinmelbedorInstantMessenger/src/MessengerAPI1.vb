@@ -68,6 +68,7 @@ Public Class MessengerAPI1 : Implements Messenger
         End Get
         Set(ByVal Value As String)
             strConact = Value
+            oWinMesActiveContact = Nothing
             If strConact = "" Then Exit Property
             Try
                 oWinMesActiveContact = CType(oWinMes.GetContact(strConact, ""), MessengerAPI.IMessengerContact)

@@ -82,4 +82,16 @@ Public Class MessengerTests
         Assert.Equal("emil@test", im.Contact)
     End Sub
 
+    <Fact>
+    Public Sub ContactChangedToUnknown_SendsToNobody()
+        SetStatus("gina@test", MISTATUS.MISTATUS_ONLINE)
+        Dim im = New Application(Application.MessengerProvider.WindowsMessengerAPI1, "gina@test").ActiveMessenger
+
+        im.Contact = "nobody@test"
+        im.SendMessage()
+
+        Assert.Equal(Messenger.ContactOnlineState.NoContact, im.GetOnlineState())
+        Assert.DoesNotContain("gina@test", MessagesOpened)
+    End Sub
+
 End Class
