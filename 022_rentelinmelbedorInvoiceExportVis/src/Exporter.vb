@@ -87,8 +87,11 @@ Public Class Exporter
         ' FileMode.Create truncates an existing file. FileShare.None makes the open fail while
         ' another program holds the file.
         Dim streamWriter As New StreamWriter(Result.Open(FileMode.Create, FileAccess.Write, FileShare.None), Me.Encoding)
-        streamWriter.Write(stringBuilder)
-        streamWriter.Close()
+        Try
+            streamWriter.Write(stringBuilder)
+        Finally
+            streamWriter.Close()
+        End Try
     End Sub
 
     Private _Result As FileInfo
@@ -263,8 +266,8 @@ Public Class Exporter
         Dim strSQL As String
 
         ' Each payment becomes a negative line: a payment of 250 is exported with Price -250,
-        ' dated on AmountDate. The WHERE clause picks the owning invoices, so every payment of
-        ' such an invoice is exported, not only the selected ones. The INNER JOIN drops invoices
+        ' dated on AmountDate. The WHERE clause picks the owning invoices and keeps only the
+        ' selected payments of each. The INNER JOIN drops invoices
         ' without a payment condition. Project and job are fixed at 0.
         strSQL = "SELECT " & _
                   "IdInvoicePayment, " & _
@@ -301,7 +304,8 @@ Public Class Exporter
                    "WHERE (invoice.Idinvoice IN " & _
                                       "(SELECT Idinvoice FROM InvoicePayment " & _
                                       "WHERE IdInvoicePayment IN " & _
-                                      "(" & CommaSeparatedString(IdInvoicePayments) & ")))"
+                                      "(" & CommaSeparatedString(IdInvoicePayments) & "))) " & _
+                   "AND InvoicePayment.IdInvoicePayment IN (" & CommaSeparatedString(IdInvoicePayments) & ")"
 
         If Not UseCustomNumber Then
             strSQL = strSQL & " ORDER BY invoice.Number"
@@ -334,12 +338,14 @@ Public Class Exporter
                 ' If one invoice's rows were split apart, it would get several headers.
                 If idInvoice <> CInt(dataReader("idInvoice")) Then
                     VismaRecord.AppendOH(stringBuilder, strXMLStrings)
+                    idProject = 0
+                    idJob = 0
                 End If
 
                 If VismaRecordType = RecordType.Invoice Then
-                    ' Project and job trackers are not reset when the invoice changes. A new
-                    ' invoice whose first row has the same project or job as the previous row gets
-                    ' no Pj or Jb record.
+                    ' Project and job trackers are reset when the invoice changes, so each
+                    ' invoice gets its own Pj and Jb records even if the previous row had the same
+                    ' project or job.
                     If idProject <> CInt(dataReader("idProject")) Then
                         VismaRecord.AppendPj(stringBuilder)
                     End If
@@ -358,7 +364,7 @@ Public Class Exporter
                 idJob = dataReader("idJob")
             Loop
         Finally
-            dataReader.Close()
+            If dataReader IsNot Nothing Then dataReader.Close()
 
         End Try
     End Sub
@@ -377,11 +383,11 @@ Public Class Exporter
         strSQL = "select" & Environment.NewLine
         strSQL = strSQL & "	InvoiceSum," & Environment.NewLine
         strSQL = strSQL & "	AddressAccount," & Environment.NewLine
-        strSQL = strSQL & "	(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=IdInvoice) as InvoiceItemCount," & Environment.NewLine
+        strSQL = strSQL & "	(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice) as InvoiceItemCount," & Environment.NewLine
         strSQL = strSQL & "	CustomNumber," & Environment.NewLine
         ' Yields 'True' when some item has IdInvoiceAccount 0, otherwise NULL. Only the NULL test
         ' is used.
-        strSQL = strSQL & "	(select 'True' where exists (select IdInvoiceItem from InvoiceItem ii where ii.IdInvoice=IdInvoice and IdInvoiceAccount=0)) as MissingInvoiceAccount" & Environment.NewLine
+        strSQL = strSQL & "	(select 'True' where exists (select IdInvoiceItem from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice and IdInvoiceAccount=0)) as MissingInvoiceAccount" & Environment.NewLine
         strSQL = strSQL & "from" & Environment.NewLine
         strSQL = strSQL & "	Invoice" & Environment.NewLine
         strSQL = strSQL & "where" & Environment.NewLine
@@ -398,7 +404,7 @@ Public Class Exporter
                 Validate(dataReader)
             Loop
         Finally
-            dataReader.Close()
+            If dataReader IsNot Nothing Then dataReader.Close()
         End Try
     End Sub
 

@@ -9,6 +9,8 @@ Public Class VismaExportTests
     <Fact>
     Public Sub ExportWritesHeaderAndLinesWithTheDeliverySettings()
         Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("INSERT INTO InvoicePayment VALUES (2, 1, '1000', '2024-06-20 00:00:00', 100);" &
+            "UPDATE InvoiceItem SET IdInvoiceAccount = 0 WHERE IdInvoice = 2")
 
         Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--payments", "1", "--vat", "19", "--set", "DeliveryCustomerName=Halle 3"))
 
@@ -43,6 +45,18 @@ Public Class VismaExportTests
 
         Assert.Contains(New ValidationException(e_ValidationError.MissingAddressAccount).Message, output.ToString())
         Assert.Empty(Directory.GetFiles(folder))
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWithoutItemsEndsInItsMessage()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("DELETE FROM InvoiceItem WHERE IdInvoice = 1")
+        Dim output As New StringWriter()
+        Console.SetOut(output)
+
+        Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+
+        Assert.Contains(New ValidationException(e_ValidationError.MissingInvoiceitem).Message, output.ToString())
     End Sub
 
 End Class
