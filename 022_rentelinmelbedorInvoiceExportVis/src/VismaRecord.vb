@@ -198,7 +198,7 @@ Public Class VismaRecord
         stringBuilder.Append (UserCustomNumber)
         stringBuilder.Append (Separator)
         stringBuilder.Append ("""")
-        stringBuilder.Append (UserName)
+        stringBuilder.Append (UserName.Replace ("""", """"""))
         stringBuilder.Append ("""")
         stringBuilder.Append (Separator)
         stringBuilder.Append (AddressAccount)
@@ -249,9 +249,9 @@ Public Class VismaRecord
         ' should be changed in GUI, but not possible / time exp.
         stringBuilder.Append ("""")
         If InvoiceItemCaption.Length > 30 Then
-            stringBuilder.Append (InvoiceItemCaption.Substring (0, 30))
+            stringBuilder.Append (InvoiceItemCaption.Substring (0, 30).Replace ("""", """"""))
         Else
-            stringBuilder.Append (InvoiceItemCaption)
+            stringBuilder.Append (InvoiceItemCaption.Replace ("""", """"""))
         End If
         stringBuilder.Append ("""")
         stringBuilder.Append (Separator)
@@ -305,9 +305,9 @@ Public Class VismaRecord
         stringBuilder.Append ("""")
         ' Same 30-character cut as the invoice item caption.
         If PjCaption.Length > 30 Then
-            stringBuilder.Append (PjCaption.Substring (0, 30))
+            stringBuilder.Append (PjCaption.Substring (0, 30).Replace ("""", """"""))
         Else
-            stringBuilder.Append (PjCaption)
+            stringBuilder.Append (PjCaption.Replace ("""", """"""))
         End If
         stringBuilder.Append ("""")
         ' invoice text item
@@ -422,9 +422,9 @@ Public Class VismaRecord
         stringBuilder.Append ("""")
         ' Same 30-character cut as the invoice item caption.
         If JbCaption.Length > 30 Then
-            stringBuilder.Append (JbCaption.Substring (0, 30))
+            stringBuilder.Append (JbCaption.Substring (0, 30).Replace ("""", """"""))
         Else
-            stringBuilder.Append (JbCaption)
+            stringBuilder.Append (JbCaption.Replace ("""", """"""))
         End If
         stringBuilder.Append ("""")
         ' invoice text item

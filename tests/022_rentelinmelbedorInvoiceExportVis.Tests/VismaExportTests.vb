@@ -26,6 +26,16 @@ Public Class VismaExportTests
     End Sub
 
     <Fact>
+    Public Sub QuoteInACaptionIsDoubled()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("UPDATE InvoiceItem SET Caption = 'Podest ""XL""' WHERE IdInvoiceItem = 1")
+
+        Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+
+        Assert.Contains("""OL"",""Utleie"",""Podest """"XL"""""",", File.ReadAllText(Path.Combine(folder, "Visma Global.csv")))
+    End Sub
+
+    <Fact>
     Public Sub CancelInvoiceTurnsTheSign()
         Dim folder As String = ExportDatabase.Create()
         DataService.ExecuteNonQuery("UPDATE Invoice SET IdInvoiceType = 3 WHERE IdInvoice = 1")
