@@ -59,7 +59,7 @@ Friend Class Provider
             myService.SendMessages(pLogin, pPassword, pFromNumber, Number, Message, False)
 
         Catch ex As Exception
-            ' do nothing
+            Throw
         End Try
     End Sub
 

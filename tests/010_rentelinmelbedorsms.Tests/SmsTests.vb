@@ -103,6 +103,15 @@ Public Class SmsTests
     End Sub
 
     <Fact>
+    Public Sub Send_ServiceUnreachable_Throws()
+        Environment.SetEnvironmentVariable("SMS_EXECPATH", "http://localhost:" & FreePort() & "/gsm")
+        Assert.Throws(Of WebException)(Function() melbedor.SmsCommand.Run({"VisualGSMLite", "0171 7654321", "x"}))
+
+        WebRequest.DefaultWebProxy = New WebProxy("http://localhost:" & FreePort())
+        Assert.Throws(Of WebException)(Function() melbedor.SmsCommand.Run({"fourallsms", "0171 7654321", "x"}))
+    End Sub
+
+    <Fact>
     Public Sub Send_MissingProviderDll_SendsNothing()
         Assert.Equal(0, melbedor.SmsCommand.Run({"NoSuchProvider", "0171 7654321", "x"}))
 
