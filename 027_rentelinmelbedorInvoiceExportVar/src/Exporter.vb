@@ -155,7 +155,7 @@ Public Class Exporter
 				 "INNER JOIN PaymentCondition " & _
 				 "ON invoice.IdPaymentCondition = PaymentCondition.IdPaymentCondition INNER JOIN InvoicePayment " & _
 				 "ON invoice.Idinvoice = InvoicePayment.Idinvoice " & _
-				 "WHERE (invoice.Idinvoice IN (SELECT Idinvoice FROM InvoicePayment WHERE IdInvoicePayment IN (" & CommaSeparatedString(Me.IdInvoicePayments) & ")))"
+				 "WHERE (invoice.Idinvoice IN (SELECT Idinvoice FROM InvoicePayment WHERE IdInvoicePayment IN (" & CommaSeparatedString(Me.IdInvoicePayments) & "))) AND InvoicePayment.IdInvoicePayment IN (" & CommaSeparatedString(Me.IdInvoicePayments) & ")"
 
 
 			If Not Me.UseCustomNumber Then
@@ -309,7 +309,7 @@ Public Class Exporter
 		Dim SQL As String = "select" & Environment.NewLine
 		SQL = SQL & vbTab & "InvoiceSum," & Environment.NewLine
 		SQL = SQL & vbTab & "AddressAccount," & Environment.NewLine
-		SQL = SQL & vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=IdInvoice) as InvoiceItemCount," & Environment.NewLine
+		SQL = SQL & vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice) as InvoiceItemCount," & Environment.NewLine
 		SQL = SQL & vbTab & "CustomNumber," & Environment.NewLine
 		' Yields 'True' when any item has account 0 or NULL, and NULL otherwise.
 		SQL = SQL & vbTab & "(select 'True' where exists (select IdInvoiceItem from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice and (ii.IdInvoiceAccount=0 OR ii.IdInvoiceAccount IS NULL))) as MissingInvoiceAccount" & Environment.NewLine

@@ -9,7 +9,8 @@ Public Class VarialExportTests
     <Fact>
     Public Sub ExportWritesFixedWidthBookingLinesWithCountersAndSettings()
         Dim folder As String = ExportDatabase.Create()
-        DataService.ExecuteNonQuery("INSERT INTO InvoiceItem VALUES (3, 1, 'Kabel', 2, 1, 0.19, 10, 1, 1, 1, 1, 0, 1)")
+        DataService.ExecuteNonQuery("INSERT INTO InvoiceItem VALUES (3, 1, 'Kabel', 2, 1, 0.19, 10, 1, 1, 1, 1, 0, 1);" &
+            "INSERT INTO InvoicePayment VALUES (2, 1, '1000', '2024-06-20 00:00:00', 100)")
 
         Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--payments", "1", "--vat", "19", "--set", "Firmennummer (3stellig)=7", "--set", "Steuerschlüssel (max. 3stellig)=9"))
 
@@ -19,6 +20,18 @@ Public Class VarialExportTests
         Assert.All(lines, Sub(line) Assert.StartsWith("ej007", line))
         Assert.All(lines, Sub(line) Assert.Equal("009", line.Substring(160, 3)))
         Assert.Equal({"00000100001", "00000100002", "00000100001"}, lines.Select(Function(line) line.Substring(17, 11)))
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWithoutItemsEndsInItsMessage()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("DELETE FROM InvoiceItem WHERE IdInvoice = 1")
+        Dim output As New StringWriter()
+        Console.SetOut(output)
+
+        Assert.Equal(2, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1"))
+
+        Assert.Contains("An invoice has no invoice items.", output.ToString())
     End Sub
 
     <Fact>
