@@ -23,6 +23,16 @@ Public Class VarialExportTests
     End Sub
 
     <Fact>
+    Public Sub AmountsAreWholeCentsAndTheTaxFieldHoldsTheVat()
+        Dim folder As String = ExportDatabase.Create()
+        DataService.ExecuteNonQuery("UPDATE InvoiceItem SET Price = 10.01, Factor = 1 WHERE IdInvoiceItem = 1")
+
+        Assert.Equal(0, ExportDatabase.Export(GetType(Exporter), folder, "--invoices", "1", "--vat", "19"))
+
+        Assert.Equal("00000000001191-00000000000190+", File.ReadAllLines(Path.Combine(folder, "XXSEQINP"))(0).Substring(115, 30))
+    End Sub
+
+    <Fact>
     Public Sub InvoiceWithoutItemsEndsInItsMessage()
         Dim folder As String = ExportDatabase.Create()
         DataService.ExecuteNonQuery("DELETE FROM InvoiceItem WHERE IdInvoice = 1")
