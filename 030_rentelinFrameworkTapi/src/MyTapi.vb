@@ -66,6 +66,11 @@ Public Class MyTapi
     End Function
 
     Public Sub SetProvider(ByVal strProvider As String)
+        Try
+            If Not intRegisterId = 0 Then oTapi.UnregisterNotifications(intRegisterId)
+        Catch
+        End Try
+        intRegisterId = 0
         oAddress = GetAddress(strProvider)
         Register()
 
@@ -142,11 +147,7 @@ Public Class MyTapi
 
     Public Sub Answer()
         If objCallControl Is Nothing Then Return
-        Try
-            objCallControl.Answer()
-        Catch ex As System.Exception
-
-        End Try
+        objCallControl.Answer()
     End Sub
 
 End Class
