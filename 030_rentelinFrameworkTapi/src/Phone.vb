@@ -61,7 +61,7 @@ Public Class Phone
             Return Me.Settings.blnDebugMode
         End Get
         Set(ByVal value As Boolean)
-            Me.Settings.blnDebugMode = False
+            Me.Settings.blnDebugMode = value
         End Set
     End Property
 
@@ -145,6 +145,9 @@ Public Class Phone
     End Sub
     Private Sub InitialiseTaskBarNotifier()
 
+        If Not TaskBarNotifier Is Nothing Then
+            TaskBarNotifier.Dispose()
+        End If
         TaskBarNotifier = New TaskBarNotifier
         ' Magenta (255,0,255) pixels in the embedded bitmaps are the transparent key color.
         TaskBarNotifier.SetBackgroundBitmap(New Bitmap(GetType(Phone), "melbedor.bmp"), Color.FromArgb(255, 0, 255))
@@ -161,6 +164,7 @@ Public Class Phone
     Public Sub SetProvider(ByVal DeviceId As Integer, ByVal provider As String)
 
         If Me.blnOS5 = True Then
+            Me.Settings.Provider = provider
             Me.oTapiCom.SetProvider(provider)
         Else
             ' Owner privilege is needed to place and handle calls; monitor privilege lets the line
@@ -363,13 +367,17 @@ Public Class Phone
 
     Public Sub Dispose(ByVal disposing As Boolean)
         If Me.blnOS5 Then
-            Me.oTapiCom.ShutDown()
+            If Not Me.oTapiCom Is Nothing Then Me.oTapiCom.ShutDown()
         Else
-            Me.Tapi.Dispose()
+            If Not Me.Tapi Is Nothing Then Me.Tapi.Dispose()
         End If
 
         If Not Me.Form1 Is Nothing Then
             Me.Form1.Dispose()
+        End If
+
+        If Not Me.TaskBarNotifier Is Nothing Then
+            Me.TaskBarNotifier.Dispose()
         End If
 
     End Sub

@@ -43,6 +43,7 @@ Public Class PhoneTests
             Assert.Equal({"0891234"}, handler.Messages)
             Assert.Contains(Application.OpenForms.OfType(Of TaskBarNotifier)(), Function(f) f.Visible)
         End Using
+        Assert.Empty(Application.OpenForms.OfType(Of TaskBarNotifier)())
     End Sub
 
     <Fact>
