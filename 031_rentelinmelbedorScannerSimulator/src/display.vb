@@ -49,10 +49,9 @@ Public Class display
         Dim cCommand() As String = strCommand.Split(lpCommand)
         For Each strCommand2 In cCommand
             If strCommand2 = "" Then Continue For
-            ' Only the first three characters pick the action, so every non-empty piece must be at
-            ' least three characters long. The rest of the piece is ignored unless it is passed to
-            ' a display line.
-            Select Case strCommand2.Substring(0, 3)
+            ' Only the first three characters pick the action; a shorter piece matches no action.
+            ' The rest of the piece is ignored unless it is passed to a display line.
+            Select Case strCommand2.PadRight(3).Substring(0, 3)
                 Case ""
                     Continue For
                 Case "[0q"    'Lese Trigger

@@ -117,7 +117,7 @@ Public Class ScannerApplicationTests
         Assert.EndsWith("BeepGoodRead.wav", rentelin.melbedor.Sound.Played.Single())
 
         OnUi(Function()
-                 _scanner.oSession.ProcessData("001" & Chr(254) & ESC & "[9q" & ESC & "[2K" & ESC & "[1;9H!")
+                 _scanner.oSession.ProcessData("001" & Chr(254) & ESC & "9" & ESC & "[9q" & ESC & "[2K" & ESC & "[1;9H!")
                  Return 0
              End Function)
         Assert.Equal(New String(" "c, 16), Line(2))
