@@ -42,6 +42,12 @@ Partial Public Class ContentHolder_Category
         txtCount.Tag = 0
         txtCaption.FontFamily = New FontFamily(strFontFamily)
         txtCount.FontFamily = New FontFamily(strFontFamily)
+#If SILVERLIGHT Then
+        If oFontStream IsNot Nothing Then
+            txtCaption.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+            txtCount.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+        End If
+#End If
 
         globalfunctions.SetFontFormat(txtCaption, intFontStyle)
         globalfunctions.SetFontFormat(txtCount, intFontStyle)

@@ -56,6 +56,11 @@ Partial Public Class ContentHolder_Item
             Me.imgItem.Visibility = System.Windows.Visibility.Collapsed
         End If
         Me.txtCaption.FontFamily = New System.Windows.Media.FontFamily(strFontFamily)
+#If SILVERLIGHT Then
+        If oFontStream IsNot Nothing Then
+            Me.txtCaption.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+        End If
+#End If
     End Sub
 
     ''' <summary>

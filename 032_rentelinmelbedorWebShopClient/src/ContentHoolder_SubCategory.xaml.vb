@@ -38,6 +38,12 @@ Partial Public Class ContentHoolder_SubCategory
         Me.txtCount.Text = "(0)"
         Me.txtCaption.FontFamily = New System.Windows.Media.FontFamily(strFontFamily)
         Me.txtCount.FontFamily = New System.Windows.Media.FontFamily(strFontFamily)
+#If SILVERLIGHT Then
+        If oFontStream IsNot Nothing Then
+            Me.txtCaption.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+            Me.txtCount.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+        End If
+#End If
 
         SetFontFormat(Me.txtCaption, intFontStyle)
         SetFontFormat(Me.txtCount, intFontStyle)

@@ -66,6 +66,11 @@ Partial Public Class MatrixItem
         Call SetPictureByItem(oItem, lblImage, labNoImage)
 
         'Assign Font Family to TextBlocks
+#If SILVERLIGHT Then
+        If oFontStream IsNot Nothing Then
+            labItemTitle.FontSource = New System.Windows.Documents.FontSource(oFontStream)
+        End If
+#End If
         labItemTitle.FontFamily = New FontFamily(strFontFamily)
 
         'Assign Font Format to TextBlock
