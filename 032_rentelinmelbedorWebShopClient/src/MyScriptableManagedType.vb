@@ -13,8 +13,9 @@ Public Class MyScriptableManagedType
     <ScriptableMember()>
     Public Function ResizeSlShop(ByVal width As Integer, ByVal height As Integer) As Boolean
 
-        ' Nothing is returned, so script callers always receive False.
+        ' Script callers receive True once the resize has been forwarded.
         DirectCast(Application.Current, App).ResizeApp(width, height)
+        Return True
 
     End Function
 
