@@ -192,7 +192,7 @@ Partial Public Class Page
 #Region "Navigation"
     'Click Events
     Private Sub OnClick(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        oActiveButton = CType(sender, FrameworkElement)
+        If oNavigationDispatcher.IsEnabled = False Then oActiveButton = CType(sender, FrameworkElement)
 
 
         ' Clicks that arrive while the show timer is still running an open/close animation are
