@@ -221,7 +221,9 @@ Partial Public Class frmOrderForm_EU
         orderMsg.Zip = Me.txtZipCode.Text
 
         orderMsg.IdCountry = DirectCast(Me.cboCounty.SelectedItem, Country).IdCountry
-        orderMsg.IdStock = DirectCast(Me.cboStock.SelectedItem, rentelin.melbedor.WebShop.Database.Stock).IdStock
+        If Not Me.cboStock.SelectedItem Is Nothing Then
+            orderMsg.IdStock = DirectCast(Me.cboStock.SelectedItem, rentelin.melbedor.WebShop.Database.Stock).IdStock
+        End If
 
         If Me.cboManager.Items.Count > 0 AndAlso Not Me.cboManager.SelectedItem Is Nothing Then
             orderMsg.IdUserManager = DirectCast(Me.cboManager.SelectedItem, rentelin.melbedor.WebShop.Database.ejUser).IdUser
@@ -297,7 +299,7 @@ Partial Public Class frmOrderForm_EU
             Else
                 Dim indexOf_At, indexOf_Point As Integer
                 indexOf_At = Me.txtMail.Text.IndexOf("@")
-                If indexOf_At > 1 Then
+                If indexOf_At > 0 Then
                     indexOf_Point = Me.txtMail.Text.Substring(indexOf_At).IndexOf(".")
                     If indexOf_Point < 0 Then
                         Me.txtMail.Background = New SolidColorBrush(Color.FromArgb(255, 255, 128, 128))
@@ -368,8 +370,12 @@ Partial Public Class frmOrderForm_EU
 
 		Dim sDate, eDate As DateTime
 
-		sDate = DateTime.Parse(Me.cboStartDate.SelectedDate.Value.Year & "/" & Me.cboStartDate.SelectedDate.Value.Month & "/" & Me.cboStartDate.SelectedDate.Value.Day & " " & Me.txtStartDate.Text)
-		eDate = DateTime.Parse(Me.cboEndDate.SelectedDate.Value.Year & "/" & Me.cboEndDate.SelectedDate.Value.Month & "/" & Me.cboEndDate.SelectedDate.Value.Day & " " & Me.txtEndDate.Text)
+		Try
+			sDate = DateTime.Parse(Me.cboStartDate.SelectedDate.Value.Year & "/" & Me.cboStartDate.SelectedDate.Value.Month & "/" & Me.cboStartDate.SelectedDate.Value.Day & " " & Me.txtStartDate.Text)
+			eDate = DateTime.Parse(Me.cboEndDate.SelectedDate.Value.Year & "/" & Me.cboEndDate.SelectedDate.Value.Month & "/" & Me.cboEndDate.SelectedDate.Value.Day & " " & Me.txtEndDate.Text)
+		Catch ex As Exception
+			Return
+		End Try
 
 		If sDate >= eDate Then
 			' The end date moves to the day after the start date and keeps its own time text.
@@ -388,8 +394,12 @@ Partial Public Class frmOrderForm_EU
 
 		Dim sDate, eDate As DateTime
 
-		sDate = DateTime.Parse(Me.cboStartDate.SelectedDate.Value.Year & "/" & Me.cboStartDate.SelectedDate.Value.Month & "/" & Me.cboStartDate.SelectedDate.Value.Day & " " & Me.txtStartDate.Text)
-		eDate = DateTime.Parse(Me.cboEndDate.SelectedDate.Value.Year & "/" & Me.cboEndDate.SelectedDate.Value.Month & "/" & Me.cboEndDate.SelectedDate.Value.Day & " " & Me.txtEndDate.Text)
+		Try
+			sDate = DateTime.Parse(Me.cboStartDate.SelectedDate.Value.Year & "/" & Me.cboStartDate.SelectedDate.Value.Month & "/" & Me.cboStartDate.SelectedDate.Value.Day & " " & Me.txtStartDate.Text)
+			eDate = DateTime.Parse(Me.cboEndDate.SelectedDate.Value.Year & "/" & Me.cboEndDate.SelectedDate.Value.Month & "/" & Me.cboEndDate.SelectedDate.Value.Day & " " & Me.txtEndDate.Text)
+		Catch ex As Exception
+			Return
+		End Try
 
 		If sDate >= eDate Then
 			Me.cboEndDate.SelectedDate = sDate.Date.AddDays(1)
@@ -432,6 +442,7 @@ Partial Public Class frmOrderForm_EU
 			eDate = DateTime.Parse(Me.cboEndDate.SelectedDate.Value.Year & "/" & Me.cboEndDate.SelectedDate.Value.Month & "/" & Me.cboEndDate.SelectedDate.Value.Day & " " & Me.txtEndDate.Text)
 		Catch ex As Exception
 			Me.txtStartDate.SelectAll() : Me.txtStartDate.Focus()
+			Return
 		End Try
 
 		If sDate >= eDate Then

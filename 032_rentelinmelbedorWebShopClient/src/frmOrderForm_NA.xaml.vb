@@ -155,10 +155,12 @@ Partial Public Class frmOrderForm_NA
 
         order.Zip = txtZip.Text
         order.State = txtState.Text
-        ' Requires at least one country and one stock. An empty list leaves SelectedItem as
-        ' Nothing, and reading the id then throws.
+        ' Requires at least one country. An empty list leaves SelectedItem as Nothing, and
+        ' reading the id then throws. Without a stock IdStock stays 0.
         order.IdCountry = DirectCast(cboCounty.SelectedItem, Country).IdCountry
-        order.IdStock = DirectCast(cboStock.SelectedItem, Stock).IdStock
+        If cboStock.SelectedItem IsNot Nothing Then
+            order.IdStock = DirectCast(cboStock.SelectedItem, Stock).IdStock
+        End If
         Return order
     End Function
 #End Region

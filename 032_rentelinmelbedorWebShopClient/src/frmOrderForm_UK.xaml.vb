@@ -29,8 +29,8 @@ Partial Public Class frmOrderForm_UK
         For Each s In db.Stocks
             cboStock.Items.Add(s)
         Next
-        ' Preselecting the first entry keeps SelectedItem set, which GetShopOrderMessage casts
-        ' without checking.
+        ' Preselecting the first entry keeps SelectedItem set, so GetShopOrderMessage sends that
+        ' stock's IdStock.
         If cboStock.Items.Count > 0 Then
             cboStock.SelectedIndex = 0
         End If
@@ -138,9 +138,12 @@ Partial Public Class frmOrderForm_UK
             m.EndDate = cboEndDate.SelectedDate
         End If
         m.Zip = txtZipCode.Text
-        ' With no countries or no stocks, SelectedItem is Nothing and reading the id throws.
+        ' With no countries, SelectedItem is Nothing and reading the id throws. Without a stock
+        ' IdStock stays 0.
         m.IdCountry = CType(cboCounty.SelectedItem, Country).IdCountry
-        m.IdStock = CType(cboStock.SelectedItem, Stock).IdStock
+        If cboStock.SelectedItem IsNot Nothing Then
+            m.IdStock = CType(cboStock.SelectedItem, Stock).IdStock
+        End If
 
         Return m
     End Function
