@@ -96,7 +96,10 @@ Partial Public Class frmOrderForm_EU
         Me.labStreet.Text = locText.GetTextValue(LanguageConstant.Order_Customer_Street)
         Me.labZipCodeCity.FontFamily = fontFam
         Me.labZipCodeCity.Text = locText.GetTextValue(LanguageConstant.Order_Customer_Zip) + ", " + locText.GetTextValue(LanguageConstant.Order_Customer_City)
+        Me.labCountry.FontFamily = fontFam
         Me.labCountry.Text = locText.GetTextValue(LanguageConstant.Order_Customer_Country)
+        Me.cboCounty.FontFamily = fontFam
+        Me.txtComment.FontFamily = fontFam
 
         Me.cboEndDate.FontFamily = fontFam
         Me.cboStartDate.FontFamily = fontFam

@@ -87,7 +87,10 @@ Partial Public Class frmOrderForm_NA
         lblStreet.FontFamily = font
         lblStreet.Text = objLangText.GetTextValue(LanguageConstant.Street)
 
+        labCountry.FontFamily = font
         labCountry.Text = objLangText.GetTextValue(LanguageConstant.Country)
+        cboCounty.FontFamily = font
+        txtComment.FontFamily = font
 
         cboEndDate.FontFamily = font
         cboStartDate.FontFamily = font

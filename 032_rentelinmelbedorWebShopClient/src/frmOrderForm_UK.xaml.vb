@@ -73,6 +73,8 @@ Partial Public Class frmOrderForm_UK
         lblStreet.FontFamily = fontfamily
         lblStreet.Text = locText.GetTextValue(LanguageConstant.LblStreet)
         lblCountry.Text = locText.GetTextValue(LanguageConstant.LblCountry)
+        cboCounty.FontFamily = fontfamily
+        txtComment.FontFamily = fontfamily
         cboStartDate.FontFamily = fontfamily
         cboEndDate.FontFamily = fontfamily
         lblStock.Text = locText.GetTextValue(LanguageConstant.LblPickUpStock)
