@@ -45,9 +45,14 @@ Public Class Session
 
         SerialConnection.Open()
 
-        MessageBuilder = New MessageBuilder(SerialConnection)
+        Try
+            MessageBuilder = New MessageBuilder(SerialConnection)
 
-        GetTestCount()
+            GetTestCount()
+        Catch
+            SerialConnection.Close()
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
@@ -89,7 +94,7 @@ Public Class Session
         SendCommand("prx?n")
 
         ret = Replace(Read, vbCrLf, "")
-        ret = ret.Replace(vbLf, "")
+        ret = (ret & "").Replace(vbLf, "")
 
 
         If ret = "" Then
@@ -125,8 +130,8 @@ Public Class Session
     End Property
 
     ''' <summary>
-    ''' Only unsent output is discarded, and unread input stays buffered. Neither busy-wait has a
-    ''' timeout. The second returns only once a reply byte has arrived.
+    ''' Only unsent output is discarded, and unread input stays buffered. The first busy-wait has no
+    ''' timeout. The second returns once a reply byte has arrived, or throws after ReadTimeout.
     ''' </summary>
     Sub SendCommand(ByVal cmd As String)
         SerialConnection.DiscardOutBuffer()
@@ -141,7 +146,12 @@ Public Class Session
         ' Any command containing "del" counts as a delete. Its reply is not waited for, and
         ' whatever arrived within the 50 ms pause is thrown away.
         If cmd.IndexOf("del") = -1 Then
+            Dim waited As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
             Do While SerialConnection.BytesToRead = 0
+                If waited.ElapsedMilliseconds > SerialConnection.ReadTimeout Then
+                    Throw New TimeoutException()
+                End If
+                System.Threading.Thread.Sleep(1)
             Loop
         Else
             SerialConnection.ReadExisting()

@@ -76,12 +76,25 @@ Public Class SecutestTests
         Dim opening As New Thread(Sub() s = New Session(9))
         opening.IsBackground = True
         opening.Start()
-        ' SendCommand waits for a reply with no time limit; whatever arrives first is taken as the count.
+        ' SendCommand waits up to the port's ReadTimeout (3 s) for a reply; whatever arrives first is taken as the count.
         Assert.False(opening.Join(1500))
         _tester.SendLine("KEY!ON")
         Assert.True(opening.Join(5000))
         Assert.Equal(0, s.TestCount)
         s.Dispose()
+
+        Dim failure As Exception = Nothing
+        opening = New Thread(Sub()
+                                 Try
+                                     s = New Session(9)
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                             End Sub)
+        opening.IsBackground = True
+        opening.Start()
+        Assert.True(opening.Join(5000))
+        Assert.IsType(Of TimeoutException)(failure)
     End Sub
 
     <Fact>
