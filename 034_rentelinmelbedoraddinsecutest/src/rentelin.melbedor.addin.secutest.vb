@@ -68,8 +68,8 @@ Module Module1
     End Sub
     ''' <summary>
     ''' Reads every test through the ODBC Access driver. Each row of the join is one measurement,
-    ''' and rows sharing a Test ID are folded into one clsTest. This works only if all rows of one
-    ''' test come one after another; if they are interleaved, one test yields several entries.
+    ''' and rows sharing a Test ID are folded into one clsTest. The rows are ordered by Test ID, so
+    ''' all rows of one test come one after another.
     ''' </summary>
     Public Sub ReadTestAccessDB(ByVal strAccessDB As String)
         Dim strSQL As String
@@ -77,77 +77,81 @@ Module Module1
         Dim intDBID As Integer
         Dim oadoConnection As New OdbcConnection("Driver={Microsoft Access Driver (*.mdb)};DBQ=" & strAccessDB)
         Dim oCommand As New OdbcCommand("", oadoConnection)
-        Dim oDataReader As OdbcDataReader
+        Dim oDataReader As OdbcDataReader = Nothing
         oTests = New ArrayList
         oadoConnection.Open()
-        oCommand.CommandType = CommandType.Text
-        ' Column indexes used below: 0 Test ID, 1 date, 2 asset, 3 user, 4 description, 5
-        ' comments, 6 test type, 7 value, 8 unit, 9 record passed, 10 test passed.
-        strSQL = "SELECT [Asset Tests].[Test ID], [Asset Tests].[Test Date], Assets.[Asset ID], [Asset Tests].User, Assets.Description, [Asset Tests].Comments, [Asset Test Records].[Test Type], [Asset Test Records].Value, [Asset Test Records].Unit, [Asset Test Records].[Passed Test], [Asset Tests].[Passed Test] FROM Assets INNER JOIN ([Asset Tests] INNER JOIN [Asset Test Records] ON [Asset Tests].[Test ID] = [Asset Test Records].[Test ID]) ON Assets.[Asset Key] = [Asset Tests].[Asset ID]"
-        oCommand.CommandText = strSQL
-        oDataReader = oCommand.ExecuteReader
+        Try
+            oCommand.CommandType = CommandType.Text
+            ' Column indexes used below: 0 Test ID, 1 date, 2 asset, 3 user, 4 description, 5
+            ' comments, 6 test type, 7 value, 8 unit, 9 record passed, 10 test passed.
+            strSQL = "SELECT [Asset Tests].[Test ID], [Asset Tests].[Test Date], Assets.[Asset ID], [Asset Tests].User, Assets.Description, [Asset Tests].Comments, [Asset Test Records].[Test Type], [Asset Test Records].Value, [Asset Test Records].Unit, [Asset Test Records].[Passed Test], [Asset Tests].[Passed Test] FROM Assets INNER JOIN ([Asset Tests] INNER JOIN [Asset Test Records] ON [Asset Tests].[Test ID] = [Asset Test Records].[Test ID]) ON Assets.[Asset Key] = [Asset Tests].[Asset ID] ORDER BY [Asset Tests].[Test ID]"
+            oCommand.CommandText = strSQL
+            oDataReader = oCommand.ExecuteReader
 
-        ' With no rows, oTests stays empty.
-        If oDataReader.Read Then
-            Do
-                Dim o As New clsTest
-                intDBID = oDataReader(0)
+            ' With no rows, oTests stays empty.
+            If oDataReader.Read Then
+                Do
+                    Dim o As New clsTest
+                    intDBID = oDataReader(0)
 
-                o.intId = intDBID
-                o.datDate = oDataReader(1)
-                o.strNumber = oDataReader(2).ToString
-                o.strUser = oDataReader(3).ToString
-                ' The two fields are joined with no separator, so "Kettle" and "cracked" become
-                ' "Kettlecracked".
-                o.strDescription = oDataReader(4).ToString & oDataReader(5).ToString
-                o.blnPass = CInt(oDataReader(10)) = 1
-                ' Consumes rows while the Test ID stays the same. The first row of the next test
-                ' stays current, which is why the outer loop does not call Read again.
-                Do While intDBID = CInt(oDataReader(0))
-                    ' Test types not listed are ignored. Earth Current and Load keep only a value,
-                    ' with no pass flag.
-                    Select Case oDataReader(6).ToString
-                        Case "Visual"
-                            o.blnVisualCheckPass = CInt(oDataReader(9)) = 1
-                        Case "Insulation"
-                            o.strInsulation = oDataReader(7).ToString
-                            o.blnInsulationPass = CInt(oDataReader(9)) = 1
-                        Case "Touch Leakage"
-                            o.strTouchLeakage = oDataReader(7).ToString
-                            o.blnTouchLeakagePass = CInt(oDataReader(9)) = 1
-                        Case "Earth Current"
-                            o.strEarthCurrent = oDataReader(7).ToString
-                        Case "Earth"
-                            o.strEarth = oDataReader(7).ToString
-                            o.blnEarthPass = CInt(oDataReader(9)) = 1
-                        Case "Leakage"
-                            o.strLeakage = oDataReader(7).ToString
-                            o.blnLeakagePass = CInt(oDataReader(9)) = 1
-                        Case "Load"
-                            o.strLoad = oDataReader(7).ToString
-                        Case "Substitute Leakage"
-                            o.strSubLeakage = oDataReader(7).ToString
-                            o.blnSubLeakagePass = CInt(oDataReader(9)) = 1
-                        Case "Flash"
-                            o.strFlash = oDataReader(7).ToString
-                            o.blnFlashPass = CInt(oDataReader(9)) = 1
-                    End Select
-                    ' Remembers the end of the reader so both loops stop and the last test is
-                    ' still added below.
-                    blnFinished = Not oDataReader.Read
+                    o.intId = intDBID
+                    o.datDate = oDataReader(1)
+                    o.strNumber = oDataReader(2).ToString
+                    o.strUser = oDataReader(3).ToString
+                    ' The two fields are joined with no separator, so "Kettle" and "cracked" become
+                    ' "Kettlecracked".
+                    o.strDescription = oDataReader(4).ToString & oDataReader(5).ToString
+                    o.blnPass = CInt(oDataReader(10)) = 1
+                    ' Consumes rows while the Test ID stays the same. The first row of the next test
+                    ' stays current, which is why the outer loop does not call Read again.
+                    Do While intDBID = CInt(oDataReader(0))
+                        ' Test types not listed are ignored. Earth Current and Load keep only a value,
+                        ' with no pass flag.
+                        Select Case oDataReader(6).ToString
+                            Case "Visual"
+                                o.blnVisualCheckPass = CInt(oDataReader(9)) = 1
+                            Case "Insulation"
+                                o.strInsulation = oDataReader(7).ToString
+                                o.blnInsulationPass = CInt(oDataReader(9)) = 1
+                            Case "Touch Leakage"
+                                o.strTouchLeakage = oDataReader(7).ToString
+                                o.blnTouchLeakagePass = CInt(oDataReader(9)) = 1
+                            Case "Earth Current"
+                                o.strEarthCurrent = oDataReader(7).ToString
+                            Case "Earth"
+                                o.strEarth = oDataReader(7).ToString
+                                o.blnEarthPass = CInt(oDataReader(9)) = 1
+                            Case "Leakage"
+                                o.strLeakage = oDataReader(7).ToString
+                                o.blnLeakagePass = CInt(oDataReader(9)) = 1
+                            Case "Load"
+                                o.strLoad = oDataReader(7).ToString
+                            Case "Substitute Leakage"
+                                o.strSubLeakage = oDataReader(7).ToString
+                                o.blnSubLeakagePass = CInt(oDataReader(9)) = 1
+                            Case "Flash"
+                                o.strFlash = oDataReader(7).ToString
+                                o.blnFlashPass = CInt(oDataReader(9)) = 1
+                        End Select
+                        ' Remembers the end of the reader so both loops stop and the last test is
+                        ' still added below.
+                        blnFinished = Not oDataReader.Read
+                        If blnFinished = True Then
+                            Exit Do
+                        End If
+                    Loop
+                    oTests.Add(o)
                     If blnFinished = True Then
                         Exit Do
                     End If
                 Loop
-                oTests.Add(o)
-                If blnFinished = True Then
-                    Exit Do
-                End If
-            Loop
-        End If
-
-        oDataReader.Close()
-        oadoConnection.Close()
+            End If
+        Finally
+            If oDataReader IsNot Nothing Then
+                oDataReader.Close()
+            End If
+            oadoConnection.Close()
+        End Try
     End Sub
 
 End Module

@@ -109,8 +109,8 @@ Public Class SecutestTests
                 New Object() {"INSERT INTO [Asset Tests] VALUES (?, ?, ?, ?, ?, ?)", 10, 1, "2024-03-05 10:11:00", "Meier", " ok", 1},
                 New Object() {"INSERT INTO [Asset Tests] VALUES (?, ?, ?, ?, ?, ?)", 11, 1, "2024-04-02 09:00:00", "Meier", " Kabel", 0},
                 New Object() {"INSERT INTO [Asset Test Records] VALUES (?, ?, ?, ?, ?)", 10, "Earth", "0.12", "Ohm", 1},
-                New Object() {"INSERT INTO [Asset Test Records] VALUES (?, ?, ?, ?, ?)", 10, "Load", "2.3", "kVA", 1},
                 New Object() {"INSERT INTO [Asset Test Records] VALUES (?, ?, ?, ?, ?)", 11, "Visual", "", "", 0},
+                New Object() {"INSERT INTO [Asset Test Records] VALUES (?, ?, ?, ?, ?)", 10, "Load", "2.3", "kVA", 1},
                 New Object() {"INSERT INTO [Asset Test Records] VALUES (?, ?, ?, ?, ?)", 11, "Earth", "1.50", "Ohm", 0}}
             For Each row In rows
                 Dim cmd As New OdbcCommand(CStr(row(0)), db)
