@@ -118,8 +118,8 @@ Partial Class frmMain
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.CancelButton = Me.cmdClose
         Me.ClientSize = New System.Drawing.Size(494, 300)
-        Me.Controls.Add(Me.pnlInfo)
         Me.Controls.Add(Me.lblInfoNoFWEnabled)
+        Me.Controls.Add(Me.pnlInfo)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.cmdClose)

@@ -161,6 +161,14 @@ Public Class FirewallConfigTests
     End Sub
 
     <Fact>
+    Public Sub FirewallOff_ShowsItsMessageOverThePanels()
+        File.WriteAllText(Environment.GetEnvironmentVariable("HNETCFG_STATE"), "<FwProfile><FirewallEnabled>false</FirewallEnabled></FwProfile>")
+        Dim form As frmMain = StartProgram()
+
+        Assert.Same(form.lblInfoNoFWEnabled, OnUi(form, Function() form.GetChildAtPoint(form.lblInfoNoFWEnabled.Location + New Drawing.Size(8, 8))))
+    End Sub
+
+    <Fact>
     Public Sub OlderWindows_StopsWithMessage()
         SetBuildLab("2600.xpclient.010817-1148")
         Dim box As Form = StartProgram()
