@@ -28,6 +28,7 @@ Partial Public Class frmMain
         ' still-missing settings are shown.
         For Each oCtrl In oColInfos
             pnlInfo.Controls.Remove(oCtrl)
+            oCtrl.Dispose()
         Next
         oColInfos = New Collection
 
