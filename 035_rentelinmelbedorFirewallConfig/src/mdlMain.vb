@@ -127,6 +127,7 @@ Module mdlMain
 
         ReVersion = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows NT\CurrentVersion", False)
         strVersion = ReVersion.GetValue("BuildLab").ToString
+        ReVersion.Close()
         arrVersion = strVersion.Split(".".ToCharArray)
         ' Expects BuildLab to have at least three dot-separated parts, the third starting with
         ' digits before any "-". For example "1.x.50000-1" gives 50000, which is not below

@@ -71,7 +71,9 @@ Public Class SqlConfig
             Return ""
         Else
             'Port auslesen
-            Return oReg.GetValue("TcpPort").ToString
+            Using oReg
+                Return oReg.GetValue("TcpPort").ToString
+            End Using
         End If
     End Function
 
