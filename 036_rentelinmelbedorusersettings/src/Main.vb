@@ -33,19 +33,22 @@ Module Main
         'Datei erstellen
         z = New C1ZipFile
         z.Open(exportFile.FullName)
+        Try
+            'DV anmelden
+            di = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\rentelin software\melbedor 4.0")
 
-        'DV anmelden
-        di = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\rentelin software\melbedor 4.0")
-
-        ' Only files directly in the folder are packed, not subfolders. A missing folder throws
-        ' here.
-        For Each fi In di.GetFiles
-            ' This changes the attributes of the user's own files, not only of the archived
-            ' copies.
-            fi.Attributes = FileAttributes.Normal
-            ' ImportConfig extracts only entries containing "user/".
-            z.Entries.Add(fi.FullName, "user/" & fi.Name)
-        Next
+            ' Only files directly in the folder are packed, not subfolders. A missing folder throws
+            ' here.
+            For Each fi In di.GetFiles
+                ' This changes the attributes of the user's own files, not only of the archived
+                ' copies.
+                fi.Attributes = FileAttributes.Normal
+                ' ImportConfig extracts only entries containing "user/".
+                z.Entries.Add(fi.FullName, "user/" & fi.Name)
+            Next
+        Finally
+            z.Close()
+        End Try
 
     End Sub
 
@@ -73,29 +76,32 @@ Module Main
 
         'Datei öffnen
         z.Open(fl.FullName)
-
-        'DV anmelden
-        di = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\rentelin software\melbedor 4.0")
-        If di.Exists = False Then
-            di.Create()
-        End If
-
-        ' The trailing separator keeps a sibling folder like "melbedor 4.0x" from passing the
-        ' prefix test below.
-        Dim baseDir As String = Path.GetFullPath(di.FullName).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-        Dim target As String
-
-        For Each ze In z.Entries
-            If ze.FileName.IndexOf("user/") > -1 Then
-                target = Path.GetFullPath(di.FullName & "\" & ze.FileName.Replace("user/", ""))
-                ' Entries whose resolved path leaves the settings folder, such as "user/../x", are
-                ' skipped.
-                If Not target.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) Then
-                    Continue For
-                End If
-                z.Entries.Extract(ze.FileName, target)
+        Try
+            'DV anmelden
+            di = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\rentelin software\melbedor 4.0")
+            If di.Exists = False Then
+                di.Create()
             End If
-        Next
+
+            ' The trailing separator keeps a sibling folder like "melbedor 4.0x" from passing the
+            ' prefix test below.
+            Dim baseDir As String = Path.GetFullPath(di.FullName).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+            Dim target As String
+
+            For Each ze In z.Entries
+                If ze.FileName.IndexOf("user/") > -1 Then
+                    target = Path.GetFullPath(di.FullName & "\" & ze.FileName.Replace("user/", ""))
+                    ' Entries whose resolved path leaves the settings folder, such as "user/../x", are
+                    ' skipped.
+                    If Not target.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) Then
+                        Continue For
+                    End If
+                    z.Entries.Extract(ze.FileName, target)
+                End If
+            Next
+        Finally
+            z.Close()
+        End Try
 
     End Sub
 End Module

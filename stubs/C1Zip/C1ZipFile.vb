@@ -19,6 +19,11 @@ Public Class C1ZipFile
             Return New C1ZipEntryCollection(_fileName)
         End Get
     End Property
+
+    ''' <summary>Breaks the connection to the archive; the file itself is closed after each call.</summary>
+    Public Sub Close()
+        _fileName = Nothing
+    End Sub
 End Class
 
 Public Class C1ZipEntry
