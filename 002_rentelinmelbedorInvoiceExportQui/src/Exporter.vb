@@ -51,7 +51,7 @@ Public Class Exporter
             sql = "select" & Environment.NewLine
             sql &= vbTab & "InvoiceSum, VatType2InvoiceAccount.VatAccount, InvoicePayment.IdInvoicePayment, InvoicePayment.CashAccount, " & Environment.NewLine
             sql &= vbTab & "Invoice.IdInvoice, AddressAccount, PaymentCondition.Caption AS [PaymentCondition], Address.Company, Address.Firstname, Address.Surname, Address.Phone, Address.Fax, Address.PhoneMobile AS [Mobile], Address.EMail, Address.Comment AS [Notes], Salutation.Caption AS [Salutation], " & Environment.NewLine
-            sql &= vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=IdInvoice) as InvoiceItemCount," & Environment.NewLine
+            sql &= vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice) as InvoiceItemCount," & Environment.NewLine
             sql &= vbTab & "Invoice.CustomNumber, Invoice.Name1, Invoice.Number,InvoiceAccount.Caption AS [AccountName], InvoiceAccountP.Caption AS [PAccountName], VatType.Caption AS [TaxGroupName], VatType.IdVatType, " & Environment.NewLine
             sql &= vbTab & "(select 'True' where not exists (select IdInvoiceItem from InvoiceItem ii INNER JOIN VatType2InvoiceAccount ON VatType2InvoiceAccount.IdInvoiceAccount = ii.IdInvoiceAccount AND Invoice.IdVatType = VatType2InvoiceAccount.IdVatType where ii.IdInvoice=Invoice.IdInvoice)) as MissingInvoiceAccount" & Environment.NewLine
             sql &= "FROM" & Environment.NewLine

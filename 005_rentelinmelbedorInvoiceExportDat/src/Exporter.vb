@@ -53,7 +53,7 @@ Public Class Exporter
         sql = sql & vbTab & "Caption," & Environment.NewLine
         sql = sql & vbTab & "InvoiceSum," & Environment.NewLine
         sql = sql & vbTab & "AddressAccount," & Environment.NewLine
-        sql = sql & vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=IdInvoice) as InvoiceItemCount," & Environment.NewLine
+        sql = sql & vbTab & "(select count(IdInvoiceItem) from InvoiceItem ii where ii.IdInvoice=Invoice.IdInvoice) as InvoiceItemCount," & Environment.NewLine
         sql = sql & vbTab & "CustomNumber," & Environment.NewLine
         ' Yields 'True' only when none of the invoice's items has an account mapped for the
         ' invoice's VAT type. One mapped item is enough to leave it NULL.
