@@ -106,7 +106,7 @@ Public Class MyTapi
         If TapiEvent = TAPI_EVENT.TE_CALLNOTIFICATION Then
             Dim objCallNotificationEvent As ITCallNotificationEvent = CType(pEvent, ITCallNotificationEvent)
             gobjReceivedCallInfo = objCallNotificationEvent.Call
-            If gobjReceivedCallInfo.CallState = 4 Then
+            If gobjReceivedCallInfo.CallState = CALL_STATE.CS_OFFERING Then
                 ' The incoming call becomes the current call, so Answer and HangUp act on it.
                 objCallControl = CType(gobjReceivedCallInfo, ITBasicCallControl)
                 Dim strNumber As String = ""
@@ -142,7 +142,7 @@ Public Class MyTapi
     Public Sub HangUp()
         ' Does nothing until a call has been dialled or received.
         If objCallControl Is Nothing Then Return
-        objCallControl.Disconnect(0)
+        objCallControl.Disconnect(DISCONNECT_CODE.DC_NORMAL)
     End Sub
 
     Public Sub Answer()
