@@ -57,12 +57,12 @@ Public Class frmMain
 
     End Sub
  
-    Private Sub Label1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblScan.Click
+    Private Sub lblScan_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblScan.Click
       
     End Sub
 
 
-    Private Sub Label1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblScan.MouseMove
+    Private Sub lblScan_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblScan.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Converts the screen cursor Y into form client coordinates. Height minus
             ' ClientSize.Height is the title bar and border height. Example: Top 100, Height 805,
