@@ -22,7 +22,7 @@ Partial Public Class frmMain
         Me.Visible = False
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If pblnSimulation Then
             Me.lblInfo.Text = "Scannersimulator wird initialisiert."
         Else
@@ -35,7 +35,7 @@ Partial Public Class frmMain
         Me.oTimer.Enabled = True
     End Sub
 
-    Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub frmMain_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' The form can close before the timer fires, leaving no session.
         If (oSession Is Nothing) Then
             Return
