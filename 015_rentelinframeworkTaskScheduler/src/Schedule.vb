@@ -652,11 +652,9 @@ Public NotInheritable Class TaskCollection : Inherits ReadOnlyCollectionBase : I
 	<ComVisible(False)> _
 	Public Overloads ReadOnly Property Item(ByVal name As String) As Task
 		Get
-			Dim tempTask As ITask
 			' Loads the job fresh on every call. Edits made on one returned Task are not seen
 			' by another until they are saved and the task is reloaded.
-			tempTask = m_SchedulingAgent.Activate(name, IID_ITask)
-			Return New Task(name, tempTask)
+			Return New Task(name, m_SchedulingAgent.Activate(name, IID_ITask))
 		End Get
 	End Property
 
@@ -664,9 +662,7 @@ Public NotInheritable Class TaskCollection : Inherits ReadOnlyCollectionBase : I
 		Get
 			' index refers to the names list as of the last Refresh, not to the live folder.
 			Dim name As String = CType(InnerList(index), String)
-			Dim tempTask As ITask
-			tempTask = m_SchedulingAgent.Activate(name, IID_ITask)
-			Return New Task(name, tempTask)
+			Return New Task(name, m_SchedulingAgent.Activate(name, IID_ITask))
 		End Get
 	End Property
 
@@ -1309,8 +1305,7 @@ Public NotInheritable Class TriggerCollection : Inherits ReadOnlyCollectionBase 
 		For idx = 0 To count - 1
 			' Each new Trigger hooks the task's SaveChanges event; Trigger.Dispose removes
 			' that hook.
-			Dim tempTriggerObject As ITaskTrigger = tempTaskObj.GetTrigger(idx)
-			InnerList.Add(New Trigger(tempTriggerObject, m_Task, idx))
+			InnerList.Add(New Trigger(tempTaskObj.GetTrigger(idx), m_Task, idx))
 		Next
 	End Sub
 
