@@ -82,8 +82,7 @@ Public Class TestResult
     ''' text throws InvalidCastException.
     ''' </summary>
     Friend Shared Function GetIndex(ByVal message As Message) As Integer
-        Dim IndexString As String = message.ToString.Split(":")(0)
-        Return CInt(IndexString)
+        Return CInt(message.ToString.Split(":")(0))
     End Function
 
     Public ReadOnly Property Index() As Integer
