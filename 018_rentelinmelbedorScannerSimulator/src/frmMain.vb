@@ -136,7 +136,6 @@ Public Class frmMain
         oSes.ButtonPress(Button, ScannerId)
     End Sub
     Sub FillfgdStockType()
-        Dim da As New SqlClient.SqlDataAdapter
         Dim ds As New DataSet
         ' The search text is wrapped in % wildcards, so an empty box passes "%%".
         ds = rentelin.Framework.Data.DataService.ExecuteDataSet("ScanSimShowStockType", "%" & txtSearchStockType.Text & "%")
@@ -149,7 +148,6 @@ Public Class frmMain
 
     End Sub
     Sub FillfgdStockItem(ByVal IdStockType As String)
-        Dim da As New SqlClient.SqlDataAdapter
         Dim ds As New DataSet
         Dim lngIdStockType As Long
         ' If parsing fails, the id stays 0. Only the parsed number is put into the query text.
@@ -163,7 +161,6 @@ Public Class frmMain
 
     End Sub
     Sub FillfgdJobs()
-        Dim da As New SqlClient.SqlDataAdapter
         Dim ds As New DataSet
         ds = rentelin.Framework.Data.DataService.ExecuteDataSet("ScanSimShowJobs", "%" & txtSearchJobs.Text & "%")
         fgdJobs.DataSource = ds.Tables(0)
