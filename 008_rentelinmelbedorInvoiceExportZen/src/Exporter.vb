@@ -14,16 +14,16 @@ Public Class Exporter
 
     Dim WithEvents Application As VellaVan.Application
     Dim strOutputFileName As String = ""
-    Private blnNewAddresss As Boolean = False
-    Private strAddresssXML As String = ""
+    Private blnNewAddresses As Boolean = False
+    Private strAddressesXML As String = ""
     ''' <summary>
     ''' Always keeps one spare slot at the end: an ID is written into the last slot and the array
     ''' then grows by one. After queueing addresses 7 and 9 it holds {7, 9, 0}. The trailing 0 never
-    ''' causes a false match because CheckAddresssExist returns early for IdAddress 0.
+    ''' causes a false match because CheckAddressExist returns early for IdAddress 0.
     ''' </summary>
-    Private intImportedAddresss(0) As Integer
+    Private intImportedAddresses(0) As Integer
 
-    Private oZenvatoAddresss() As String
+    Private oZenvatoAddresses() As String
     Private oZenvatoAccounts() As String
     Private oZenvatoEmployees() As String
     Private oZenvatoSalesTaxes() As String
@@ -95,7 +95,7 @@ Public Class Exporter
 
         ' Each list is fetched once and then cached. Export clears only the customer and account
         ' lists, so employees and sales tax codes are not re-read for the life of this object.
-        If oZenvatoAddresss Is Nothing Then GetZenvatoAddresss()
+        If oZenvatoAddresses Is Nothing Then GetZenvatoAddresses()
         If oZenvatoAccounts Is Nothing Then GetZenvatoAccounts()
         If oZenvatoEmployees Is Nothing Then GetZenvatoEmployees()
         If oZenvatoSalesTaxes Is Nothing Then GetZenvatoSalesTaxes()
@@ -117,7 +117,7 @@ Public Class Exporter
                 If intInvoice = 0 OrElse intInvoice <> dataReader("IdInvoice") Then
                     Validate(dataReader)
                     'Adresse -> Debitor
-                    CheckAddresssExist(dataReader("AddressAccount").ToString, CType(dataReader("IdAddress"), Integer))
+                    CheckAddressExist(dataReader("AddressAccount").ToString, CType(dataReader("IdAddress"), Integer))
                     CheckEmployeeExist(dataReader("SalesMan").ToString)
                     CheckSalesTaxExist(dataReader("VatCaption").ToString)
                 End If
@@ -132,11 +132,11 @@ Public Class Exporter
 
         ' Customers queued during the checks are imported here, inside Validate, so they exist in
         ' Zenvato before Export imports the invoices that follow.
-        If blnNewAddresss Then
-            blnNewAddresss = False
-            strAddresssXML &= "</PAW_Customers>"
-            ImportAddresss()
-            strAddresssXML = ""
+        If blnNewAddresses Then
+            blnNewAddresses = False
+            strAddressesXML &= "</PAW_Customers>"
+            ImportAddresses()
+            strAddressesXML = ""
         End If
 
     End Sub
@@ -145,12 +145,12 @@ Public Class Exporter
     ''' The queued XML is parsed before saving, so malformed customer XML throws here before
     ''' Zenvato sees it. Each call writes a new GUID-named file in the temp folder.
     ''' </summary>
-    Private Sub ImportAddresss()
+    Private Sub ImportAddresses()
         Dim eImporter As VellaVan.Import
         Dim oXML As XmlDocument = New XmlDocument()
         Dim strFileName As String = System.IO.Path.GetTempPath & "\" & Guid.NewGuid.ToString & ".xml"
 
-        oXML.LoadXml(strAddresssXML)
+        oXML.LoadXml(strAddressesXML)
         oXML.Save(strFileName)
 
         eImporter = CType(Application.CreateImporter(PeachwIEObj.peachwIEObj_Customer), VellaVan.Import)
@@ -331,12 +331,12 @@ Public Class Exporter
     End Sub
 
 
-    Private Sub CheckAddresssExist(ByVal strAddressAccount As String, ByVal intIdAddress As Integer)
+    Private Sub CheckAddressExist(ByVal strAddressAccount As String, ByVal intIdAddress As Integer)
         If strAddressAccount.Length = 0 OrElse intIdAddress = 0 Then Exit Sub
 
         ' An address is queued for creation only when its AddressAccount is not among the customer
         ' IDs exported from Zenvato and it has not been queued already.
-        If Not StringExistsInArray(strAddressAccount, oZenvatoAddresss) AndAlso Not IntegerExistsInArray(intIdAddress, intImportedAddresss) Then
+        If Not StringExistsInArray(strAddressAccount, oZenvatoAddresses) AndAlso Not IntegerExistsInArray(intIdAddress, intImportedAddresses) Then
             Dim oAddress As New ObjectModel.Address(intIdAddress)
             ' Validate(dataReader) has already rejected a DBNull debtor number. This line also
             ' skips an empty one, so no customer is created without an ID.
@@ -344,16 +344,16 @@ Public Class Exporter
 
             ' Writing into the spare slot before growing keeps the spare-slot rule, and it stops
             ' the same address from being queued twice during this object's life.
-            intImportedAddresss(intImportedAddresss.Length - 1) = intIdAddress
-            ReDim Preserve intImportedAddresss(intImportedAddresss.Length)
+            intImportedAddresses(intImportedAddresses.Length - 1) = intIdAddress
+            ReDim Preserve intImportedAddresses(intImportedAddresses.Length)
 
             Dim oSB As New StringBuilder()
-            blnNewAddresss = True
+            blnNewAddresses = True
 
 
             ' The root element is opened only with the first queued customer. Validate closes it
             ' with </PAW_Customers> just before the import.
-            If strAddresssXML.Length = 0 Then
+            If strAddressesXML.Length = 0 Then
                 oSB.Append("<PAW_Customers xmlns:paw=""urn:schemas-zenvato-com/paw8.02-datatypes"" xmlns:xsi=""http://www.w3.org/2000/10/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2000/10/XMLSchema-datatypes"">")
                 oSB.Append(Environment.NewLine)
             End If
@@ -453,7 +453,7 @@ Public Class Exporter
             oSB.Append("</PAW_Customer>")
             oSB.Append(Environment.NewLine)
 
-            strAddresssXML &= oSB.ToString
+            strAddressesXML &= oSB.ToString
         End If
 
     End Sub
@@ -465,7 +465,7 @@ Public Class Exporter
         Application = Nothing
     End Sub
 
-    Private strAddresssFileName As String = ""
+    Private strAddressesFileName As String = ""
     Private strAccountsFileName As String = ""
     Private strEmployeeFileName As String = ""
     Private strSalesTaxesFileName As String = ""
@@ -473,18 +473,18 @@ Public Class Exporter
     ''' <summary>
     ''' The export file gets a GUID name in the temp folder and is deleted once it has been read.
     ''' </summary>
-    Private Sub GetZenvatoAddresss()
-        strAddresssFileName = System.IO.Path.GetTempPath & "\" & Guid.NewGuid.ToString & ".csv"
+    Private Sub GetZenvatoAddresses()
+        strAddressesFileName = System.IO.Path.GetTempPath & "\" & Guid.NewGuid.ToString & ".csv"
 
         eExporter = CType(Application.CreateExporter(PeachwIEObj.peachwIEObj_Customer), VellaVan.Export)
         eExporter.ClearExportFieldList()
         'Zenvato Id (= Debitor number)
         eExporter.AddToExportFieldList(0)
-        eExporter.SetFilename(strAddresssFileName)
+        eExporter.SetFilename(strAddressesFileName)
         eExporter.SetFileType(PeachwIEFileType.peachwImpExpFileTypeDelimited)
         eExporter.Export()
 
-        oZenvatoAddresss = GetArrayFromTextFile(strAddresssFileName)
+        oZenvatoAddresses = GetArrayFromTextFile(strAddressesFileName)
     End Sub
 
     Private Sub GetZenvatoInvoices()
@@ -495,7 +495,7 @@ Public Class Exporter
         eExporter = CType(Application.CreateExporter(PeachwIEObj.peachwIEObj_SalesInvoice), VellaVan.Export)
         eExporter.ClearExportFieldList()
         eExporter.AddToExportFieldList(15)
-        eExporter.SetFilename(strAddresssFileName)
+        eExporter.SetFilename(strAddressesFileName)
         eExporter.SetFileType(PeachwIEFileType.peachwImpExpFileTypeXML)
         eExporter.Export()
     End Sub
@@ -725,9 +725,9 @@ Public Class Exporter
 
         ' The customer and account lists are dropped so the next Validate reads them again,
         ' including customers imported in this run. The employee and tax lists stay cached.
-        oZenvatoAddresss = Nothing
+        oZenvatoAddresses = Nothing
         oZenvatoAccounts = Nothing
-        blnNewAddresss = False
+        blnNewAddresses = False
     End Sub
 
     Private _Result As System.IO.FileInfo
