@@ -183,14 +183,14 @@ Public Class ZenvatoRecord
     ''' </summary>
     Public ReadOnly Property FormattedDiscount() As String
         Get
-            Dim dblActualPercent As Decimal
+            Dim decActualPercent As Decimal
             If FirstPercent >= NextPercent Then
-                dblActualPercent = FirstPercent
+                decActualPercent = FirstPercent
             Else
-                dblActualPercent = NextPercent
+                decActualPercent = NextPercent
             End If
 
-            Return RoundArithmetic(Math.Abs(CType(Me.InvoiceSum, Double)) * CType(dblActualPercent, Double) / 100, 2).ToString
+            Return RoundArithmetic(Math.Abs(CType(Me.InvoiceSum, Double)) * CType(decActualPercent, Double) / 100, 2).ToString
 
         End Get
     End Property
