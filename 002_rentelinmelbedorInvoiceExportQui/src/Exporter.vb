@@ -76,15 +76,15 @@ Public Class Exporter
 
         Dim dataReader As IDataReader = Nothing
 
-        ' cmp holds the IdInvoice of the previous row. It is 0 before the first row.
-        Dim cmp As String = 0
+        ' previousId holds the IdInvoice of the previous row. It is 0 before the first row.
+        Dim previousId As String = 0
         Try
             dataReader = DataService.ExecuteReader(sql)
             ' All checks below run between BeginSession and EndSession. The Finally ends the
             ' session even when a check throws.
             BeginSession
             While (dataReader.Read())
-                If cmp = 0 OrElse cmp <> dataReader.Item("IdInvoice") Then
+                If previousId = 0 OrElse previousId <> dataReader.Item("IdInvoice") Then
 
                     ' The per-invoice checks run only on the first row of each IdInvoice. The
                     ' query returns one row per item and payment combination, so the rows of one
@@ -132,7 +132,7 @@ Public Class Exporter
                 If dataReader.Item("AddressAccount") IsNot DBNull.Value Then
                     CheckAccount(CStr(dataReader.Item("AddressAccount")), "", ENAccountType.atAccountsReceivable)
                 End If
-                cmp = dataReader.Item("IdInvoice")
+                previousId = dataReader.Item("IdInvoice")
             End While
         Finally
             dataReader.Close()
@@ -189,14 +189,14 @@ Public Class Exporter
         Dim purchaseInvoiceSQL As String = GetPurchaseInvoiceSQL
         Dim dataReader As IDataReader = Nothing
 
-        Dim cmp As String = 0
+        Dim previousId As String = 0
         Dim invoiceNr As String = ""
         Try
             dataReader = DataService.ExecuteReader(purchaseInvoiceSQL)
             BeginSession()
             While (dataReader.Read())
-                ' cmp holds the previous IdPurchaseInvoice. It is 0 before the first row.
-                If cmp = 0 OrElse cmp <> dataReader.Item("IdPurchaseInvoice") Then
+                ' previousId holds the previous IdPurchaseInvoice. It is 0 before the first row.
+                If previousId = 0 OrElse previousId <> dataReader.Item("IdPurchaseInvoice") Then
 
                     ValidatePI(dataReader)
                     'Validate Tax group
@@ -241,7 +241,7 @@ Public Class Exporter
                     Throw New ValidationException("The Address '" & dataReader.Item("Company").ToString & "' has no Debtor- or Vendornumer. Please check it in melbedor Master Data -> Address")
                 End If
 
-                cmp = dataReader.Item("IdPurchaseInvoice")
+                previousId = dataReader.Item("IdPurchaseInvoice")
             End While
         Finally
             dataReader.Close()
@@ -249,8 +249,8 @@ Public Class Exporter
         End Try
         ' Runs after the reader is closed and the session ended. A count of 0 stops the export
         ' with InvoiceItemsMissing.
-        Dim cou As Integer = CInt(DataService.ExecuteScalar("SELECT ISNULL(COUNT(*), 0) FROM PurchaseInvoiceItem WHERE IdPurchaseInvoice IN (" & CommaSeparatedString(IdPurchaseInvoices) & ") GROUP BY IdPurchaseInvoice "))
-        If cou = 0 Then
+        Dim itemCount As Integer = CInt(DataService.ExecuteScalar("SELECT ISNULL(COUNT(*), 0) FROM PurchaseInvoiceItem WHERE IdPurchaseInvoice IN (" & CommaSeparatedString(IdPurchaseInvoices) & ") GROUP BY IdPurchaseInvoice "))
+        If itemCount = 0 Then
             Throw New ValidationException(e_ValidationError.InvoiceItemsMissing)
         End If
     End Sub
