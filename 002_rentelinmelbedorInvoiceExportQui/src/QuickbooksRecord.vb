@@ -1238,14 +1238,14 @@ Public Class QuickbooksRecord
         Dim versionList As IBSTRList = hostRet.SupportedQBXMLVersionList
 
         Dim i As Long
-        Dim j As Double
-        Dim f As Double
-        f = 0.0
+        Dim versionNumber As Double
+        Dim highestVersion As Double
+        highestVersion = 0.0
         For i = 0 To versionList.Count - 1
             ' Val reads the leading number, so "4.1" gives 4.1.
-            j = Val(versionList.GetAt(i))
-            If (j > f) Then
-                f = j
+            versionNumber = Val(versionList.GetAt(i))
+            If (versionNumber > highestVersion) Then
+                highestVersion = versionNumber
                 latestVersion = versionList.GetAt(i)
             End If
         Next i
