@@ -375,7 +375,7 @@ Public Class Exporter
     ''' that concatenate it get Double's string form.
     ''' </summary>
     Public Function RoundArithmetic(ByVal value As Decimal, ByVal DecimalPlaces As Integer) As Double
-        Return CType(System.Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero), Double)
+        Return System.Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero)
     End Function
 
     Private ReadOnly Property TotalRecords() As Integer
