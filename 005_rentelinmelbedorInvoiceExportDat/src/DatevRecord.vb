@@ -211,7 +211,7 @@ Public Class DatevRecord
     Public Function GetMask() As ArrayList
         Dim retVal As New ArrayList()
         Dim byteArray(0) As Byte
-        Dim onlyNumbers As New ArrayList()
+        Dim unmaskedChars As New ArrayList()
         For i As Integer = 0 To 255
             byteArray(0) = CByte(i)
             Select Case i
@@ -219,7 +219,7 @@ Public Class DatevRecord
 
                     retVal.Add(Exporter.Encoding.GetChars(byteArray)(0))
                 Case Else
-                    onlyNumbers.Add(Exporter.Encoding.GetChars(byteArray)(0))
+                    unmaskedChars.Add(Exporter.Encoding.GetChars(byteArray)(0))
             End Select
         Next
 
