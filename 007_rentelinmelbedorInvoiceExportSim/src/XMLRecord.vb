@@ -113,7 +113,7 @@ Public Class XMLRecord
 	''' AwayFromZero rounds 0.125 to 0.13, where the default would give 0.12.
 	''' </summary>
 	Public Function RoundArithmetic(ByVal value As Decimal, ByVal DecimalPlaces As Integer) As Double
-		Return Convert.ToDouble(Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero))
+		Return Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero)
 	End Function
 
 	Public ReadOnly Property FormattedDateValues() As String
