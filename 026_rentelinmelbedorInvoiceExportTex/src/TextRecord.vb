@@ -110,7 +110,7 @@ Public Class TextRecord
         '3.45  ->  3.5
         ' 3.44  ->  3.4
 
-        Return CDbl(Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero))
+        Return Math.Round(value, DecimalPlaces, MidpointRounding.AwayFromZero)
 
     End Function
 
