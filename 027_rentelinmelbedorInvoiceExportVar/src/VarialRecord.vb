@@ -24,7 +24,7 @@ Public Class VarialRecord
         Me.Type = textRecordType
         Me.VatFactor = CDec(datareader("VatFactor"))
 
-        Me.InvoiceType = CType(CInt(datareader("IdInvoiceType")), InvoiceType)
+        Me.InvoiceType = CType(datareader("IdInvoiceType"), InvoiceType)
 
 
         ' Credits keep the stored sign and everything else is negated. Net 100 on an ordinary
@@ -90,9 +90,9 @@ Public Class VarialRecord
             ' The amount is in cents and always positive. Invoices add VAT: a price of -100 with
             ' VatFactor 19 gives 100 × 1.19 × 100 = 11900. Payments are taken without VAT.
             If Me.Type = RecordType.Type_Invoice Then
-                Return CStr(RoundArithmetic(CDbl(Math.Abs(Me.Price) * (1 + Me.VatFactor / 100) * 100), 0))
+                Return CStr(RoundArithmetic(Math.Abs(Me.Price) * (1 + Me.VatFactor / 100) * 100, 0))
             Else
-                Return CStr(RoundArithmetic(CDbl(Math.Abs(Me.Price) * 100), 2))
+                Return CStr(RoundArithmetic(Math.Abs(Me.Price) * 100, 2))
             End If
         End Get
     End Property
@@ -131,7 +131,7 @@ Public Class VarialRecord
             Else
                 decPercent = Me.NextPercent
             End If
-            Return RoundArithmetic(Math.Abs(CDbl(Me.FormattedVatInlcusivePrice)) * CDbl(decPercent) / 100, 2).ToString
+            Return RoundArithmetic(Math.Abs(CDbl(Me.FormattedVatInlcusivePrice)) * decPercent / 100, 2).ToString
 
         End Get
     End Property
@@ -175,14 +175,14 @@ Public Class VarialRecord
             tempStringBuilder.Insert(113, 1)
             tempStringBuilder.Insert(115, GetStrWithZeros(Me.FormattedVatInlcusivePrice(), 14))
             tempStringBuilder.Insert(129, "+")
-            tempStringBuilder.Insert(130, GetStrWithZeros(CStr(RoundArithmetic(CDbl(Me.FormattedVatInlcusivePrice()) - CDbl(Math.Abs(Me.Price) * 100), 0)), 14))
+            tempStringBuilder.Insert(130, GetStrWithZeros(CStr(RoundArithmetic(CDbl(Me.FormattedVatInlcusivePrice()) - Math.Abs(Me.Price) * 100, 0)), 14))
             tempStringBuilder.Insert(144, "-")
         Else
             tempStringBuilder.Insert(94, "AG")
             tempStringBuilder.Insert(113, 2)
             tempStringBuilder.Insert(115, GetStrWithZeros(Me.FormattedVatInlcusivePrice(), 14))
             tempStringBuilder.Insert(129, "-")
-            tempStringBuilder.Insert(130, GetStrWithZeros(CStr(RoundArithmetic(CDbl(Me.FormattedVatInlcusivePrice()) - CDbl(Math.Abs(Me.Price) * 100), 0)), 14))
+            tempStringBuilder.Insert(130, GetStrWithZeros(CStr(RoundArithmetic(CDbl(Me.FormattedVatInlcusivePrice()) - Math.Abs(Me.Price) * 100, 0)), 14))
             tempStringBuilder.Insert(144, "+")
         End If
 
