@@ -476,7 +476,7 @@ Public Class QuickbooksRecord
         Dim customerListId As String
 
         Dim requestMsgSet As IMsgSetRequest = GetNewRequest()
-        Dim customerQueryRq As ICustomerQuery = requestMsgSet.AppendCustomerQueryRq()
+        requestMsgSet.AppendCustomerQueryRq()
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim customerRetList As ICustomerRetList = response.Detail
@@ -755,7 +755,7 @@ Public Class QuickbooksRecord
     Public Shared Function CheckPaymentCondition(ByVal strCaption As String) As Boolean
         Dim requestMsgSet As IMsgSetRequest = GetNewRequest()
 
-        Dim termsRq As ITermsQuery = requestMsgSet.AppendTermsQueryRq()
+        requestMsgSet.AppendTermsQueryRq()
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim termsRetList As IORTermsRetList = response.Detail
@@ -784,7 +784,7 @@ Public Class QuickbooksRecord
     Public Shared Function CheckPaymentCondition(ByVal FirstDays As Integer, ByVal NextDays As Integer, ByVal FirstPercent As Double) As Boolean
         Dim requestMsgSet As IMsgSetRequest = GetNewRequest()
 
-        Dim termsRq As ITermsQuery = requestMsgSet.AppendTermsQueryRq()
+        requestMsgSet.AppendTermsQueryRq()
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim termsRetList As IORTermsRetList = response.Detail
@@ -813,7 +813,7 @@ Public Class QuickbooksRecord
     Private Function GetTerm(ByVal FirstDays As Integer, ByVal NextDays As Integer, ByVal FirstPercent As Double) As String
         Dim requestMsgSet As IMsgSetRequest = GetNewRequest()
 
-        Dim termsRq As ITermsQuery = requestMsgSet.AppendTermsQueryRq()
+        requestMsgSet.AppendTermsQueryRq()
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim termsRetList As IORTermsRetList = response.Detail
@@ -871,7 +871,7 @@ Public Class QuickbooksRecord
     Public Shared Function CheckTax(ByVal idVatType As Integer, ByVal strTaxGroupName As String) As Integer
         Dim requestMsgSet As IMsgSetRequest = GetNewRequest()
 
-        Dim salesTaxGroupQuery As IItemSalesTaxGroupQuery = requestMsgSet.AppendItemSalesTaxGroupQueryRq()
+        requestMsgSet.AppendItemSalesTaxGroupQueryRq()
         Dim responseMsgSet As IMsgSetResponse = SessionManager.DoRequests(requestMsgSet)
         Dim response As IResponse = responseMsgSet.ResponseList.GetAt(0)
         Dim itemSalesTaxGroupRetList As IItemSalesTaxGroupRetList = response.Detail
