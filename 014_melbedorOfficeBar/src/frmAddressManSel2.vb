@@ -217,13 +217,13 @@ Public Class frmAddressManSel2
 
     Private Sub EnableControls()
 
-        cmdNew.Enabled = CBool((pintUserRight And mdlMain.enmUserRight.enmAdd) = mdlMain.enmUserRight.enmAdd) AndAlso rentelin.melbedor.Settings.Session.AllowAccess(rentelin.melbedor.ObjectModel.e_UserRight.AddressEditing, Nothing, Nothing)
-        cmdDelete.Enabled = CBool((fgdSelect.SelectedId > 0) And ((pintUserRight And mdlMain.enmUserRight.enmDel) = mdlMain.enmUserRight.enmDel)) AndAlso rentelin.melbedor.Settings.Session.AllowAccess(rentelin.melbedor.ObjectModel.e_UserRight.AddressDeleting, Nothing, Nothing)
+        cmdNew.Enabled = ((pintUserRight And mdlMain.enmUserRight.enmAdd) = mdlMain.enmUserRight.enmAdd) AndAlso rentelin.melbedor.Settings.Session.AllowAccess(rentelin.melbedor.ObjectModel.e_UserRight.AddressEditing, Nothing, Nothing)
+        cmdDelete.Enabled = ((fgdSelect.SelectedId > 0) And ((pintUserRight And mdlMain.enmUserRight.enmDel) = mdlMain.enmUserRight.enmDel)) AndAlso rentelin.melbedor.Settings.Session.AllowAccess(rentelin.melbedor.ObjectModel.e_UserRight.AddressDeleting, Nothing, Nothing)
         ' Edit needs either the edit right or the show right, and unlike New and Delete it is not
         ' checked against the session rights.
-        cmdEdit.Enabled = CBool((fgdSelect.SelectedId > 0) And (((pintUserRight And mdlMain.enmUserRight.enmEdit) = mdlMain.enmUserRight.enmEdit) Or ((pintUserRight And mdlMain.enmUserRight.enmShow) = mdlMain.enmUserRight.enmShow)))
+        cmdEdit.Enabled = (fgdSelect.SelectedId > 0) And (((pintUserRight And mdlMain.enmUserRight.enmEdit) = mdlMain.enmUserRight.enmEdit) Or ((pintUserRight And mdlMain.enmUserRight.enmShow) = mdlMain.enmUserRight.enmShow))
         ' Ok stays enabled in the HisDat style even when no row is selected.
-        cmdOk.Enabled = CBool((fgdSelect.SelectedId > 0) Or (penmStyle = mdlMain.enmSelectWindowStyle.enmHisDat))
+        cmdOk.Enabled = (fgdSelect.SelectedId > 0) Or (penmStyle = mdlMain.enmSelectWindowStyle.enmHisDat)
 
     End Sub
 
