@@ -396,7 +396,7 @@ Public Class frmAddressManSel2
 
     End Sub
 
-    Private Sub fgdSelect_IdAfterUpdate1(ByVal id As Integer, ByVal strColName As String, ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles fgdSelect.IdAfterUpdate
+    Private Sub fgdSelect_IdAfterUpdate(ByVal id As Integer, ByVal strColName As String, ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles fgdSelect.IdAfterUpdate
         '221109
         If strColName = "Salutation.Caption" OrElse strColName = "Salutation_1.Caption" Then
             ' After these caption columns are edited, the whole grid is reloaded instead of only
