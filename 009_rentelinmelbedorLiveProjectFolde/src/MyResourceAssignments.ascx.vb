@@ -83,16 +83,16 @@ Partial Class MyResourceAssignments
         ' Only feeds the link URL; no grid column displays it.
         data.Columns.Add(New DataColumn("pNumber", GetType(String)))
 
-        Dim row As DataRow, o As WebXml.Logins.ResourceAssignment
+        Dim row As DataRow, assignment As WebXml.Logins.ResourceAssignment
 
-        For Each o In GetLoginXmlObject.MyResourceAssignments
+        For Each assignment In GetLoginXmlObject.MyResourceAssignments
 
             row = data.NewRow
-            row.Item("Start") = o.StartDate
-            row.Item("End") = o.EndDate
-            row.Item("ResourceFunction") = System.Web.HttpUtility.HtmlEncode(o.ResourceFunction) & " " & GetNewGfxByNewEntry(o.LastUpdateDate)
-            row.Item("Job") = o.Job
-            row.Item("pNumber") = o.ProjectNumber
+            row.Item("Start") = assignment.StartDate
+            row.Item("End") = assignment.EndDate
+            row.Item("ResourceFunction") = System.Web.HttpUtility.HtmlEncode(assignment.ResourceFunction) & " " & GetNewGfxByNewEntry(assignment.LastUpdateDate)
+            row.Item("Job") = assignment.Job
+            row.Item("pNumber") = assignment.ProjectNumber
 
             data.Rows.Add(row)
 

@@ -93,27 +93,27 @@ Partial Public Class wpItems
                 dRow("Quantity") = 0
                 dRow("Caption") = HttpUtility.HtmlEncode(jobLabel & ": " & job.Number & " " & job.Caption)
                 dTable.Rows.Add(dRow)
-                For Each groups As WebXml.Projects.Jobs.Group In job.Groups
+                For Each group As WebXml.Projects.Jobs.Group In job.Groups
                     dRow = dTable.NewRow
                     dRow("Type") = 2
                     dRow("Quantity") = 0
                     ' The indent is four &nbsp per level: group 4, category 8, subcategory 12.
                     ' Jobs and items get none.
-                    dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(groupLabel & ": " & groups.caption)
+                    dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(groupLabel & ": " & group.caption)
                     dTable.Rows.Add(dRow)
-                    For Each categories As WebXml.Projects.Jobs.Category In groups.Categories
+                    For Each category As WebXml.Projects.Jobs.Category In group.Categories
                         dRow = dTable.NewRow
                         dRow("Type") = 3
                         dRow("Quantity") = 0
-                        dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(categoryLabel & ": " & categories.Caption)
+                        dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(categoryLabel & ": " & category.Caption)
                         dTable.Rows.Add(dRow)
-                        For Each subcategories As WebXml.Projects.Jobs.Subcategory In categories.Subcategories
+                        For Each subcategory As WebXml.Projects.Jobs.Subcategory In category.Subcategories
                             dRow = dTable.NewRow
                             dRow("Type") = 4
                             dRow("Quantity") = 0
-                            dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(subcategoryLabel & ": " & subcategories.Caption)
+                            dRow("Caption") = "&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp&nbsp" & HttpUtility.HtmlEncode(subcategoryLabel & ": " & subcategory.Caption)
                             dTable.Rows.Add(dRow)
-                            For Each item As WebXml.Projects.Jobs.Item In subcategories.Items
+                            For Each item As WebXml.Projects.Jobs.Item In subcategory.Items
                                 dRow = dTable.NewRow
                                 dRow("Type") = 5
                                 dRow("Quantity") = item.Quantity

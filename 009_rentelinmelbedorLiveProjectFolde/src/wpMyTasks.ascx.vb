@@ -64,16 +64,16 @@ Partial Class wpMyTasks
         data.Columns.Add(New DataColumn("Due", GetType(DateTime)))
         data.Columns.Add(New DataColumn("Complete", GetType(DateTime)))
 
-        Dim row As DataRow, o As WebXml.Logins.Task
+        Dim row As DataRow, task As WebXml.Logins.Task
 
-        For Each o In GetLoginXmlObject.MyTasks
+        For Each task In GetLoginXmlObject.MyTasks
             row = data.NewRow
-            row.Item("Caption") = System.Web.HttpUtility.HtmlEncode(o.Caption) & " " & GetNewGfxByNewEntry(o.LastUpdateDate)
-            row.Item("Due") = o.ToDoDate
+            row.Item("Caption") = System.Web.HttpUtility.HtmlEncode(task.Caption) & " " & GetNewGfxByNewEntry(task.LastUpdateDate)
+            row.Item("Due") = task.ToDoDate
             ' Only finished tasks get a completion date; for open tasks the cell stays DBNull and
             ' renders empty.
-            If o.Finalized = True Then
-                row.Item("Complete") = o.CompleteDate
+            If task.Finalized = True Then
+                row.Item("Complete") = task.CompleteDate
             End If
 
             data.Rows.Add(row)
