@@ -155,9 +155,9 @@ Partial Class Master
         ' Nothing leaves the breadcrumb empty.
         Dim ProjNumber As String = GlobalFunctions.GetProjectSession
         If ProjNumber IsNot Nothing Then
-            Dim WebPartResult As Projects.Project = GlobalFunctions.GetProjectFileObject(GlobalFunctions.GetProjectSession)
-            If WebPartResult IsNot Nothing Then
-                Me.ctlCrumb.Text = String.Format("Projekt {0} - {1}", WebPartResult.Number, WebPartResult.Caption)
+            Dim CurrentProject As Projects.Project = GlobalFunctions.GetProjectFileObject(GlobalFunctions.GetProjectSession)
+            If CurrentProject IsNot Nothing Then
+                Me.ctlCrumb.Text = String.Format("Projekt {0} - {1}", CurrentProject.Number, CurrentProject.Caption)
             Else
                 Me.ctlCrumb.Text = ""
             End If
