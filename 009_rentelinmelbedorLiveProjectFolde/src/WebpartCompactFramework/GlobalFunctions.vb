@@ -263,8 +263,7 @@ Module GlobalFunctions
         Try
             file = New IO.FileInfo(GetProjectFilenameByProjectNumber(GetProjectSession))
         Catch ex As Exception
-            Dim d As Date
-            Return d
+            Return Nothing
         End Try
 
         Return file.LastWriteTime
@@ -275,8 +274,7 @@ Module GlobalFunctions
         Try
             file = New IO.FileInfo(GetCurrentUserXmlFile)
         Catch ex As Exception
-            Dim d As Date
-            Return d
+            Return Nothing
         End Try
 
         Return file.LastWriteTime
