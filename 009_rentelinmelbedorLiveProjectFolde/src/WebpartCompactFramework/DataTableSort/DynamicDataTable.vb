@@ -20,16 +20,14 @@ Public Class DynamicDataTable
     ''' <remarks></remarks>
     Public Sub New(ByVal TableHeadCollection As System.Collections.Generic.ICollection(Of DataTableColumn))
         Dim oDC As DataColumn
-        Dim oDT As New DataTable()
+        oDataTable = New DataTable()
 
         For Each tblColumn As DataTableColumn In TableHeadCollection
             oDC = New DataColumn
             oDC.DataType = tblColumn.Type
             oDC.ColumnName = tblColumn.Title
-            oDT.Columns.Add(oDC)
+            oDataTable.Columns.Add(oDC)
         Next
-
-        oDataTable = oDT
 
     End Sub
 #End Region
@@ -67,11 +65,8 @@ Public Class DynamicDataTable
     ''' <remarks></remarks>
     Public Function AlphabeticSort(ByVal columnKeyName As String, Optional ByVal sortOrder As Integer = 1) As DataTable
 
-        Dim oDDS As DataSet = New DataSet
-        Dim strKey As String = columnKeyName
         Dim strSortOrder As String = "" 
 
-        Dim strFormat As String = "{0} {1}"
         Select Case sortOrder
             Case 1
                 strSortOrder = "ASC"
@@ -81,7 +76,7 @@ Public Class DynamicDataTable
                 strSortOrder = "ASC"
         End Select
 
-        oDataTable.DefaultView.Sort = String.Format(strFormat, strKey, strSortOrder)
+        oDataTable.DefaultView.Sort = String.Format("{0} {1}", columnKeyName, strSortOrder)
 
         Return oDataTable.DefaultView.Table
 
