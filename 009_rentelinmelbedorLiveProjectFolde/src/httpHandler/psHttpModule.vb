@@ -85,14 +85,14 @@ Public Class psHttpModule
     End Sub
 
     Public Shared Function IsFile(ByVal requestedpath As String) As Boolean
-        Dim lastSlash As String = ""
+        Dim lastSegment As String = ""
         If requestedpath.Contains("/") Then
-            lastSlash = requestedpath.Substring(requestedpath.LastIndexOf("/")) 'filename or path
+            lastSegment = requestedpath.Substring(requestedpath.LastIndexOf("/")) 'filename or path
         Else
-            lastSlash = requestedpath
+            lastSegment = requestedpath
         End If
-        Dim dotIndex As Integer = lastSlash.IndexOf(".")
-        If dotIndex > 0 And (lastSlash.Length - dotIndex) <= 5 Then
+        Dim dotIndex As Integer = lastSegment.IndexOf(".")
+        If dotIndex > 0 And (lastSegment.Length - dotIndex) <= 5 Then
             Return True
         Else
             Return False
