@@ -42,7 +42,7 @@ Public Class PriceCalc
         fgd(0, 4) = String.Format("Alter {0}", strCalcFieldNameView)
         fgd(0, 5) = String.Format("Neuer {0}", strCalcFieldNameView)
 
-        Dim cmd As System.Data.IDataReader
+        Dim reader As System.Data.IDataReader
 
         Dim strSQL As String = ""
         If mdlMain.oPriceCalc.intType = 0 Then
@@ -51,17 +51,17 @@ Public Class PriceCalc
             strSQL = "SELECT PriceListItem.IdPriceListItem, StockType.Number, StockType.CustomNumber, StockType.Caption, ISNULL(" & Me.strCalcFieldNameDB & ", 0), ISNULL(" & Me.strBaseFieldNameDB & ", 0) * " & Framework.Windows.forms.TypeConverter.GetSQLNumeric(Me.dblFactor.ToString) & " FROM PriceListItem INNER JOIN StockType ON PriceListItem.IdStockType = StockType.IdStockType WHERE IdPriceList = " & Me.idPriceList
         End If
 
-        cmd = Framework.Data.DataService.ExecuteReader(strSQL)
-        While cmd.Read
+        reader = Framework.Data.DataService.ExecuteReader(strSQL)
+        While reader.Read
             fgd.Rows.Add()
             For intCount As Integer = 0 To 3
-                fgd(fgd.Rows.Count - 1, intCount) = cmd(intCount).ToString
+                fgd(fgd.Rows.Count - 1, intCount) = reader(intCount).ToString
             Next
-            fgd(fgd.Rows.Count - 1, 4) = CDbl(cmd(4))
-            fgd(fgd.Rows.Count - 1, 5) = Me.GetRounded(CDbl(cmd(5)))
+            fgd(fgd.Rows.Count - 1, 4) = CDbl(reader(4))
+            fgd(fgd.Rows.Count - 1, 5) = Me.GetRounded(CDbl(reader(5)))
 
         End While
-        cmd.Close()
+        reader.Close()
 
         Me.fgdPreview = fgd
         fgd.AutoSizeCols()
