@@ -70,11 +70,10 @@ Public Class ctlSelectAddress
     End Sub
     Private Sub CtlCustomSearch1_TestTheWhereClause(ByVal strWhereClause As String, ByRef blnTestOK As Boolean) Handles CtlCustomSearch1.TestTheWhereClause
         Try
-            Dim s As String = "SELECT * FROM StockType " & _
+            DataService.ExecuteNonQuery("SELECT * FROM StockType " & _
                        "INNER JOIN StockTypeCategory ON StockType.IdStockTypeCategory = StockTypeCategory.IdStockTypeCategory " & _
                        "LEFT OUTER JOIN Owner ON Stocktype.IdOwner = Owner.IdOwner " & _
-                       "WHERE " & strWhereClause
-            DataService.ExecuteNonQuery(s)
+                       "WHERE " & strWhereClause)
             blnTestOK = True
         Catch ex As Exception
             blnTestOK = False
