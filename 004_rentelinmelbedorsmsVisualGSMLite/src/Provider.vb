@@ -73,8 +73,6 @@ Implements rentelin.melbedor.sms.SMSProvider
 
             req.DownloadData(url.ToString)
 
-        Catch ex As Exception
-            Throw
         Finally
             req.Dispose()
         End Try

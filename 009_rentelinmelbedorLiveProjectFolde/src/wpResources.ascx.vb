@@ -259,7 +259,7 @@ Partial Public Class wpResources
         ' Content is escaped for a double-quoted script string. Line breaks become spaces, and
         ' backslashes and quotes are escaped. Escaping "/" keeps a "</" in the content from ending the script
         ' block, and JavaScript reads \; and \: as plain characters.
-        oLiteral.Text = oLiteral.Text & FrameName & "_doc.write(""" & Content.Replace(vbCrLf, " ").Replace(vbCrLf, " ").Replace(vbCr, " ").Replace("" & Chr(13) & Chr(10), " ").Replace(vbLf, " ").Replace("\", "\\").Replace("/", "\/").Replace(";", "\;").Replace(":", "\:").Replace("""", "\""") & """);"
+        oLiteral.Text = oLiteral.Text & FrameName & "_doc.write(""" & Content.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace("" & Chr(13) & Chr(10), " ").Replace(vbLf, " ").Replace("\", "\\").Replace("/", "\/").Replace(";", "\;").Replace(":", "\:").Replace("""", "\""") & """);"
         oLiteral.Text = oLiteral.Text & FrameName & "_doc.close();"
         oLiteral.Text = oLiteral.Text & "</script> "
         Return oLiteral

@@ -152,7 +152,7 @@ Public Class PriceCalc
         Dim strOut As String = ""
         Dim intCount As Integer = 1
         For Each stc As Char In strRet.ToCharArray
-            If intCount - (strRet.Length - 2) = CType(IIf(intRoundDigits = 0, -1, intRoundDigits), Integer) Then
+            If intCount - (strRet.Length - 2) = If(intRoundDigits = 0, -1, intRoundDigits) Then
                 strOut &= "5"
             Else
                 strOut &= CStr(stc)

@@ -54,13 +54,8 @@ Friend Class Provider
     End Property
 
     Public Sub Send(ByVal Number As String, ByVal Message As String) Implements SMSProvider.Send
-        Try
-            Dim myService As com._4allsms.www.sendsms1 = New com._4allsms.www.sendsms1()
-            myService.SendMessages(pLogin, pPassword, pFromNumber, Number, Message, False)
-
-        Catch ex As Exception
-            Throw
-        End Try
+        Dim myService As com._4allsms.www.sendsms1 = New com._4allsms.www.sendsms1()
+        myService.SendMessages(pLogin, pPassword, pFromNumber, Number, Message, False)
     End Sub
 
     ' Infos:

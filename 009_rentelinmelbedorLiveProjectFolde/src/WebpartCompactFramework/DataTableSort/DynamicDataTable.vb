@@ -42,17 +42,13 @@ Public Class DynamicDataTable
         Dim index As Integer = 1
         Dim row As DataRow = oDataTable.NewRow()
 
-        Try
-            For Each column As System.Data.DataColumn In oDataTable.Columns
+        For Each column As System.Data.DataColumn In oDataTable.Columns
 
-                row(column.Caption) = ContentCollection(index)
-                index += 1
-            Next
-            index = 0
-            oDataTable.Rows.Add(row)
-        Catch ex As Exception
-            Throw
-        End Try
+            row(column.Caption) = ContentCollection(index)
+            index += 1
+        Next
+        index = 0
+        oDataTable.Rows.Add(row)
 
     End Sub
 
