@@ -357,20 +357,20 @@ Partial Public Class Page
                     melbedorPHPService = New WebClient()
                     melbedorPHPService.Headers("Content-Type") = "application/x-www-form-urlencoded"
 
-                    sb.AppendFormat("{0}={1}", "SendMailKey", .Key)
-                    sb.AppendFormat("&{0}={1}", "from", .EmailAddressSender)
+                    sb.AppendFormat("{0}={1}", "SendMailKey", EncodeForUrl(.Key))
+                    sb.AppendFormat("&{0}={1}", "from", EncodeForUrl(.EmailAddressSender))
                     sb.AppendFormat("&{0}={1}", "ccto", EncodeForUrl(oShopOrderMessage.Email))
-                    sb.AppendFormat("&{0}={1}", "ejto", .ShopOrderEmailReceipient)
+                    sb.AppendFormat("&{0}={1}", "ejto", EncodeForUrl(.ShopOrderEmailReceipient))
                     sb.AppendFormat("&{0}={1}", "subject", EncodeForUrl(strSubject))
                     sb.AppendFormat("&{0}={1}", "body", EncodeForUrl(strMailBudy))
                     sb.AppendFormat("&{0}={1}", "ejxml", EncodeForUrl(oShopOrderMessage.GetXMLMessage))
-                    sb.AppendFormat("&{0}={1}", "smtp", .SMTPServer)
+                    sb.AppendFormat("&{0}={1}", "smtp", EncodeForUrl(.SMTPServer))
                     sb.AppendFormat("&{0}={1}", "sCC", .SendCustomerConfirmation)
                     sb.AppendFormat("&{0}={1}", "sFilename", EncodeForUrl(Filename))
 
                     sb.AppendFormat("&{0}={1}", "authrequ", CInt(.SMTPAuthenticationRequired))
-                    sb.AppendFormat("&{0}={1}", "authuser", .SMTPUsername)
-                    sb.AppendFormat("&{0}={1}", "authpsw", .SMTPPassword)
+                    sb.AppendFormat("&{0}={1}", "authuser", EncodeForUrl(.SMTPUsername))
+                    sb.AppendFormat("&{0}={1}", "authpsw", EncodeForUrl(.SMTPPassword))
                     sb.AppendFormat("&{0}={1}", "port", .SMTPPort)
 
 
