@@ -15,6 +15,9 @@ Public Class UserSettingsTests
     Public Sub New()
         ' ApplicationData is XDG_CONFIG_HOME on Mono.
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", _home)
+        ' Mono's file dialog falls back to the desktop when its remembered folder is gone, and stops on a
+        ' message box when the desktop is missing too.
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", _home)
     End Sub
 
     Private Shared Function WaitForForm(ByVal fits As Func(Of Form, Boolean)) As Form
